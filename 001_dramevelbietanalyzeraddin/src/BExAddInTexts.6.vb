@@ -1,0 +1,336 @@
+Imports dramevel.bi.et.Communication
+
+Partial Friend NotInheritable Class BExAddInTexts
+
+    ''' <summary>
+    ''' ChangeOrder is the only text here whose result depends on the connection state and the
+    ''' server version. Every other property always goes to the lookup.
+    ''' </summary>
+    Friend Shared ReadOnly Property ChangeOrder() As String
+        Get
+            ' Without a connection no server text can be read, so the English default at the
+            ' end is returned.
+            If CommunicationFactory.Connected Then
+                ' Servers that pass this version check supply the text themselves. For servers
+                ' that fail it, English and German are answered locally.
+                If CommunicationFactory.SAPConnection.CheckServerVersion("70010/0002") Then
+                    Return BExTextPool.BWTextReport("RSR_NET_SELECTOR_TEXT", "125", "Change Order")
+                Else
+                    ' Any language other than EN or DE falls out of the Select. It then takes
+                    ' the same server lookup as a server that passes the check.
+                    Select Case CommunicationFactory.SAPConnection.BWLanguage
+                        Case "EN"
+                            Return "Change Order"
+                        Case "DE"
+                            Return "Reihenfolge ändern"
+                    End Select
+                    Return BExTextPool.BWTextReport("RSR_NET_SELECTOR_TEXT", "125", "Change Order")
+                End If
+            End If
+            Return "Change Order"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Each text is looked up by group and key, with the English default as the third argument.
+    ''' Keys are only unique within their group. For example, "030" is VariantDataprovider in
+    ''' RSR_BEXANALYZER_TEXT_DE and B4HanaModeActionCanceled in RSB4HANA. The getter repeats the
+    ''' lookup on every read, since nothing is cached in this class.
+    ''' </summary>
+    Friend Shared ReadOnly Property DeletePlanningFunction() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P01", "Delete Planning Function")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property CreatePlanningFunction() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P02", "Create Planning Function")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ChangePlanningFunction() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P03", "Change Planning Function")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AssignPlanningFunction() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P04", "Assign Planning Function")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DeletePlanningSequence() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P05", "Delete Planning Sequence")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property CreatePlanningSequence() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P06", "Create Planning Sequence")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ChangePlanningSequence() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P07", "Change Planning Sequence")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AssignPlanningSequence() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P08", "Assign Planning Sequence")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AssignShape() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P09", "Assign Shape")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property RemoveAssignedShape() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P10", "Remove Assigned Shape")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property RefreshRequiredBeforeValueInput() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P11", "Refresh required before value input")
+        End Get
+    End Property
+    ''' <summary>
+    ''' The keys jump from P11 to P90 in this group. Only the keys listed here are read.
+    ''' </summary>
+    Friend Shared ReadOnly Property ProcessChangedData() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P90", "Process Changed Data")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SpecifyAggregationLevel() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P91", "Specify Aggregation Level")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AggregationLevel() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "P92", "Aggregation Level")
+        End Get
+    End Property
+    ''' <summary>
+    ''' The letter prefix (P, G, E, S) is part of the key string, not a separate argument.
+    ''' </summary>
+    Friend Shared ReadOnly Property NewLogonRequiredForChangesToTakePlace() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "G01", "New Logon is Required for changes to take place")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ExceptionAfterListCalculation() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "E18", "After List Calculation")
+        End Get
+    End Property
+    ''' <summary>
+    ''' The dimension name is used twice: appended to the English default and passed in the
+    ''' argument array. A change to the parameter has to be made in both places.
+    ''' </summary>
+    Friend Shared ReadOnly Property AggregationForDimensionNotAllowedForTabularDisplay(ByVal iText As String) As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "S09", "Aggregation is not supported for tabular view. Kindly change the data formatting to 'Multidimensional view' in Query Properties. Cannot move " & iText, New String() {iText})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplayMessages() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "S05", "Display Messages")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The argument array lists sheet before item, the same order the default text uses them.
+    ''' </summary>
+    Friend Shared ReadOnly Property CantFindWorksheet(ByVal iSheetName As String, ByVal iItemName As String) As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "009", "Can't find the sheet " & iSheetName & " for the Design Item " & iItemName & " in the Workbook", New String() {iSheetName, iItemName})
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' From here on the group is RSR_BEXANALYZER_TEXT_DE, whose keys are three-digit numbers.
+    ''' The default passed is still English.
+    ''' </summary>
+    Friend Shared ReadOnly Property FromatNotYetSupported() As System.String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "010", "File Format Not Yet Supported!")
+        End Get
+    End Property
+
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property UnsavedPlanValuesWillGetLost() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "021", "Unsaved Plan Values Will Get Lost")
+        End Get
+    End Property
+
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property DoYouWantToProceed() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "022", "Do You want to proceed?")
+        End Get
+    End Property
+
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property PlanValuesExist() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "023", "Plan Values Exist")
+        End Get
+    End Property
+
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property ResetValues() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "024", "Reset Values")
+        End Get
+    End Property
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property ResetExcelValues() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "025", "Reset Excel Values")
+        End Get
+    End Property
+
+    ' Text for the reset prompt
+    Public Shared ReadOnly Property TheWorkbookContainsUnsavedPlanValues(ByVal iWorkbook As String) As String
+        Get
+            ' As with the other parameterised texts, the workbook name goes both into the
+            ' default and into the argument array.
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "026", "The Workbook &" & iWorkbook & " Contains Unsaved Plan Values", New String() {iWorkbook})
+        End Get
+    End Property
+
+    ' for the planview running out of Excel before query designer
+    Public Shared ReadOnly Property StartOfQueryDesignerNotPossible() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "027", "Start of Query Designer Not Possible")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Keys 028 to 033 belong to the parent choice for variable variants. The defaults describe
+    ''' three options: automatic, data provider and workbook id.
+    ''' </summary>
+    Public Shared ReadOnly Property ParentForVariableVariants() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "028", "Parent for variable variants")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property VariantAutomatic() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "029", "Automatic")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property VariantDataprovider() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "030", "Dataprovider")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property VariantTtpAutomatic() As String
+        Get
+            ' This default states the Automatic rule: with exactly one data provider, use it;
+            ' otherwise use the workbook id.
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "031", "If only one Dataprovider, use Dataprovider, else use Workbook Id")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property VariantTtpWorkbook() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "032", "Use Workbook Id as parent")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property VariantTtpDataprovider() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "033", "Use selected Dataprovider")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TabVariables() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "034", "Variables")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property SupportSingleDataProviderRefresh() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "038", "Support Single Data Provider Refresh")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property RefreshThisQuery() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "039", "Refresh This Query")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Variance() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "040", "Variance")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property TheWorkbookIsCorruptAndCouldNotBeLoaded() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "041", "The Workbook is Corrupt and Could Not be Loaded")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property DoNotRunExitMacros() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "042", "Do Not Run Exit Macros")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property RunInRepairMode() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "043", "Run in Repair Mode")
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property ReferenceKeys() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "044", "Reference Keys")
+        End Get
+    End Property
+
+    ' for the message popup
+    Public Shared ReadOnly Property MessagePopupTitle() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "067", "BExAnalyzer Message Window")
+        End Get
+    End Property
+
+    'BW4HANA
+    Friend Shared ReadOnly Property B4HanaModeActionCanceled As String
+        Get
+            ' RSB4HANA holds the BW4HANA edition texts. Of keys 030 to 035, only 030, 032, 034
+            ' and 035 are read here.
+            Return BExTextPool.BWTextReport("RSB4HANA", "030", "Action canceled. Use SAP BI Analysis for Microsoft Excel instead.")
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property B4HanaModeObjectCannotBeSaved(ByVal iObject As String) As String
+        Get
+            ' The object type is inserted into the text, so one key covers every type that
+            ' cannot be created.
+            Return BExTextPool.BWTextReport("RSB4HANA", "032", "Object type " & iObject & " cannot be created in BW4HANA edition", New String() {iObject})
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property B4HanaModeXLWB As String
+        Get
+            Return BExTextPool.BWTextReport("RSB4HANA", "034", "Workbooks cannot be maintained or created in BW4HANA edition")
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property B4HanaModeTHEM As String
+        Get
+            Return BExTextPool.BWTextReport("RSB4HANA", "035", "Themes cannot be maintained or created in BW4HANA edition")
+        End Get
+    End Property
+
+End Class
