@@ -71,7 +71,7 @@ Friend Class BEXHWindGlobalSettings
         End If
 
         ' pWorkbookDescription is only meaningful together with a known type.
-        If pDefaultWorkbookType <> BExExcelApplication.BExDefaultWorkbookType.Unknown Then
+        If pDefaultWorkbookType <> BExExcelApplication.BExDefaultWorkbookType.Unchanged Then
             BExExcelApplication.SetDefaultWorkbook(pWorkbookDescription.ObjTechName, cbxGlobalDefaultWorkbook.Checked, pDefaultWorkbookType)
         End If
 

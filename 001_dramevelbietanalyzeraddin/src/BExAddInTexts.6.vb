@@ -333,4 +333,379 @@ Partial Friend NotInheritable Class BExAddInTexts
         End Get
     End Property
 
+    ' Texts that the forms and menus read and that no other part declared; keys 002 to 074.
+    Friend Shared ReadOnly Property AddLocalFormula() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "002", "Add Local Formula")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AllowInput() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "003", "Allow Input")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Apply() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "004", "Apply")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property AskWehtherToTransferBeforeNavigation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "005", "Ask Whether to Transfer Before Navigation")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Behaviour() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "006", "Behaviour")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Bookmarks() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "007", "Bookmarks")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property CollectStatisticInformation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "008", "Collect Statistic Information")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Conditions() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "009", "Conditions")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ConsiderQueryDefinition() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "010", "Consider Query Definition")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ConvertToFormula() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "011", "Convert to Formula")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ConverttoCurrencyAsDefinedinQuery() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "012", "Convert to Currency as Defined in Query")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Copy() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "013", "Copy")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DataProviderNotAssigned() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "014", "Data Provider Not Assigned")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Dimension() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "015", "Dimension")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DimensionTable() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "016", "Dimension Table")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplayALLEntry() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "017", "Display ALL Entry")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplayHierarchyIcons() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "018", "Display Hierarchy Icons")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplayOptions() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "019", "Display Options")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplaySortIcons() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "020", "Display Sort Icons")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DisplayStatisticInformation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "021", "Display Statistic Information")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DoNotTransferBeforeNavigation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "022", "Do Not Transfer Before Navigation")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DocumentationNotAvailablePleaseContactYourAdmin() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "023", "Documentation not available. Please contact your administrator.")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Documents() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "024", "Documents")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Edit() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "025", "Edit")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ExpandToLevel() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "026", "Expand to Level")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Explain() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "027", "Explain")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property InfoProviderNotAssignedToDataProvider() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "028", "InfoProvider Not Assigned to Data Provider")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Items() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "029", "Items")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property LaunchAnalyerWheneverExcelStarts() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "030", "Launch the Add-in Whenever Excel Starts")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Masterdata() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "031", "Master Data")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveBottomCol() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "032", "Move Selected Dimension of Columns to the Bottom")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveBottomFree() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "033", "Move Selected Dimension of Free Characteristics to the Bottom")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveBottomRows() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "034", "Move Selected Dimension of Rows to the Bottom")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveTopCol() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "035", "Move Selected Dimension of Columns to the Top")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveTopFree() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "036", "Move Selected Dimension of Free Characteristics to the Top")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property MoveTopRows() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "037", "Move Selected Dimension of Rows to the Top")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property NavigationState() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "038", "Navigation State")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property NotApplicable() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "039", "Not Applicable")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property OverwriteTheOld3xWorkbookWithThisUpgradedOne() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "040", "Overwrite the old 3.x workbook with this upgraded one?")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property OwnViews() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "041", "Own Views")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property PleaseEnterACorrectRangeWithThreeColumns() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "042", "Please enter a correct range with three columns")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property PleaseEnterADescription() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "043", "Please enter a description")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property PostedValues() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "044", "Posted Values")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property QueryViews() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "045", "Query Views")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ResultAccess() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "046", "Result Access")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SaveUpgraded3xWorkbook() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "047", "Save Upgraded 3.x Workbook")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ShowOriginalCurrency() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "048", "Show Original Currency")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SortAscendingByKey() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "049", "Sort Ascending by Key")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SortAscendingByText() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "050", "Sort Ascending by Text")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SortDescendingByKey() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "051", "Sort Descending by Key")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SortDescendingByText() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "052", "Sort Descending by Text")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Statistic() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "053", "Statistic")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Styles() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "054", "Styles")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Submit() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "055", "Submit")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SuppressRepeatedKeyValues() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "056", "Suppress Repeated Key Values")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property SyntaxErrorInFormula() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "057", "Syntax error in formula")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property TheCellIsAlreadyOccupiedByAnItemChooseADifferentCell() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "058", "The cell is already occupied by an item. Choose a different cell.")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Themes() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "059", "Themes")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ThereAreVariablesPleaseChangeVariableValues() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "060", "There are variables. Please change the variable values.")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property TranferBeforeNavigation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "061", "Transfer Before Navigation")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property UseCurrencyTranslation() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "062", "Use Currency Translation")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property WebAnalyzer() As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "063", "Web Analysis")
+        End Get
+    End Property
+    Friend Shared ReadOnly Property Change(ByVal iText As String) As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "064", "Change " & iText, New String() {iText})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property CreateNewQueryBasedOn(Optional ByVal iQueryName As String = "") As String
+        Get
+            If iQueryName = "" Then Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "065", "Create New Query Based On...")
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "066", "Create New Query Based On '" & iQueryName & "'...", New String() {iQueryName})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DrillAcrossSheets(ByVal iText As String) As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "067", "Drill " & iText & " Across Sheets", New String() {iText})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property PropertiesForAttribute(ByVal iText As String) As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "068", "Properties For Attribute " & iText, New String() {iText})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property ResultAccessMode(ByVal iMode As api.BExDimension.BExResultSetAcessMode) As String
+        Get
+            Select Case iMode
+                Case api.BExDimension.BExResultSetAcessMode.overwrite : Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "069", "Overwrite")
+                Case api.BExDimension.BExResultSetAcessMode.read : Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "070", "Read")
+                Case api.BExDimension.BExResultSetAcessMode.add : Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "071", "Add")
+                Case Else : Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "072", "Add Rows")
+            End Select
+        End Get
+    End Property
+    ''' <summary>
+    ''' Text of a condition, exception or restriction operator, followed by the value when one is
+    ''' given. Operators without a text of their own show their name.
+    ''' </summary>
+    Friend Shared ReadOnly Property OperatorText(ByVal iOperator As Object, Optional ByVal iValue As String = "") As String
+        Get
+            Dim lText As String = iOperator.ToString()
+            Select Case lText
+                Case "cCOEQ" : lText = "="
+                Case "cCOLT" : lText = "<"
+                Case "cCOGT" : lText = ">"
+                Case "cCOLE" : lText = "<="
+                Case "cCOGE" : lText = ">="
+                Case "BetweenIncluding" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "073", "Between (Including Limits)")
+                Case "BetweenExcluding" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "074", "Between (Excluding Limits)")
+            End Select
+            If iValue <> "" Then lText &= " " & iValue
+            Return lText
+        End Get
+    End Property
+    Friend Shared ReadOnly Property BExConditionState(ByVal iActive As Boolean) As String
+        Get
+            If iActive Then Return Active
+            Return InActive
+        End Get
+    End Property
+    Friend Shared ReadOnly Property BExExceptionState(ByVal iState As api.BExException.BExExceptionState) As String
+        Get
+            If iState = api.BExException.BExExceptionState.Activated Then Return Active
+            Return InActive
+        End Get
+    End Property
+
 End Class

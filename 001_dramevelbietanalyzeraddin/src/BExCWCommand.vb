@@ -30,6 +30,10 @@ Public Class BExCWCommand
     End Sub
 
 
+    ''' <summary>
+    ''' The key is the name. Setting Name changes the key but leaves the "CMD" entry in
+    ''' KeyValueNotation at its earlier value.
+    ''' </summary>
     Protected Overrides ReadOnly Property _Key() As String
         Get
             Return pName

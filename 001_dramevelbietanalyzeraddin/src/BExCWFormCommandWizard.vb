@@ -1,10 +1,16 @@
 Partial Public Class BExCWFormCommandWizard
     Private pEditMode As CWTEditMode
+    Private pCommand As BExCWCommand
+    Private pMetaItem As BExCWMetaItem
+    Private pCurrentStep As BExCWStep
     Private Sub New()
         InitializeComponent()
     End Sub
     Friend Sub New(ByVal iEditMode As CWTEditMode, ByVal iCommand As BExCWCommand, ByVal iMetaItem As BExCWMetaItem)
         Me.New()
+        pEditMode = iEditMode
+        pCommand = iCommand
+        pMetaItem = iMetaItem
     End Sub
     ''' <summary>
     ''' A new command starts at the top-level groups. Otherwise the first step holds the parameters

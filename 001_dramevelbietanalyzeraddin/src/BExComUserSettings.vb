@@ -540,6 +540,15 @@ End Class
         Public Const cWM_NCMOUSELEAVE As Integer = &H2A2
         Public Const cMK_LBUTTON As Integer = &H1
         Public Const cWM_MOUSEACTIVATE As Integer = &H21
+        Public Const WM_MOUSELEAVE As Integer = &H2A3
+        Public Const WM_SETCURSOR As Integer = &H20
+
+        Public Enum WndMessage As Integer
+            WM_MOUSEMOVE = &H200
+            WM_LBUTTONDOWN = &H201
+            WM_LBUTTONUP = &H202
+            WM_LBUTTONDBLCLK = &H203
+        End Enum
 
         <DllImport("user32.dll", EntryPoint:="TrackMouseEvent")> _
         Public Shared Function TrackMouseEvent(<MarshalAs(UnmanagedType.Struct)> ByRef lpEventTrack As TRACKMOUSEEVENTs) As Integer

@@ -269,7 +269,7 @@ Partial Public NotInheritable Class BExConnect
     End Function
 
     Private Function BexGetData(ByVal iDataprovider As String, _
-                                ByVal iArray) As Object        
+                                ByVal iArray As Object) As Object        
 
         Try
 
@@ -396,7 +396,7 @@ Partial Public NotInheritable Class BExConnect
 
     Private Function BexSetData(ByVal iValue As Double, _
                                 ByVal iDataprovider As String, _
-                                ByVal iArray) As Object
+                                ByVal iArray As Object) As Object
         Try
 
             Dim lWorkbookName As String

@@ -265,15 +265,15 @@ Partial Public NotInheritable Class BExConnect
 
 #Region "Public Event"
 
-    Friend Delegate Sub BeforeCloseEventHandler()
-    Friend Delegate Sub SheetActivateEventHandler(ByVal iSheet As Object)
+    Public Delegate Sub BeforeCloseEventHandler()
+    Public Delegate Sub SheetActivateEventHandler(ByVal iSheet As Object)
     ''' <summary>
     ''' Setting cCancel to True in a handler stops Excel's own action for the event.
     ''' </summary>
-    Friend Delegate Sub SheetBeforeDoubleClickEventHandler(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
-    Friend Delegate Sub SheetBeforeRightClickEventHandler(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
-    Friend Delegate Sub SheetChangeEventHandler(ByVal iSheet As Object, ByVal iRange As Object)
-    Friend Delegate Sub SheetSelectionChangeEventHandler(ByVal iSheet As Object, ByVal iRange As Object)
+    Public Delegate Sub SheetBeforeDoubleClickEventHandler(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
+    Public Delegate Sub SheetBeforeRightClickEventHandler(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
+    Public Delegate Sub SheetChangeEventHandler(ByVal iSheet As Object, ByVal iRange As Object)
+    Public Delegate Sub SheetSelectionChangeEventHandler(ByVal iSheet As Object, ByVal iRange As Object)
     Friend Delegate Sub WorkbookActivateEventHandler(ByVal iWorkbook As Object)
     ''' <summary>
     ''' Setting cCancel to True keeps the workbook open.

@@ -54,7 +54,7 @@ Public Class BExContextMenuDisplay
                     lVisibility = BExItemContextMenu.BExVisibility.Never
             End Select
             Dim lEntry As BExItemContextMenu.BExEntries = CType(CInt(lRow(cColumnEntry)), BExItemContextMenu.BExEntries)
-            pItem.Entry(lEntry) = lVisibility
+            pItem.Item(lEntry) = lVisibility
         Next lRow
     End Sub
 
@@ -77,7 +77,7 @@ Public Class BExContextMenuDisplay
             lRow(cColumnText) = BExItemContextMenu.Text(lMenuEntry)
             ' Kept as an Integer so GetProperties can cast it back to BExEntries.
             lRow(cColumnEntry) = CInt(lMenuEntry)
-            lRow(cColumnVisibility) = pItem.Entry(lMenuEntry)
+            lRow(cColumnVisibility) = pItem.Item(lMenuEntry)
         Next lMenuEntry
 
         Dim lText As New DataGridTextBoxColumn

@@ -189,7 +189,7 @@ Public NotInheritable Class BExDragAndDropProcessor
         pTrackMouseEvent.cbSize = 16
         ' TME_LEAVE asks Windows for WM_MOUSELEAVE, which is what cancels a drag when the pointer
         ' leaves the window.
-        pTrackMouseEvent.dwFlags = BExWinAPI.TrackMouseEventFlags.TME_LEAVE
+        pTrackMouseEvent.dwFlags = BExWinAPI.cTME_LEAVE
 
     End Sub
 
@@ -239,7 +239,7 @@ Public NotInheritable Class BExDragAndDropProcessor
                 currTuple.CurrentProcedure = AddressOf Me.WindowNewWindowProcedure
                 ' SetWindowLongW returns the previous procedure; it is kept so every unhandled
                 ' message can be chained to it and restored on unhook.
-                currTuple.OriginalProcedure = BExWinAPI.SetWindowLongW(iWindowHandle, BExWinAPI.GWL_WNDPROC, currTuple.CurrentProcedure)
+                currTuple.OriginalProcedure = BExWinAPI.SetWindowLongW(iWindowHandle, BExWinAPI.cGWL_WNDPROC, currTuple.CurrentProcedure)
                 Me.pWindowList.Add(iWindowHandle, currTuple)
             End If
 
@@ -268,7 +268,7 @@ Public NotInheritable Class BExDragAndDropProcessor
                 currTuple = CType(Me.pWindowList.Item(iWindowHandle), WindowProcedureTuple)
                 ' The original procedure goes back to the window before the delegate reference is
                 ' dropped, so the window never calls a released delegate.
-                BExWinAPI.SetWindowLongFromPointerW(currTuple.Handle, BExWinAPI.GWL_WNDPROC, currTuple.OriginalProcedure)
+                BExWinAPI.SetWindowLongFromPointerW(currTuple.Handle, BExWinAPI.cGWL_WNDPROC, currTuple.OriginalProcedure)
                 currTuple.OriginalProcedure = 0
 
                 Dim theWindow As BExWindow = BExWindow.GetWindow(iWindowHandle)
@@ -495,7 +495,7 @@ Public NotInheritable Class BExDragAndDropProcessor
         Me.Hook()
         ' wParam holds key-state flags; the exact match means only the left button is down, so for
         ' example Shift+click (MK_LBUTTON with MK_SHIFT) does not start a drag.
-        If iwParam = BExWinAPI.MK_LBUTTON Then
+        If iwParam = BExWinAPI.cMK_LBUTTON Then
             Me.pDragging = Me.IsDragPossible()
         Else
             Me.CancelDragDrop()
@@ -565,7 +565,7 @@ Public NotInheritable Class BExDragAndDropProcessor
 
         ' The same exact-flag rule as button-down applies: any other key or button state during a
         ' move ends the drag.
-        If Me.pDragging AndAlso iwParam = BExWinAPI.MK_LBUTTON Then
+        If Me.pDragging AndAlso iwParam = BExWinAPI.cMK_LBUTTON Then
 
             ' During a drag, moves only update the cursor and drop handler and are not passed on.
             Me.DropAllowed()
@@ -706,7 +706,7 @@ Public NotInheritable Class BExDragAndDropProcessor
                     Return Me.ProcessWindowsMessageMouseLeave(iWindowHandle, iMessage, iwParam, ilParam)
 
                     ' prevent disabled buttons to show hover effect
-                Case BExWinAPI.WM_NCHITTEST
+                Case BExWinAPI.cWM_NCHITTEST
                     currWindowTuple = Me.pWindowList.Item(iWindowHandle)
                     Return BExWinAPI.CallWindowProc(currWindowTuple.OriginalProcedure, iWindowHandle, iMessage, iwParam, ilParam)
 

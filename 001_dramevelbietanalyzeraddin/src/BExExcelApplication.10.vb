@@ -10,8 +10,6 @@ Imports CMM = Microsoft.Win32
 Partial Public Class BExExcelApplication
     Inherits dramevel.bi.et.analyzer.api.BExApplication
 
-    Private Const cPKMagicHeader As String = "PK" & ChrW(&H3) & ChrW(&H4)
-
     ''' <summary>
     ''' With iForce False, a missing repository sheet only returns False.
     ''' </summary>

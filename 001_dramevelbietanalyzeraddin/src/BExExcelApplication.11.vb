@@ -72,7 +72,7 @@ Partial Public Class BExExcelApplication
         ' Ticks are 100 ns units, so dividing by 10,000,000 gives seconds, e.g. 25,000,000 ticks
         ' is 2.5 s.
         Dim t As Decimal = (System.DateTime.Now.Ticks - w) / (10000000)
-        BExExcelApplication.AddStatisticInfo1(draw_total.open_workbook, BExApplication.BExStatisticHandleType.undefined, t, _
+        BExExcelApplication.AddStatisticInfo1(draw_total.open_workbook, api.BExApplication.BExStatisticHandleType.undefined, t, _
                                              excelapp.Name, excelapp.Handle, 0)
 
 
@@ -85,7 +85,7 @@ Partial Public Class BExExcelApplication
                 If Not iDoNotRefresh And excelapp.Properties.RefreshWBOnOpen And Not iAddin Then
                     Try
                         excelapp.Refresh(True, False, False, Nothing, False, False)
-                        excelapp.Render(Nothing, BExApplication.BExRenderMode.Normal, Nothing)
+                        excelapp.Render(Nothing, api.BExApplication.BExRenderMode.Normal, Nothing)
                     Catch ex As BExApplication.BExConnectionLostException
                         Dim BExServerError As New BExServerError(ex)
                         BExServerError.ShowDialog()
@@ -227,7 +227,7 @@ Partial Public Class BExExcelApplication
                 BExConnect.ExcelApplication.ScreenUpdating = False
                 BExConnect.EnableEvents = False
 
-                MyBase.CreateFromDeSer(BExApplication.DeSerializeApplication(ser_string))
+                MyBase.CreateFromDeSer(api.BExApplication.DeSerializeApplication(ser_string))
 
                 BExConnect.EnableEvents = bEnableEvents
 
@@ -254,7 +254,7 @@ Partial Public Class BExExcelApplication
             Try
 
                 pUpgradeFlag = True
-                BExConnect.Cursor = BExConnect.MousePointer.Wait()
+                BExConnect.Cursor = BExConnect.MousePointer.Wait
 
                 Dim deserApp As BExDeSer_Page
                 Dim bOrigScreenUpdating As Boolean = BExConnect.ExcelApplication.ScreenUpdating()
@@ -312,7 +312,7 @@ Partial Public Class BExExcelApplication
                 ' wbTmp is captured before CloseWorkbook runs. pValid is cleared only if this
                 ' close succeeds.
                 Dim wbTmp As Object = pWorkbook
-                CloseWorkbook(pWorkbook.Name())
+                BExConnect.CloseWorkbook(pWorkbook.Name())
 
                 Try
                     wbTmp.close(False)

@@ -202,8 +202,8 @@ Partial Public Class BExExcelApplication
             rParameter.Add("PARENT_NAME", Me.ParentName)
         End If
 
-        CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(rParameter.ToString, lReturnCode, byteData, lMsgs, BExApplication.StatisticInfo)
-        BExApplication.AddStatisticInfo1(BExApplication.BExStatisticEventID.WorkbookSave, BExApplication.BExStatisticHandleType.Detailed, 0, BExApplication.BExStatisticHandle.NOHANDLE.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+        CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(rParameter.ToString, lReturnCode, byteData, lMsgs, api.BExApplication.StatisticInfo)
+        api.BExApplication.AddStatisticInfo1(api.BExApplication.BExStatisticEventID.WorkbookSave, api.BExApplication.BExStatisticHandleType.Detailed, 0, api.BExApplication.BExStatisticHandle.NOHANDLE.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
 
         Me.pLoadedFromServer = True
         Me.pWorkbookID = cWorkbookId

@@ -10,25 +10,6 @@ Partial Public Class BExExcelApplication
     Inherits BExAnalyzer.BExApplication
 
     ''' <summary>
-    ''' Extension constants are compared by substring, so ".xls" also occurs inside the three
-    ''' longer ones.
-    ''' </summary>
-    Private Const cXLS As String = ".xls"
-    Private Const cXLSM As String = ".xlsm"
-    Private Const cXLSX As String = ".xlsx"
-    Private Const cXLSB As String = ".xlsb"
-
-    Private Const cExcel2003MaxRows As Integer = 65536
-
-    Private Const cStylePrefix As String = "SAPBEX"
-
-    Private pIsHookedInDesignedMode As Boolean
-    Private pLoadedFromServer As Boolean
-    Private pAreStylesApplied As Boolean
-    Private pWindowList As IDictionary
-    Private pDefaultWorkbook As Boolean
-
-    ''' <summary>
     ''' Styles are merged from the add-in workbook only when the target has no "SAPBEX" style at
     ''' all; otherwise only the missing prefixed names are added.
     ''' </summary>

@@ -1,4 +1,4 @@
-Imports BExCommon
+Imports BExCommon = dramevel.bi.et.common
 Imports BExCommon.TraceHelper
 Imports BExConnect
 Imports BExCommon.PublicEnums
@@ -20,8 +20,6 @@ Imports System.Runtime.CompilerServices
 
 Partial Public Class BExExcelApplication
     Inherits BExApplication
-
-    Private Const cAPPLICATION_XML_NAMESPACE As String = "http://www.sap.com/ip/bi/bexanalyzer/excel/application"
 
     Private Sub PersistApplication()
         Try
@@ -159,7 +157,7 @@ Partial Public Class BExExcelApplication
             lMessages.ShowDialog()
             ' An error or worse closes this analysis session and removes its entry for the
             ' workbook from the shared dictionary.
-            If Messages.WorstMessageType >= BExCommon.PublicEnums.BExMessageType.Error Then
+            If Messages.WorstMessageType >= BExCommon.BExMessageProvider.BExMessageType.Error Then
                 pNoCreate = True
                 Dispose()
                 psDic.Remove(Workbook)

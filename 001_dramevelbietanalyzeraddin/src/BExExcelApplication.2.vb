@@ -439,7 +439,7 @@ Partial Public Class BExExcelApplication
 #End Region
 
 #Region "Methods"
-    Default Public ReadOnly Property IsOccupied(ByVal iRange As Object) As Boolean
+    Default Public ReadOnly Property Item(ByVal iRange As Object) As Boolean
         Get
             Dim lItem As BExExcelItem = Nothing
             Dim lScreenUpdating As Boolean = BExConnect.ExcelApplication.ScreenUpdating
@@ -466,7 +466,7 @@ Partial Public Class BExExcelApplication
     ''' The range counts as free when the only item found there is iItem itself, so an item does not
     ''' block its own area. A Nothing range is always free.
     ''' </summary>
-    Default Friend ReadOnly Property IsOccupied(ByVal iRange As Object, ByVal iItem As BExItem) As Boolean
+    Default Friend ReadOnly Property Item(ByVal iRange As Object, ByVal iItem As BExItem) As Boolean
         Get
             If iRange Is Nothing Then
                 Return False

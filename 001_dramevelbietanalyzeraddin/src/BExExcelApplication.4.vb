@@ -5,10 +5,6 @@ Imports dramevel.bi.et.common
 Partial Public Class BExExcelApplication
     Inherits BExApplication
 
-#Region "Constants"
-    Private Const cAPPLICATION_XML_NAMESPACE As String = "http://www.sap.com/ip/bi/bexanalyzer/excel/application"
-#End Region
-
     Private pAreStylesApplied As Boolean = False
     Private pParentType As BExVariables.BExParentType = BExVariables.BExParentType.None
     Private pValid As Boolean = True

@@ -412,7 +412,7 @@ Partial Public Class BExExcelApplication
 
         ' lNewName is filled by the save dialog. An empty name means the workbook was not created
         ' on the server.
-        Dim lMessages As BExMsg.BExMessages = BExHelpWindows.SaveWorkbook("", AddressOf DoWorkbookSaving, lNewName)
+        Dim lMessages As BExMessages = BExHelpWindows.SaveWorkbook("", AddressOf DoWorkbookSaving, lNewName)
 
         If Not (lMessages Is Nothing) Then
             If lMessages.Count > 0 Then

@@ -366,7 +366,7 @@ Partial Public Class BExExcelApplication
                         Dim lWindowData As WindowProcedureTuple = CType(pWindowList.Item(lId), WindowProcedureTuple)
                         ' Puts back the original window procedure recorded for each handle.
                         ' Entries with key 0 are skipped.
-                        lHandle = BExWinAPI.SetWindowLongFromPointerW(lWindowData.Handle, GWL_WNDPROC, lWindowData.OriginalProcedure)
+                        lHandle = BExWinAPI.SetWindowLongFromPointerW(lWindowData.Handle, BExWinAPI.cGWL_WNDPROC, lWindowData.OriginalProcedure)
                         Trace.WriteLine("BExExcelAppliction.UnHookDesignMode: Unhooking Handle " + lWindowData.Handle.ToString("X") + "Application: " + WorkbookName + " in Thread: " + System.Threading.Thread.CurrentThread.Name)
                     End If
                 Next

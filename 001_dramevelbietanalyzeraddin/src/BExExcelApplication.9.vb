@@ -73,7 +73,7 @@ Partial Public Class BExExcelApplication
                             BExConnect.ExcelApplication.ScreenUpdating = screenupdate
                             tmeasure = Now.Ticks - tmeasure
                             stat = stat + tmeasure
-                            AddStatisticInfo1(BExApplication.BExStatisticEventID.ExcelRuntime, BExApplication.BExStatisticHandleType.Item, _
+                            AddStatisticInfo1(api.BExApplication.BExStatisticEventID.ExcelRuntime, api.BExApplication.BExStatisticHandleType.Item, _
                                                      tmeasure / 10000000, gitem.Name, gitem.Handle, 0)
                             Trace.WriteLine("Calling Macro " + script + " in Workbook " & gitem.Application.Workbook.Name & " with DP " & gitem.DataProvider.Name & " in Range " & gitem.Range.Address & " for name " & gitem.Name & ": " & CDec(tmeasure / 10000000))
                         End If
@@ -204,7 +204,7 @@ Partial Public Class BExExcelApplication
 
             Unprotect()
             ClearDeletedItems()
-            AttachRepositorySheet()
+            AttachRepositorySheet(False)
             ' Styles are created only once per application. OnThemeChanged below still calls
             ' EnsureStyle on its own.
             If Not pAreStylesApplied Then

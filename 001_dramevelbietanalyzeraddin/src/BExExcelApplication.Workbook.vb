@@ -83,7 +83,7 @@ Partial Public Class BExExcelApplication
         End If
 
         'BCS-DPS
-        If (BExCommunicationFactory.SAPConnection.CTODlgActive And Not BExCommunicationFactory.SAPConnection.IsGUIAttached) Then
+        If (CommunicationFactory.SAPConnection.CTODlgActive And Not CommunicationFactory.SAPConnection.IsGUIAttached) Then
             If (MsgBox(BExAddInTexts.TheStandardTransportSystemIsActive & ControlChars.Cr & _
                                  BExAddInTexts.AndYouAreNotConnectedWithAttachedSapgui & ControlChars.Cr & _
                                  BExAddInTexts.DoYouWantToReconnectWithSapGuiAttached, _
@@ -287,7 +287,7 @@ Partial Public Class BExExcelApplication
                 lWorkbookParams.Add("WORKBOOK_PERSONALIZE", "X")
             End If
 
-            CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lWorkbookParams.ToString(), lResponseDataString, lResponseDataArray, lResultList, BExApplication.StatisticInfo)
+            CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lWorkbookParams.ToString(), lResponseDataString, lResponseDataArray, lResultList, api.BExApplication.StatisticInfo)
 
             ' A non-empty reply means the server holds a newer revision than the one sent. An
             ' empty reply means the save went through.
@@ -340,9 +340,9 @@ Partial Public Class BExExcelApplication
                 End If
             Next
 
-            BExApplication.AddStatisticInfo1(BExApplication.BExStatisticEventID.SAVE_WORKBOOK_SERVER, _
-            BExApplication.BExStatisticHandleType.WORKBOOK, 0, _
-            BExApplication.BExStatisticHandle.SAVE_WORKBOOK.ToString(), _
+            api.BExApplication.AddStatisticInfo1(api.BExApplication.BExStatisticEventID.SAVE_WORKBOOK_SERVER, _
+            api.BExApplication.BExStatisticHandleType.WORKBOOK, 0, _
+            api.BExApplication.BExStatisticHandle.SAVE_WORKBOOK.ToString(), _
             0, CommunicationFactory.SAPConnection.BytesTransferred)
         End If
 
@@ -390,12 +390,12 @@ Partial Public Class BExExcelApplication
             End If
 
             'Response List
-            CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lDefaultWorkbookParams.ToString(), lResponseDataString, lResponseData, lResultList, BExApplication.StatisticInfo)
+            CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lDefaultWorkbookParams.ToString(), lResponseDataString, lResponseData, lResultList, api.BExApplication.StatisticInfo)
 
             ' This call is logged under the workbook-save statistic event.
-            BExApplication.AddStatisticInfo1(BExApplication.BExStatisticEventID.SAVE_WORKBOOK_SERVER, _
-                    BExApplication.BExStatisticHandleType.WORKBOOK, 0, _
-                    BExApplication.BExStatisticHandle.SAVE_WORKBOOK.ToString(), _
+            api.BExApplication.AddStatisticInfo1(api.BExApplication.BExStatisticEventID.SAVE_WORKBOOK_SERVER, _
+                    api.BExApplication.BExStatisticHandleType.WORKBOOK, 0, _
+                    api.BExApplication.BExStatisticHandle.SAVE_WORKBOOK.ToString(), _
                     0, CommunicationFactory.SAPConnection.BytesTransferred)
             ' The connection and the cache are updated only after the server call returns.
             If iDefaultWorkbookType = BExDefaultWorkbookType.Current Then

@@ -64,6 +64,10 @@ Partial Public Class BExExcelApplication
     ''' </summary>
     Private Const cxlSheetVisible As Integer = -1
     Private Const cOldAnalyzerName As String = "sapbex.xla"
+    ''' <summary>
+    ''' Extension constants are compared by substring, so ".xls" also occurs inside the three
+    ''' longer ones.
+    ''' </summary>
     Private Const cXLS As String = ".xls"
     Private Const cXLSM As String = ".xlsm"
     Private Const cXLSX As String = ".xlsx"
@@ -93,7 +97,6 @@ Partial Public Class BExExcelApplication
     ''' </summary>
     Friend Const cExcel2007Version As Integer = 12
     Private Const cStylePrefix As String = "SAPBEX"
-    Private Const cAPPLICATION_XML_NAMESPACE As String = "http://www.vendor.example/ip/bi/bexanalyzer/excel/application"
 #End Region
 
 #Region "fields"

@@ -53,7 +53,7 @@ Partial Public Class BExExcelApplication
                     newCommunication.Add("WORKBOOK_ID", 0, iWbid)
 
                     CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, eOutString, newDBFileStream, newTraceErr2, Nothing)
-                    BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+                    api.BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
                     newStatTicks = DateTime.Now.Ticks
 
 
@@ -136,7 +136,7 @@ Partial Public Class BExExcelApplication
                                 ' stored FILESIZE forces a fresh download.
                                 If CType(eLength, Double) = fileSize Then
                                     Dim micSecs As Decimal = New Decimal((DateTime.Now.Ticks - newStatTicks) / 10000000)
-                                    BExApplication.AddStatisticInfo1(BExStatisticEventID.open_workbook, BExStatisticHandleType.none, micSecs, "", 0, 0)
+                                    api.BExApplication.AddStatisticInfo1(BExStatisticEventID.open_workbook, BExStatisticHandleType.none, micSecs, "", 0, 0)
                                     ' Early return: cLocalFileName and eExcelName already point at
                                     ' the valid cached file, so nothing is downloaded or written.
                                     Return
@@ -151,7 +151,7 @@ Partial Public Class BExExcelApplication
                     newCommunication.Add("WORKBOOK_ID", 0, iWbid)
 
                     CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, eSysFileName, newDBFileStream, newTraceErr2, Nothing)
-                    BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+                    api.BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
 
                     eMimeExt = CanExcelSupportWorkbookFormat(GetWorkbookExtensionFromCode(eSysFileName))
                     If Not eMimeExt Is Nothing Then
@@ -164,7 +164,7 @@ Partial Public Class BExExcelApplication
                     newCommunication.Add("WORKBOOK_ID", 0, iWbid)
 
                     CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, eLength, newDBFileStream, newTraceErr2, Nothing)
-                    BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+                    api.BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
 
                     '----------------------
                     newCommunication = New BExParameter
@@ -172,8 +172,8 @@ Partial Public Class BExExcelApplication
                     newCommunication.Add("CMD", 0, "GET_WORKBOOK_DESCRIPTION")
                     newCommunication.Add("WORKBOOK_ID", 0, iWbid)
 
-                    CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, newLFileName, newDBFileStream, newTraceErr2, BExApplication.StatisticInfo)
-                    BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+                    CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, newLFileName, newDBFileStream, newTraceErr2, api.BExApplication.StatisticInfo)
+                    api.BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
 
                     newStatTicks = DateTime.Now.Ticks
 
@@ -195,12 +195,12 @@ Partial Public Class BExExcelApplication
             newCommunication.Add("WORKBOOK_ID", iWbid)
 
             Try
-                CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, newRevision, newXLSFileStream, newTraceErr1, BExApplication.StatisticInfo)
+                CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(newCommunication.ToString, newRevision, newXLSFileStream, newTraceErr1, api.BExApplication.StatisticInfo)
 
                 If Not CStr(newRevision) = "" Then
                     eRevision = CInt(newRevision)
                 End If
-                BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
+                api.BExApplication.AddStatisticInfo1(BExStatisticEventID.network, BExStatisticHandleType.xls, 0D, BExStatisticHandle.xlsNo.ToString, 0, CommunicationFactory.SAPConnection.BytesTransferred)
             Catch nco As BExRfcException
                 Throw New BExApplication.BExConnectionLostException(nco, Nothing)
             End Try
@@ -359,7 +359,7 @@ Partial Public Class BExExcelApplication
         ' Ticks are 100 ns each, so dividing by 10,000,000 gives seconds. For example, 25,000,000
         ' ticks gives 2.5.
         Dim newMicSecs As Decimal = New Decimal((DateTime.Now.Ticks - newStatTicks) / 10000000)
-        BExApplication.AddStatisticInfo1(BExStatisticEventID.open_workbook, BExStatisticHandleType.none, newMicSecs, "", 0, 0)
+        api.BExApplication.AddStatisticInfo1(BExStatisticEventID.open_workbook, BExStatisticHandleType.none, newMicSecs, "", 0, 0)
     End Sub
 
 

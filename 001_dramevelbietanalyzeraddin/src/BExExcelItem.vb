@@ -112,7 +112,7 @@ Public MustInherit Class BExExcelItem
     ''' the enum's zero value. The setter removes before adding because Hashtable.Add throws on
     ''' a duplicate key.
     ''' </summary>
-    Default Public Property ContextMenuEntryVisibility(ByVal iEntry As BExItemContextMenu.BExEntries) As BExItemContextMenu.BExVisibility
+    Default Public Property Item(ByVal iEntry As BExItemContextMenu.BExEntries) As BExItemContextMenu.BExVisibility
         Get
             Return pContextMenuEntries(iEntry)
         End Get

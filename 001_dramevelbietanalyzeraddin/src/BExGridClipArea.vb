@@ -54,6 +54,10 @@ Public Class BExGridClipArea
     Private pOffsetY As Integer = 0
     Private pOldClipModeX As ClipMode = ClipMode.Full
     Private pOldClipModeY As ClipMode = ClipMode.Full
+    Private pScrollY As Boolean
+    Private pScrollX As Boolean
+    Private pNewLines As Boolean
+    Private pYAddDueToNewLines As Integer
     Private pNewLinesData As New ArrayList
     Private pChangeLog As Hashtable
 #End Region
@@ -250,6 +254,16 @@ Public Class BExGridClipArea
             ClipPartLeadRow = New BExGridClipPart
             ClipPartLeadRow.P1 = aP1
             ClipPartLeadRow.P2 = aP2
+        End Get
+    End Property
+    Private ReadOnly Property IBExGridClipArea_ClipModeX() As ClipMode Implements IBExGridClipArea.ClipModeX
+        Get
+            Return ClipModeX
+        End Get
+    End Property
+    Private ReadOnly Property IBExGridClipArea_ClipModeY() As ClipMode Implements IBExGridClipArea.ClipModeY
+        Get
+            Return ClipModeY
         End Get
     End Property
     ''' <summary>
@@ -1224,6 +1238,11 @@ Public Class BExGridClipArea
 
         pChangeLog.Add(coordInModel, aCLE)
     End Sub
+    ''' <summary>
+    ''' Each getX/getY helper sets only one coordinate of the two points. A clip part is formed by
+    ''' passing the same points through one X helper and one Y helper. False means no such part in
+    ''' the current mode.
+    ''' </summary>
     Private Function getXLeft(ByRef cP1 As Point, ByRef cP2 As Point) As Boolean
         Dim aP1 As Integer
         Dim aP2 As Integer

@@ -1032,7 +1032,7 @@ Public Class BExHWINDCondition
         pSelectedItem = Nothing
 
         'create menu items and add to context menu
-        lMenuItem = New FactorMenuItem(lFactor, FactorMenuItem.BExCommand.AddNew, BExAddInTexts.New)
+        lMenuItem = New FactorMenuItem(lFactor, FactorMenuItem.BExCommand.AddNew, BExAddInTexts.[New])
         pListOfMenuItems.Add(lMenuItem)
         ctmCondition.MenuItems.Add(lMenuItem)
         AddHandler lMenuItem.Click, AddressOf HandleClick

@@ -8,6 +8,7 @@ Imports dramevel.bi.et.selector.api
 ''' <summary>
 ''' Dialog that edits a BExException in place and sends it to the server on OK. In Create mode the
 ''' exception is removed from the request again unless the dialog closes with OK.
+''' Dialog for one exception rule; its controls are built in the designer partial.
 ''' </summary>
 Public Class BExHWINDException
 

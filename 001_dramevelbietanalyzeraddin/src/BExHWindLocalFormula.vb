@@ -1,6 +1,7 @@
 Imports System.Threading
 Imports dramevel.bi.et.analyzer.api
 Imports dramevel.bi.et.common
+Imports BExCommon = dramevel.bi.et.common
 
 
 Friend NotInheritable Class BExHWindLocalFormula       ' local formula implementation

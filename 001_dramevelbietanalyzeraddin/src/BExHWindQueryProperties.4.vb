@@ -15,14 +15,14 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
     ''' "Region" and InfoObject "R1" give "Region[ R1]", with a space after the opening bracket and
     ''' none before it.
     ''' </summary>
-    Private ReadOnly Property DimensionText(ByVal iDimension As BExDimension) As String
+    Default Friend Overloads ReadOnly Property Text(ByVal iDimension As BExDimension) As String
         Get
             Return If(BExConnect.DisplayTechnicalNames, iDimension.Text & "[ " & iDimension.InfoObject & "]", iDimension.Text)
         End Get
     End Property
 
     ''' <summary>
-    ''' This uses the same bracket format as DimensionText, with Name in place of InfoObject.
+    ''' This uses the same bracket format as Text(iDimension), with Name in place of InfoObject.
     ''' </summary>
     Private ReadOnly Property CurrencyText(ByVal iCurrency As BExCurrencyTranslation.BExCurrency) As String
         Get
@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
     End Property
 
     ''' <summary>
-    ''' This uses the same bracket format as DimensionText, with Name in place of InfoObject.
+    ''' This uses the same bracket format as Text(iDimension), with Name in place of InfoObject.
     ''' </summary>
     Private ReadOnly Property TranslationText(ByVal iTranslation As BExCurrencyTranslation.BExTranslation) As String
         Get

@@ -214,7 +214,7 @@ Imports System.Reflection
             ' The entry is written as an error with event ID 1 and category 0.
             psLog.WriteEntry("Registration of com components did not succeed", EventLogEntryType.Error, _
             1, _
-            0)
+            0S)
             Trace.WriteLine("Registration of BExADDIN did not succeed.")
             Trace.WriteLine("Exception:" + ex.Message + vbCr + ex.StackTrace)
         End Try

@@ -416,6 +416,23 @@ Public Class BExItemButton
   End Sub
 
   ''' <summary>
+  ''' Puts the Forms button at the button position (the item's range, or where the button stood
+  ''' in design mode). A click runs the macro that the code generation writes into the sheet's
+  ''' module (Name_Click), which raises the workbook's ButtonClick.
+  ''' </summary>
+  Private Sub CreateButton(ByVal iRange As Object)
+    Dim oButton As Object = Button
+    If oButton Is Nothing Then
+      oButton = Worksheet.Buttons.Add(pButtonPosition.Left, pButtonPosition.Top, pButtonPosition.Width, pButtonPosition.Height)
+      oButton.Name = Name
+      oButton.OnAction = Worksheet.CodeName & "." & Name & "_Click"
+      If Placement <> 0 Then oButton.Placement = Placement
+    End If
+    oButton.Caption = pButtonText
+    pButtonAddress = iRange.Address
+  End Sub
+
+  ''' <summary>
   ''' Diese Funktion wird ausschliesslich im RuntimeModus benötigt. Und zwar muss 
   ''' das Setzen des Visible Flags, vor dem Render Vorgang erfolgen. Darum ist dies 
   ''' in OnSwitchToRuntimeMode nicht möglich (zB bei Refresh all - siehe Bug 601).

@@ -32,6 +32,6 @@ Public Class BExItemConditionListContextMenu
 
     End Function
     Friend Sub New(ByVal iItem As BExItemConditionList)
-        MyBase.New(iItem, dramevel.bi.et.common.BExConnect.HWND)
+        MyBase.New(iItem, BExConnect.HWND)
     End Sub ' New 
 End Class

@@ -1002,6 +1002,61 @@ Partial Public Class BExItemContextMenu
         End If
     End Sub
 
+    Protected Sub AddMenuItemSelectFilterValue(ByVal iDimension As BExDimension)
+        AddMenuItem(New BExMenuItem(New SelectFilterValue(iDimension), Item.Item(BExEntries.SelectFilterValue), BExAddInTexts.SelectFilterValue, 0, True), False)
+    End Sub
+
+    Protected Sub AddMenuItemSwapAxes()
+        If Me.Item.DataProvider IsNot Nothing Then
+            AddMenuItem(New BExMenuItem(New SwapAxes(Me.Item.DataProvider.Request), Item.Item(BExEntries.SwapAxes), BExAddInTexts.SwapAxes, 0, True), False)
+        End If
+    End Sub
+
+    Private Class SelectFilterValue
+        Inherits BExThreads.BExExecuter
+
+        Private pDimension As BExDimension
+
+        Friend Sub New(ByVal iDimension As BExDimension)
+            MyBase.New()
+            pDimension = iDimension
+        End Sub
+
+        Public Overrides Sub Execute()
+            pDimension.Filters.InvokeSelector()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Rows become columns and columns become rows; the free characteristics stay free.
+    ''' </summary>
+    Private Class SwapAxes
+        Inherits BExThreads.BExExecuter
+
+        Private pRequest As BExRequest
+
+        Friend Sub New(ByVal iRequest As BExRequest)
+            MyBase.New()
+            pRequest = iRequest
+        End Sub
+
+        Public Overrides Sub Execute()
+            Dim vRows As New ArrayList
+            Dim vColumns As New ArrayList
+            Dim vFree As New ArrayList
+            For Each vDimension As BExDimension In pRequest.Dimensions.ColumnDimensions
+                vRows.Add(vDimension.InfoObject)
+            Next
+            For Each vDimension As BExDimension In pRequest.Dimensions.RowDimensions
+                vColumns.Add(vDimension.InfoObject)
+            Next
+            For Each vDimension As BExDimension In pRequest.Dimensions
+                If vDimension.Axis = BExDimension.BExAxis.cAxisFree Then vFree.Add(vDimension.InfoObject)
+            Next
+            pRequest.Dimensions.SetNavigationState(vRows, vColumns, vFree, True)
+        End Sub
+    End Class
+
 #Region "Sort"
     Protected Sub AddMenuItemSort(ByVal iDimension As BExDimension, ByVal iSortType As BExDimension.BExSortType, ByVal iSortDirection As BExDimension.BExSortDirection, ByVal iSortObject As String, ByVal iText As String)
 
@@ -1576,7 +1631,7 @@ ByVal x As Int32, ByVal y As Int32, ByVal nReserved As Int32, ByVal hwnd As Int3
     ''' the raw cell value is used. Duplicates are dropped through Contains. An empty selection,
     ''' or one outside the range, returns an empty array.
     ''' </summary>
-    Protected Function GetSelectedValues(ByVal iDimension As BExDimension, ByVal iAreas As Object) As BExFilters.BexFilterDescription()
+    Protected Friend Function GetSelectedValues(ByVal iDimension As BExDimension, ByVal iAreas As Object) As BExFilters.BexFilterDescription()
         Dim vSelectedValues As New ArrayList
         Dim vSelectionItem As Object
         Dim vCoordinate As Point

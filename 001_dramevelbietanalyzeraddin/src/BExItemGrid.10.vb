@@ -130,7 +130,7 @@ Partial Public Class BExItemGrid
                                     If iTLevel < 15 Then
                                         oCell.IndentLevel = iTLevel
                                     Else
-                                        oCell.IndentLevel = IIf(BExConnect.ExcelVersion >= BExConnect.cXLVersion2007, iTLevel, 15)
+                                        oCell.IndentLevel = IIf(BExConnect.ExcelVersion >= BExExcelApplication.cExcel2007Version, iTLevel, 15)
                                     End If
                                 End If
                             End If
@@ -232,6 +232,31 @@ Partial Public Class BExItemGrid
 
         Return Product
     End Function
+
+    ''' <summary>
+    ''' Styles the cells where new lines can be typed as input cells: the row under the grid when
+    ''' new lines are entered below it (remembered so the next render clears it), otherwise the
+    ''' clip area's own new-lines range.
+    ''' </summary>
+    Private Sub RenderInputLineValid()
+        Dim lNewLines As Object = Nothing
+        If pGridClipArea.areNewLinesExternRequested Then
+            lNewLines = pGridClipArea.ItemSheet.Range(pGridClipArea.ItemSheet.Cells(pGridClipArea.Y2 + 1, pGridClipArea.X1), pGridClipArea.ItemSheet.Cells(pGridClipArea.Y2 + 1, pGridClipArea.X2))
+            pRangeOfNewLines = lNewLines.Address
+            pNewLinesDrawn = True
+        ElseIf pGridClipArea.areNewLinesInternallyActive Then
+            lNewLines = pGridClipArea.DataRangeNew
+        End If
+        If lNewLines IsNot Nothing Then lNewLines.Style = BExAPI.BExFormat.BExStyle.SAPBEXinputData.ToString()
+    End Sub
+
+    ''' <summary>
+    ''' Removes the item's icon shapes and the clip area's scroll bar before a new render.
+    ''' </summary>
+    Friend Sub RenderRemoveOldShapes()
+        ClearShapes()
+        pGridClipArea.RenderNoScrollBar()
+    End Sub
 
     ''' <summary>
     ''' Groups the key figure area's input cells into rectangles and styles them all in one

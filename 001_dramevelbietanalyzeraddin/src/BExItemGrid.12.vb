@@ -18,7 +18,7 @@ Partial Public Class BExItemGrid
     ''' menu is cancelled and the grid's menu (or the design menu outside application mode 1) is
     ''' shown instead.
     ''' </summary>
-    Public Sub Sheet_BeforeRightClick(ByVal iSheetName As String, ByVal iRange As Object, ByRef eCancel As Boolean)
+    Public Sub Sheet_BeforeRightClick(ByVal iSheetName As String, ByVal iRange As Object, ByRef eCancel As Boolean) Handles oBExApplication.SheetBeforeRightClick
         Try
             Try
                 ' Reading WorksheetName can raise DeleteMe, which makes the item remove itself.
@@ -100,7 +100,7 @@ Partial Public Class BExItemGrid
     ''' Records edits made to the grid's data cells as planning changes. It writes either the
     ''' accepted value or the previous value back to each changed cell.
     ''' </summary>
-    Private Sub Sheet_Change(ByVal iSheetName As String, ByVal iRangeAddress As String)
+    Private Sub Sheet_Change(ByVal iSheetName As String, ByVal iRangeAddress As String) Handles oBExApplication.SheetChanged
         Dim tChangeResult As New BExChangeLog.AddChangeResult
         Dim tCorresponding As Object
         Dim tOldGridValue As Object

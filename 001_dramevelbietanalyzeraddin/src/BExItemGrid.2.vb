@@ -3,6 +3,7 @@ Option Explicit On
 Imports System.Drawing
 Imports System.Threading.Thread
 Imports dramevel.bi.et.analyzer.api
+Imports dramevel.bi.et.analyzer.addin.BExConnect
 
 Partial Public Class BExItemGrid
     Inherits BExExcelItem

@@ -204,6 +204,29 @@ Partial Public Class BExItemGrid
         Next
     End Sub
 
+    ''' <summary>
+    ''' The navigation pane that shows this grid's data provider, if the workbook has one.
+    ''' </summary>
+    Private Function getNavBlockForTheGrid() As BExItemNavBlock
+        For Each lItem As BExItem In Application.Items
+            If TypeOf lItem Is BExItemNavBlock AndAlso lItem.DataProvider Is DataProvider Then Return DirectCast(lItem, BExItemNavBlock)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The cell a formula reads a member key from: the grid's header cell (iRow, iColumn) in the
+    ''' packed layout, that is less the iSkipped detail columns left out before it; for a
+    ''' characteristic whose own column is left out (details on selection), its filter cell in the
+    ''' navigation pane.
+    ''' </summary>
+    Private Function GetDimensionAddress(ByVal iRow As Integer, ByVal iColumn As Integer, ByVal iDimension As BExDimension, ByVal iNavBlock As BExItemNavBlock, ByVal iSkipped As Integer) As String
+        If iDimension.DetailsOnSelection AndAlso iNavBlock IsNot Nothing AndAlso iNavBlock(iDimension.InfoObject) IsNot Nothing Then
+            Return iNavBlock(iDimension.InfoObject).Address(External:=True)
+        End If
+        Return Range.Cells(iRow + 1, iColumn - iSkipped + 1).Address
+    End Function
+
     Private Sub FillGridWithFormulaPivot()
 
         Dim pDataRange As Object

@@ -487,4 +487,19 @@ Partial Public Class BExItemGrid
 
     End Sub
 
+    ''' <summary>
+    ''' The dragged values are the characteristic values of the selected cells, picked as the
+    ''' context menu picks them.
+    ''' </summary>
+    Private Sub GetSelectedValues(ByVal iSelection As Object, ByVal cDragSource As BExDragAndDropProcessor.BExDragSource)
+        cDragSource.Values = New BExItemGridContextMenu(Me).GetSelectedValues(cDragSource.Dimension, iSelection.Areas)
+    End Sub
+
+    ''' <summary>
+    ''' A very large selection (whole columns) is first cut down to the grid's range.
+    ''' </summary>
+    Private Sub GetSelectedValuesSelection(ByVal iSelection As Object, ByVal cDragSource As BExDragAndDropProcessor.BExDragSource)
+        GetSelectedValues(BExConnect.ExcelApplication.Intersect(iSelection, Range), cDragSource)
+    End Sub
+
 End Class

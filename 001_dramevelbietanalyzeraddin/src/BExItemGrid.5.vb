@@ -290,7 +290,7 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
 
 #Region "SelectionChange"
 
-    Private Sub OnSelectionChange(ByVal iSheetName As String, ByVal iRangeAddress As String)
+    Private Sub OnSelectionChange(ByVal iSheetName As String, ByVal iRangeAddress As String) Handles oBExApplication.SelectionChanged
         ' Balloon text is only generated for Excel versions before 2007 and input ready queries Bug 6283
         ' Avoid BalloonText for large ranges
         ' Bug 380937, 396832

@@ -1,4 +1,5 @@
 Imports dramevel.bi.et.common
+Imports dramevel.bi.et.analyzer.addin.BExConnect
 
 Partial Public Class BExItemGrid
     Inherits BExExcelItem

@@ -383,7 +383,7 @@ Partial Public Class BExItemGrid
 
         ' Redrawing after auto-fit happens only in Analyzer mode, with a data provider, a
         ' request and submitted variables.
-        If BExConnect.Properties.ApplicationMode <> BExApplicationProperties.BExApplicationMode.Analyzer Then
+        If Application.Properties.ApplicationMode <> BExApplicationProperties.BExApplicationMode.Analyzer Then
             Return
         End If
 

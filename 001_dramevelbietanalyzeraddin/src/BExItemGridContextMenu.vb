@@ -134,7 +134,7 @@ Imports dramevel.bi.et.analyzer.api
 
         ' Only the first selected value is used, so GetSelectedValues must return at least one
         ' entry here.
-        BuildMenuRecieverList(rDimension.Request, Item.DataProvider.Result.Grid.CellRow(iCoordinate.X, iCoordinate.Y), Item.DataProvider.Result.Grid.CellColumn(iCoordinate.X, iCoordinate.Y), rDimension.InfoObject, GetSelectedValues(rDimension, iAreas).Item(0).Value, True, Item.DataProvider.Result.Grid.CellNodeIObjnm(iCoordinate.X, iCoordinate.Y), Nothing)
+        BuildMenuRecieverList(rDimension.Request, Item.DataProvider.Result.Grid.CellRow(iCoordinate.X, iCoordinate.Y), Item.DataProvider.Result.Grid.CellColumn(iCoordinate.X, iCoordinate.Y), rDimension.InfoObject, GetSelectedValues(rDimension, iAreas)(0).Value, True, Item.DataProvider.Result.Grid.CellNodeIObjnm(iCoordinate.X, iCoordinate.Y), Nothing)
 
         If Item.DataProvider.Request.Conditions.Count > 0 Then
             AddSeparator(False)

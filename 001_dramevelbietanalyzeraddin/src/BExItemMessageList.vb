@@ -31,6 +31,7 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
     Private pMessageAddress As String = Nothing
     Private pNewResult As Boolean = False
     Private pContent As BExRange = Nothing
+    Private pMessageListClipArea As BExMessageListClipArea
 #End Region
 
 

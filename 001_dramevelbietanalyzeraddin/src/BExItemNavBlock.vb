@@ -21,6 +21,7 @@ Public Class BExItemNavBlock
 #Region "Declarations"
 
     Private pDefaultNavPane As Boolean = False
+    Private pNavBlockClipArea As BExNavBlockClipArea
     Private pAllowNavigation As Boolean = False
     Private pAutoFit As Boolean = False
     Private pCustomStyle As Boolean = False
@@ -352,16 +353,16 @@ Public Class BExItemNavBlock
     End Function
 
     Protected Overrides Sub CreateStandardContextMenu()
-        Me(BExItemContextMenu.BExEntries.Back) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.BackToStart) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.Properties) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.DrillDown) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.RemoveDrillDown) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.DrillAcross) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.QueryProperties) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.SelectFilterValue) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.RemoveFilter) = BExItemContextMenu.BExVisibility.Always
-        Me(BExItemContextMenu.BExEntries.SortEnhanced) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.Back) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.BackToStart) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.Properties) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.DrillDown) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.RemoveDrillDown) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.DrillAcross) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.QueryProperties) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.SelectFilterValue) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.RemoveFilter) = BExItemContextMenu.BExVisibility.Always
+        Me.Item(BExItemContextMenu.BExEntries.SortEnhanced) = BExItemContextMenu.BExVisibility.Always
     End Sub
 
     ''' <summary>

@@ -2,6 +2,7 @@ Imports dramevel.bi.et.analyzer.api.common
 Imports dramevel.bi.et.common
 Imports dramevel.bi.et.common.BExSharedImageList
 Imports dramevel.bi.et.analyzer.api
+Imports dramevel.bi.et.analyzer.addin.BExConnect
 
 #If Not __BDP And Not __PBE Then
 Partial Friend NotInheritable Class BExMenu
@@ -11,30 +12,6 @@ Partial Friend NotInheritable Class BExMenu
 #Region "toolbar menu"
 
 #Region "special submenus with dynamic content (using shared commandbars)"
-    ''' <summary>
-    ''' These names are used both to create the bars and to find them again for deletion, so each
-    ''' must stay unique.
-    ''' </summary>
-    Private Const cToolbarNavigationSubMenuAbout = "BEx About Toolbox Item SubMenu"
-    Private Const cToolbarNavigationSubMenuOpen = "BEx Open Toolbox Item SubMenu"
-    Private Const cToolbarNavigationSubMenuSave = "BEx Save Toolbox Item SubMenu"
-    Private Const cToolbarNavigationSubMenuRefresh = "BEx Refresh Toolbox Item SubMenu"
-    Private Const cToolbarNavigationSubMenuTools = "BEx Tools Toolbox Item SubMenu"
-    ''' <summary>
-    ''' Shared fields allow one popup of each kind per process. Each call replaces the previous one.
-    ''' </summary>
-    Private Shared pToolbarNavigationSubMenuAbout As Object
-    Private Shared pToolbarNavigationSubMenuOpen As Object
-    Private Shared pToolbarNavigationSubMenuSave As Object
-    Private Shared pToolbarNavigationSubMenuRefresh As Object
-    Private Shared pToolbarNavigationSubMenuTools As Object
-
-    ''' <summary>
-    ''' Used to tell the static items at the top of the Open popup apart from the history items that
-    ''' follow them.
-    ''' </summary>
-    Private Shared pToolbarNavigationSubMenuOpenCallerItemsFix As Integer   ' Anzahl der Controls auf dem Open - Untermenu vor den Einträgen aus der History  SBA2000012028
-
     Private Shared Sub CreateToolbarNavigationAboutSubMenu()
         ' Each popup is rebuilt under the same name on every call, so the bar from an earlier call
         ' must be removed before Add. The field is only non-null after a first call. An

@@ -18,8 +18,7 @@ Partial Friend NotInheritable Class BExMenu
 
 	''' <summary>
 	''' Routes a command by its string form, so a toolbar button id such as "BExOpen" reaches
-	''' the same branch as the matching CMD member. An unmatched string raises an exception
-	''' wrapping CMDDoesNotExist.
+	''' the same branch as the matching CMD member. An unmatched string raises CMDDoesNotExist.
 	''' </summary>
 	Private Shared Sub Process(ByVal iCMD As CMD)
 		Dim lCMDDoesNotExist As Boolean = False
@@ -228,11 +227,14 @@ Partial Friend NotInheritable Class BExMenu
 				' the user-interaction wrapper.
 				UpdateMenuSubMenuTools(DesignMode)
 
-			Case CMD.ControlsUpdate.ToString
+			Case CMD.ControlsUpdate.ToString, CMD.Controls.ToString
 				UpdateMenuSubMenuControls(DesignMode)
 
 			Case CMD.ToggleTraceMode.ToString
 				ProcessToggleTraceMode()
+
+			Case CMD.ContextMenuForSelectedCell.ToString
+				BExConnect.Connect.ExcelInterface.SheetBeforeRightClick(BExConnect.ExcelApplication.ActiveSheet, BExConnect.ExcelApplication.Selection, False)
 
 			Case Else
 				lCMDDoesNotExist = True
@@ -242,7 +244,7 @@ Partial Friend NotInheritable Class BExMenu
 		pCurrentlyProcessingCMD = Nothing
 
 		If lCMDDoesNotExist Then
-			Throw New Exception("CMD does not exist", New CMDDoesNotExist)
+			Throw New CMDDoesNotExist
 		End If
 	End Sub
 

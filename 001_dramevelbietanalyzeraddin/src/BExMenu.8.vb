@@ -407,7 +407,7 @@ Partial Friend NotInheritable Class BExMenu
             Else
                 ' Process.Start opens the URL with the default handler. A Win32Exception from
                 ' it is traced together with the URL.
-                Process.Start(Url)
+                System.Diagnostics.Process.Start(Url)
             End If
         Catch ex As dramevel.bi.et.Communication.BExURLServices.CommunicationError
             ' A CommunicationError while getting the URL shows the documentation-not-available

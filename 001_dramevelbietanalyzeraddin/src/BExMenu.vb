@@ -61,6 +61,10 @@ Partial Friend NotInheritable Class BExMenu
     Private Const cToolbarControlsTemplate As String = "xxxBEx Design Toolboxxxx"
     Private Const cToolbarNavigationTemplate As String = "xxxBEx Analysis Toolboxxxx"
 
+    ''' <summary>
+    ''' These names are used both to create the bars and to find them again for deletion, so each
+    ''' must stay unique.
+    ''' </summary>
     Private Const cToolbarNavigationSubMenuAbout As String = "BEx About Toolbox Item SubMenu"
     Private Const cToolbarNavigationSubMenuOpen As String = "BEx Open Toolbox Item SubMenu"
     Private Const cToolbarNavigationSubMenuSave As String = "BEx Save Toolbox Item SubMenu"
@@ -92,12 +96,19 @@ Partial Friend NotInheritable Class BExMenu
     ''' </summary>
     Private Shared pPicturesFuchsiaEliminated As New Hashtable
 
+    ''' <summary>
+    ''' Shared fields allow one popup of each kind per process. Each call replaces the previous one.
+    ''' </summary>
     Private Shared pToolbarNavigationSubMenuAbout As Object = Nothing
     Private Shared pToolbarNavigationSubMenuOpen As Object = Nothing
     Private Shared pToolbarNavigationSubMenuSave As Object = Nothing
     Private Shared pToolbarNavigationSubMenuRefresh As Object = Nothing
     Private Shared pToolbarNavigationSubMenuTools As Object = Nothing
-    Private Shared pToolbarNavigationSubMenuOpenCallerItemsFix As Integer = 0
+    ''' <summary>
+    ''' Used to tell the static items at the top of the Open popup apart from the history items that
+    ''' follow them.
+    ''' </summary>
+    Private Shared pToolbarNavigationSubMenuOpenCallerItemsFix As Integer = 0   ' Anzahl der Controls auf dem Open - Untermenu vor den Einträgen aus der History  SBA2000012028
 
     ''' <summary>
     ''' Cleared only after both toolbars have been created successfully. A failed attempt leaves
@@ -196,7 +207,7 @@ Partial Friend NotInheritable Class BExMenu
     ''' <param name="iCMD">Command to process.</param>
     Friend Shared Sub ProcessCMD(ByVal iCMD As CMD)
         ' A command equal to the default value is ignored.
-        If iCMD = Nothing Then
+        If iCMD Is Nothing Then
             Exit Sub
         End If
         ' Unknown commands are silently ignored. Any other exception propagates to the caller.
@@ -372,7 +383,7 @@ Partial Friend NotInheritable Class BExMenu
             If BExConnect.ExcelVersion > 11 Then
                 Return CreatePictureFuchsiaEliminated(iImage)
             Else
-                Return BExAxHost.IPictureDisp(Image.FromStream(BExSharedImageList.ImageStream(iImage)))
+                Return BExAxHost.IPictureDisp(Drawing.Image.FromStream(BExSharedImageList.ImageStream(iImage)))
             End If
         Catch ex As NullReferenceException
             Trace.WriteLine("BExMenu.CreatePicture:  NullReferenceException" & ex.Message)
@@ -391,7 +402,7 @@ Partial Friend NotInheritable Class BExMenu
         ' scheme: a pixel (255, 0, 255) is written as (219, 232, 249), and a pixel (10, 20,
         ' 30) is copied unchanged.
         If Not pPicturesFuchsiaEliminated.Contains(iImage) Then
-            Dim lBitmap As New Bitmap(Image.FromStream(BExSharedImageList.ImageStream(iImage)))
+            Dim lBitmap As New Bitmap(Drawing.Image.FromStream(BExSharedImageList.ImageStream(iImage)))
             Dim lNewPicture As New Bitmap(lBitmap.Width, lBitmap.Height)
             Dim lReplacementColor As Color
             ' For a scheme other than these three, matching pixels get the default Color
@@ -427,7 +438,7 @@ Partial Friend NotInheritable Class BExMenu
         ' every other pixel gets black. The fuchsia test runs after the white test and
         ' overrides the black written for that pixel.
         If Not pPicturesAndMasks.Contains(iImage) Then
-            Dim lBitmap As New Bitmap(Image.FromStream(BExSharedImageList.ImageStream(iImage)))
+            Dim lBitmap As New Bitmap(Drawing.Image.FromStream(BExSharedImageList.ImageStream(iImage)))
             Dim lMask As New Bitmap(lBitmap.Width, lBitmap.Height)
             Dim lMaskRemoveColor As Color
             ' Above version 11 the remove color is black as well, so the mask is entirely

@@ -1,7 +1,7 @@
 Imports System.Threading
 Imports dramevel.bi.et.api
 Imports dramevel.bi.et.analyzer.public_services
-Imports BExCommon
+Imports dramevel.bi.et.common
 
 Friend NotInheritable Class BExStatusBar
 

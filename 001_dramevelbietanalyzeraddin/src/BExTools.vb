@@ -158,7 +158,7 @@ Friend NotInheritable Class BExTools
     Friend Shared Sub StartWebApplicationDesigner()
         ' Only the file name is given, so Windows locates the program, not this add-in's
         ' folder.
-        Process.Start("BExWebApplicationDesigner.exe")
+        System.Diagnostics.Process.Start("BExWebApplicationDesigner.exe")
     End Sub
 
     ''' <summary>

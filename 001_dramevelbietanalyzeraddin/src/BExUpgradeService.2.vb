@@ -419,5 +419,77 @@ Partial Public Class BExUpgradeService
 
     End Function
 
+    ''' <summary>
+    ''' Builds an upgraded item: the attributes every item has, then iAttributes as name and value
+    ''' pairs. A name given more than once gets the indexes 0, 1, 2...
+    ''' </summary>
+    Private Shared Function CreateItem(ByVal iName As String, ByVal iClass As String, ByVal iDPName As String, ByVal iRange As Object, ByVal iAttributes As String()) As BExDeSer_Item
+        Dim lItem As BExDeSer_Item
+        Dim lItemProps As New ArrayList
+        Dim lCommon As String() = {"ITEM_NAME", iName, "RENDER_ASSEMBLY", "BExAddin, Version=7000.0.0.0, Culture=neutral, PublicKeyToken=null", _
+                                   "RENDER_CLASS", "dramevel.bi.et.analyzer.addin." & iClass, "DATA_PROVIDER", iDPName, _
+                                   "SHEET", CStr(iRange.Parent.Name), "RANGE", CStr(iRange.Address)}
+        For Each lPairs As String() In New String()() {lCommon, iAttributes}
+            For i As Integer = 0 To lPairs.Length - 2 Step 2
+                Dim lItemProp As New BExDeSer_ItemProp
+                lItemProp.Name = lPairs(i)
+                For Each lOther As BExDeSer_ItemProp In lItemProps
+                    If lOther.Name = lItemProp.Name Then lItemProp.Index += 1
+                Next
+                lItemProp.Value = lPairs(i + 1)
+                lItemProps.Add(lItemProp)
+            Next
+        Next
+        lItem.Name = iName
+        lItem.Properties = DirectCast(lItemProps.ToArray(GetType(BExDeSer_ItemProp)), BExDeSer_ItemProp())
+        Return lItem
+    End Function
+
+    ''' <summary>
+    ''' iName is the sheet's name, "!", the query prefix ("SAPBEXq" and the query's number), the
+    ''' type letter "t" and the name of the text element.
+    ''' </summary>
+    Private Shared Function CreateTextElementItem(ByVal iRepositorySheet As Object, ByVal iName As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object) As BExDeSer_Item
+        Dim lName As String = iName.Substring(iName.IndexOf("!"c) + 1)
+        Dim lPrefixLength As Integer = lName.Length - lName.Substring(7).TrimStart("0123456789".ToCharArray()).Length
+        Return CreateTextElementItem(iRepositorySheet, lName.Substring(0, lPrefixLength), New String() {lName.Substring(lPrefixLength + 1)}, iDPName, iId, iRange)
+    End Function
+
+    ''' <summary>
+    ''' Each text element is flagged "X" under its name, the form BExItemTextElement reads as the
+    ''' old storage of its selection.
+    ''' </summary>
+    Private Shared Function CreateTextElementItem(ByVal iRepositorySheet As Object, ByVal iPrefix As String, ByVal iTextElements As String(), ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object) As BExDeSer_Item
+        Dim lAttributes As New ArrayList
+        For Each lTextElement As String In iTextElements
+            lAttributes.AddRange(New String() {lTextElement, "X"})
+        Next
+        Return CreateItem("ITEM_TEXT_" & iPrefix & "_" & iId, "BExItemTextElement", iDPName, iRange, CType(lAttributes.ToArray(GetType(String)), String()))
+    End Function
+
+    Private Shared Function CreateNavblockItem(ByVal iRepositorySheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object, ByVal iDimension As String) As BExDeSer_Item
+        Return CreateNavblockItem(iRepositorySheet, iPrefix, iDPName, iId, iRange, New String() {iDimension})
+    End Function
+
+    ''' <summary>
+    ''' The navigation pane shows the given characteristics, in this order.
+    ''' </summary>
+    Private Shared Function CreateNavblockItem(ByVal iRepositorySheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object, ByVal iDimensions As String()) As BExDeSer_Item
+        Dim lAttributes As New ArrayList
+        lAttributes.AddRange(New String() {"DISPLAY_FORMATS", CStr(IIf(pApplyNavPaneFormatOnUpgrade, "X", ""))})
+        For Each lDimension As String In iDimensions
+            lAttributes.AddRange(New String() {"DISPLAY_DIMENSIONS", lDimension})
+        Next
+        Return CreateItem("ITEM_NAVBLOCK_" & iPrefix & "_" & iId, "BExItemNavBlock", iDPName, iRange, CType(lAttributes.ToArray(GetType(String)), String()))
+    End Function
+
+    Private Shared Function CreateExceptionListItem(ByVal iFilterSheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object) As BExDeSer_Item
+        Return CreateItem("ITEM_EXCEPTIONLIST_" & iPrefix & "_" & iId, "BExItemExceptionList", iDPName, iRange, New String() {})
+    End Function
+
+    Private Shared Function CreateConditionListItem(ByVal iFilterSheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object) As BExDeSer_Item
+        Return CreateItem("ITEM_CONDITIONLIST_" & iPrefix & "_" & iId, "BExItemConditionList", iDPName, iRange, New String() {})
+    End Function
+
 
 End Class

@@ -271,6 +271,114 @@ Partial Public Class BExUpgradeService
 	End Function
 #End Region
 
+#Region "Read 3.x tables"
+	''' <summary>
+	''' Reads the entries of one table of the 3.x sheets that belong to the query in row iIndex. A
+	''' table is a block of columns starting at iOffset, one entry a row from row psRowOffset down
+	''' to the first row whose first cell is empty. The entry's fields stand in the order of the
+	''' type's fields, and the column after the last field holds the query's number (its row less 3).
+	''' </summary>
+	Private Shared Function ReadTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer, ByVal iOffset As Integer, ByVal iType As Type) As Array
+		Dim lEntries As New ArrayList
+		Dim lFields As Reflection.FieldInfo() = iType.GetFields()
+		Dim lRow As Integer = psRowOffset
+		Do While CStr(iSheet.Cells(lRow, iOffset).Value) <> ""
+			If CStr(iSheet.Cells(lRow, iOffset + lFields.Length).Value) = CStr(iIndex - 3) Then
+				Dim lEntry As Object = Activator.CreateInstance(iType)
+				For i As Integer = 0 To lFields.Length - 1
+					Dim lValue As Object = iSheet.Cells(lRow, iOffset + i).Value
+					If lValue IsNot Nothing Then lFields(i).SetValue(lEntry, Convert.ChangeType(lValue, lFields(i).FieldType))
+				Next
+				lEntries.Add(lEntry)
+			End If
+			lRow += 1
+		Loop
+		Return lEntries.ToArray(iType)
+	End Function
+
+	Private Shared Function ReadPropertiesFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Properties()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psProperties, GetType(BExDeSer_Properties)), BExDeSer_Properties())
+	End Function
+
+	Private Shared Function ReadDimensionsFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Dim()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, pSDimOffset, GetType(BExDeSer_Dim)), BExDeSer_Dim())
+	End Function
+
+	Private Shared Function ReadMemTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Mem()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psMemOffset, GetType(BExDeSer_Mem)), BExDeSer_Mem())
+	End Function
+
+	Private Shared Function ReadAtrTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Atr()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psAtrOffset, GetType(BExDeSer_Atr)), BExDeSer_Atr())
+	End Function
+
+	Private Shared Function ReadCelTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Cel()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psCelOffset, GetType(BExDeSer_Cel)), BExDeSer_Cel())
+	End Function
+
+	Private Shared Function ReadDrillTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Drill()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psDrillOffset, GetType(BExDeSer_Drill)), BExDeSer_Drill())
+	End Function
+
+	Private Shared Function ReadConTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Con()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psConOffset, GetType(BExDeSer_Con)), BExDeSer_Con())
+	End Function
+
+	Private Shared Function ReadFacTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Fac()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psFacOffset, GetType(BExDeSer_Fac)), BExDeSer_Fac())
+	End Function
+
+	Private Shared Function ReadVarTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer) As BExDeSer_Var()
+		Return DirectCast(ReadTableFromIndex(iSheet, iIndex, psVarOffset, GetType(BExDeSer_Var)), BExDeSer_Var())
+	End Function
+
+	''' <summary>
+	''' Splits the query's variable lines into the page-level container: one definition a variable
+	''' (the first query that has it gives it) and one value a line.
+	''' </summary>
+	Private Shared Sub ReadCTVariablesTableFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer, ByVal cDefinitions As ArrayList, ByVal cValues As ArrayList)
+		For Each lVar As BExDeSer_Var In ReadVarTableFromIndex(iSheet, iIndex)
+			Dim lKnown As Boolean = False
+			For Each lDefinition As BExDeSer_VariableDefinition In cDefinitions
+				If lDefinition.VNAM = lVar.VNAM Then lKnown = True
+			Next
+			If Not lKnown Then
+				Dim lDefinition As New BExDeSer_VariableDefinition
+				lDefinition.VNAM = lVar.VNAM
+				lDefinition.VTXT = lVar.VTXT
+				lDefinition.IOBJNM = lVar.IOBJNM
+				cDefinitions.Add(lDefinition)
+			End If
+			Dim lValue As New BExDeSer_VariableValues
+			lValue.VNAM = lVar.VNAM
+			lValue.SIGN = lVar.SIGN
+			lValue.OPT = lVar.OPT
+			lValue.LOW = lVar.LOW
+			lValue.HIGH = lVar.HIGH
+			cValues.Add(lValue)
+		Next
+	End Sub
+
+	''' <summary>
+	''' A flag in column iOffset of the query's row; as for the autofit option, any non-zero number is set.
+	''' </summary>
+	Private Shared Function ReadChangedQueryPropertiesFromIndex(ByVal iSheet As Object, ByVal iIndex As Integer, ByVal iOffset As Integer) As Boolean
+		Return CInt(iSheet.Cells(iIndex, iOffset).Value) <> 0
+	End Function
+
+	''' <summary>
+	''' Deletes the hierarchy and document icons that the 3.x add-in placed on the sheets: the
+	''' shapes whose macro is in the old add-in. The upgraded grid draws its own icons.
+	''' </summary>
+	Private Shared Sub DeleteHierDocShapes(ByVal iWorkbook As Object)
+		For Each lSheet As Object In iWorkbook.Worksheets
+			For i As Integer = lSheet.Shapes.Count To 1 Step -1
+				If InStr(1, CStr(lSheet.Shapes(i).OnAction), "sapbex.xla!", CompareMethod.Text) > 0 Then lSheet.Shapes(i).Delete()
+			Next
+		Next
+	End Sub
+#End Region
+
 #Region "Create Page"
 	''' <summary>
 	''' Create the Grid Item

@@ -366,7 +366,7 @@ Partial Public Class BExWBProperties
         rbVariantWorkbookID.Text = BExAddInTexts.WorkbookName
         rbVariantAuto.Text = BExAddInTexts.VariantAutomatic
         rbVariantDataprovider.Text = BExAddInTexts.VariantDataprovider
-        btnThemeNew.Text = BExAddInTexts.New
+        btnThemeNew.Text = BExAddInTexts.[New]
         btnThemeDelete.Text = BExAddInTexts.Delete
         btnThemeApply.Text = BExAddInTexts.Apply
         btnThemeSave.Text = BExAddInTexts.Save

@@ -353,6 +353,8 @@ Public Interface IBExGridClipArea
     ReadOnly Property ClipPartLeadColRow() As BExGridClipPart
     ReadOnly Property ClipPartLeadRow() As BExGridClipPart
     ReadOnly Property ClipPartLeadCol() As BExGridClipPart
+    ReadOnly Property ClipModeX() As BExClipAreaAbstract.ClipMode
+    ReadOnly Property ClipModeY() As BExClipAreaAbstract.ClipMode
     ReadOnly Property areNewLinesExternRequested() As Boolean
     ReadOnly Property areNewLinesInternallyActive() As Boolean
     ReadOnly Property areNewLinesAllowed() As Boolean

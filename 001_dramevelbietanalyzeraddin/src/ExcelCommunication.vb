@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports dramevel.bi.et.analyzer.api.connect
 Imports dramevel.bi.et.analyzer.api
-Imports dramevel.bi.et.analyzer.api.connect.BExUserInteraction
+Imports dramevel.bi.et.analyzer.addin.BExUserInteraction
 Imports dramevel.bi.et.analyzer.api.connect.BExThreads
 Imports dramevel.bi.et.Communication
 
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub ExpandCollapseNode(ByVal iWorkbookName As String, ByVal iSheetName As String, ByVal iRangeAddress As String)
             ' The lookup does not create a BEx workbook, so names unknown to BEx end here.
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(iWorkbookName, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(iWorkbookName, False)
 
             If lWorkbook Is Nothing Then
                 Exit Sub
@@ -232,7 +232,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub SheetActivate(ByVal iSheet As Object)
 
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(Nothing, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(Nothing, False)
 
             ' Workbooks flagged as 3.x bypass this handler entirely.
             If Not lWorkbook Is Nothing AndAlso lWorkbook.Is3xWorkbook Then
@@ -244,7 +244,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub SheetBeforeDoubleClick(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
 
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(Nothing, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(Nothing, False)
             If Not lWorkbook Is Nothing AndAlso lWorkbook.Is3xWorkbook Then
                 Exit Sub
             End If
@@ -265,7 +265,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub SheetBeforeRightClick(ByVal iSheet As Object, ByVal iRange As Object, ByRef cCancel As Boolean)
 
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(Nothing, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(Nothing, False)
 
             ' Unlike the other sheet events, a right click needs a BEx workbook to be found; with
             ' none, Excel's own context menu is left untouched.
@@ -289,7 +289,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub SheetChange(ByVal iSheet As Object, ByVal iRange As Object)
 
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(Nothing, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(Nothing, False)
 
             If Not lWorkbook Is Nothing AndAlso lWorkbook.Is3xWorkbook Then
                 Exit Sub
@@ -308,7 +308,7 @@ Partial Public NotInheritable Class BExConnect
 
         Public Sub SheetSelectionChange(ByVal iSheet As Object, ByVal iRange As Object)
 
-            Dim lWorkbook As BExExcelApplication = get_BExWorkbook(Nothing, False)
+            Dim lWorkbook As BExExcelApplication = BExWorkbook(Nothing, False)
 
             If Not lWorkbook Is Nothing AndAlso lWorkbook.Is3xWorkbook Then
                 Exit Sub
@@ -360,7 +360,7 @@ Partial Public NotInheritable Class BExConnect
                 pair.Name = iWorkbook.Name
                 ' The lookup does not create an application, so workbooks unknown to BEx skip the
                 ' unhook.
-                pair.Application = BExExcelApplication.get_BExApplication(iWorkbook.Name, False)
+                pair.Application = BExExcelApplication.BExApplication(iWorkbook.Name, False)
 
                 'Monitor the expected closing of the windows, therefore disconnect the DM.
                 If Not pair.Application Is Nothing Then
@@ -391,9 +391,9 @@ Partial Public NotInheritable Class BExConnect
             Try
                 ' Both lookups pass True, so the second call is expected to return the same
                 ' application as the first.
-                If Not BExExcelApplication.get_BExApplication(iWorkbookName, True) Is Nothing Then
+                If Not BExExcelApplication.BExApplication(iWorkbookName, True) Is Nothing Then
                     Dim lApplication As BExExcelApplication
-                    lApplication = BExExcelApplication.get_BExApplication(iWorkbookName, True)
+                    lApplication = BExExcelApplication.BExApplication(iWorkbookName, True)
 
                     ' The workbook's COM references are released before the application is
                     ' disposed. ProcessWorkbookClosed runs last and receives only the name, not

@@ -135,6 +135,22 @@ Public Class BExSAPConnection
         Return NCoDestination
     End Function
 
+    ''' <summary>The connection as the legacy workbooks take it over (see Copy).</summary>
+    Public ReadOnly Property ComConnection() As BExSAPConnection
+        Get
+            Return Me
+        End Get
+    End Property
+
+    ''' <summary>Puts the system, system number and application server on the logon pad's clipboard (HKCU\Software\SAP\SAPLogon\Clipboard), where a legacy workbook's logon takes them from.</summary>
+    Public Sub Copy()
+        Dim lKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SAP\SAPLogon\Clipboard")
+        lKey.SetValue("System", BWSystem)
+        lKey.SetValue("SystemNumber", NCoDestination.SystemNumber)
+        lKey.SetValue("ApplicationServer", NCoDestination.AppServerHost)
+        lKey.Close()
+    End Sub
+
 #End Region
 
 #Region "InitBex"
@@ -545,6 +561,16 @@ Public Class BExSAPConnection
         Strict
         Prepare
         Standard
+        StructMode = Strict
+        Available = Strict
+        B4HanaModeDeactivated = Strict
+        standalone = Strict
+        PrepareMode = Prepare
+        B4HanaModeB4H5 = Prepare
+        eActive = Prepare
+        active = Prepare
+        none = Standard
+        B4HANAMODE_NONE = Standard
     End Enum
     Public ReadOnly Property B4HanaMode() As B4HanaModeValues
         'from S4 Backend which is connected to HANA (not more than one BW)
@@ -993,6 +1019,7 @@ Public Class BExSAPConnection
                 Dim mySessionProviderToDestroy As SAP.Middleware.Connector.ISessionProvider = mRfcSessionProvider
                 SAP.Middleware.Connector.RfcSessionManager.UnregisterSessionProvider(mySessionProviderToDestroy)
             End If
+            CommunicationFactory.LogOff()
             Throw New ForeignSystem
         End If
 
@@ -1172,6 +1199,18 @@ End Class
             Return ""
         End If
     End Function
+
+    ''' <summary>Whether the backend lets a front-end tool work with it (property TOOL_ACCESS_&lt;tool&gt; is "X").</summary>
+    Public Function IsBExSupported(ByVal iTool As String) As Boolean
+        Return CustomPropertyGet("TOOL_ACCESS_" & iTool) = "X"
+    End Function
+
+    ''' <summary>The backend's text for a tool it does not let in: which tool to use instead (property BEX_ACCESS_TOOL).</summary>
+    Public ReadOnly Property BExAccessTool() As String
+        Get
+            Return CustomPropertyGet("BEX_ACCESS_TOOL")
+        End Get
+    End Property
 #End Region ' System Properties
 
 #Region " DebugLevel"
@@ -1184,6 +1223,14 @@ End Class
         customerDebug = 2
         sapDebug = 3
         sapDetailDebug = 4
+        eUndefined = useDefault
+        None = endUser
+        Details = customerDebug
+        ALL_MESSAGES = sapDetailDebug
+        lcr = endUser
+        lca = customerDebug
+        lwa = sapDebug
+        len = sapDetailDebug
     End Enum
 
     Public Enum BExNCo3TraceLevel
@@ -1260,7 +1307,7 @@ End Class
             lParameter.Add(C_DEBUG_LEVEL, CInt(iDebugLevel).ToString)
             CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lParameter.ToString, lRetXMLDebugLevel, Nothing, lMsgServer, Nothing)
             System.Diagnostics.Trace.WriteLine("BExSAPConnection.SetDebugLevel (RSR_XLS_NET_INTERFACE)): " & ((DateTime.Now.Ticks - lStartTime) / 1000000.0).ToString)
-            mSystemInfo.CURRENT_DEBUG_SETTING = iDebugLevel.ToString
+            mSystemInfo.CURRENT_DEBUG_SETTING = CInt(iDebugLevel).ToString
         End If
 
 
@@ -1291,7 +1338,7 @@ End Class
 
     Public ReadOnly Property BytesTransferred() As Integer
         Get
-
+            Return CInt(BExGeneratedProxy.BytesTransferred(NCoDestination))
         End Get
     End Property
 

@@ -594,11 +594,12 @@ Public Class CommunicationFactory
                                         ByVal iSNCQuality As String, _
                                         Optional ByVal iKeepStatInfo As Boolean = False, _
                                         Optional ByVal iTicket As String = "", _
+                                        Optional ByVal iTicket2 As String = "", _
                                         Optional ByVal iDebugLevel As BExSAPConnection.BExDebugLevel = BExSAPConnection.BExDebugLevel.useDefault, _
                                         Optional ByVal iRouter As String = "") As Boolean
         ' Exceptions from the NCo destination lookup are not caught on this path and reach the
         ' caller.
-        If LogOnWithParametersInternal(CType(0, IntPtr), False, iWithGUI, iUser, iPassword, iSystemID, iAppServer, iSysNo, iClient, iLanguage, iSNCName, iSNCQuality, iKeepStatInfo, iTicket, iDebugLevel, iRouter) Is Nothing Then
+        If LogOnWithParametersInternal(CType(0, IntPtr), False, iWithGUI, iUser, iPassword, iSystemID, iAppServer, iSysNo, iClient, iLanguage, iSNCName, iSNCQuality, iKeepStatInfo, iTicket & iTicket2, iDebugLevel, iRouter) Is Nothing Then
             Return False
         Else
             Return True
@@ -622,10 +623,11 @@ Public Class CommunicationFactory
                                  Optional ByVal iKeepStatInfo As Boolean = False, _
                                  Optional ByVal iTicket As String = "", _
                                  Optional ByVal iDebugLevel As BExSAPConnection.BExDebugLevel = BExSAPConnection.BExDebugLevel.useDefault, _
-                                 Optional ByVal iRouter As String = "") As BExSAPConnection
+                                 Optional ByVal iRouter As String = "", _
+                                 Optional ByVal iTicket2 As String = "") As BExSAPConnection
 
         ' The True here selects the logon control path in LogOnWithParametersInternal.
-        Return LogOnWithParametersInternal(iWHND, True, iWithGUI, iUser, "", iSystemID, iAppServer, iSysNo, iClient, iLanguage, iSNCName, iSNCQuality, iKeepStatInfo, iTicket, iDebugLevel, iRouter)
+        Return LogOnWithParametersInternal(iWHND, True, iWithGUI, iUser, "", iSystemID, iAppServer, iSysNo, iClient, iLanguage, iSNCName, iSNCQuality, iKeepStatInfo, iTicket & iTicket2, iDebugLevel, iRouter)
     End Function
 
     ''' <summary>

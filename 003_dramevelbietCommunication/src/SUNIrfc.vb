@@ -7,6 +7,7 @@ Public Enum Application
     WAD
     OS
     SEL
+    XLA
 End Enum
 
 Public Class SUNIrfc

@@ -64,8 +64,11 @@ namespace SAP.LogonControlEx
             {
                 // Looks up the COM type by its class id instead of a typed interop constructor,
                 // and activates it through Activator.
-                System.Type logCtrlType =
-                    Marshal.GetTypeFromCLSID(new Guid("B24944D6-1501-11CF-8981-0000E8A49FA0"));
+                // Where COM is not to be had, the class carrying the CLSID in the interop assembly is used.
+                Guid clsid = new Guid("B24944D6-1501-11CF-8981-0000E8A49FA0");
+                System.Type logCtrlType;
+                try { logCtrlType = Marshal.GetTypeFromCLSID(clsid); }
+                catch (PlatformNotSupportedException) { logCtrlType = Array.Find(typeof(SAPLogonCtrl.SAPLogonControl).Assembly.GetTypes(), t => t.IsClass && t.GUID == clsid); }
 
                 this.comLogonCtrl = (SAPLogonCtrl.SAPLogonControl)Activator.CreateInstance(logCtrlType);
                 TraceLog.Instance.WriteLog("New Logon Contorl instance created");

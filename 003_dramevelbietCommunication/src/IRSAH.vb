@@ -1,0 +1,4 @@
+''' <summary>Function group RSAH.</summary>
+Public Interface IRSAH
+    Property SAPConnection() As BExSAPConnection
+End Interface

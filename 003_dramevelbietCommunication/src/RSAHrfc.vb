@@ -1,0 +1,19 @@
+''' <summary>Wrapper of function group RSAH. The add-in calls none of its function modules, so it only holds the connection.</summary>
+Friend Class RSAHrfc
+    Implements IRSAH
+
+    Private Shared mConnection As BExSAPConnection
+
+    Public Property SAPConnection() As BExSAPConnection Implements IRSAH.SAPConnection
+        Get
+            Return mConnection
+        End Get
+        Set(ByVal value As BExSAPConnection)
+            mConnection = value
+        End Set
+    End Property
+
+    Public Sub InitPrepare()
+    End Sub
+
+End Class

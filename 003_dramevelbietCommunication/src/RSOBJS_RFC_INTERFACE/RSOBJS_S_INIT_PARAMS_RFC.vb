@@ -1,0 +1,7 @@
+Namespace RSOBJS_RFC_INTERFACE
+
+    ''' <summary>Input of the repository initialisation.</summary>
+    Public Class RSOBJS_S_INIT_PARAMS_RFC
+    End Class
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class BY
+        Inherits SYMBOL
+    End Class
+
+End Namespace

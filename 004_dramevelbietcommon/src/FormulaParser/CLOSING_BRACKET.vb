@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class CLOSING_BRACKET
+        Inherits SYMBOL
+    End Class
+
+End Namespace

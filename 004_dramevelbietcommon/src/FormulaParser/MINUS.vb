@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class MINUS
+        Inherits SYMBOL
+    End Class
+
+End Namespace

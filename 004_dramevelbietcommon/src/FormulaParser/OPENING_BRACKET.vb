@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class OPENING_BRACKET
+        Inherits SYMBOL
+    End Class
+
+End Namespace

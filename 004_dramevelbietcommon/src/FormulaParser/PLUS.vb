@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class PLUS
+        Inherits SYMBOL
+    End Class
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class POWER
+        Inherits SYMBOL
+    End Class
+
+End Namespace

@@ -1,0 +1,7 @@
+Namespace FormulaParser
+
+    Public Class TIMES
+        Inherits SYMBOL
+    End Class
+
+End Namespace

@@ -1,0 +1,147 @@
+''' <summary>
+''' Excel stand-in: the program. It starts Excel with its macro workbook (as Excel loads an
+''' installed add-in) and then performs the user's actions, one line each, read from standard
+''' input; "help" lists them. Tests use the same entry points in-process: Start, Perform,
+''' Choice.
+''' </summary>
+Public Module Program
+    Private ReadOnly pOutput As New Text.StringBuilder()
+    Private pRunning As Integer
+    Private pUiThread As Thread
+
+    ''' <summary>The Excel started by Start.</summary>
+    Public ReadOnly Property Current As Application
+
+    Public Function Main(ByVal iArgs() As String) As Integer
+        Console.WriteLine(Start(If(iArgs.Length > 0, iArgs(0), Nothing)).Caption & " started")
+        Console.Write(TakeOutput())
+        Do While pUiThread.IsAlive
+            Dim lLine As String = Console.ReadLine()
+            If lLine IsNot Nothing AndAlso lLine.Trim() = "" Then Continue Do
+            Console.Write(Perform(If(lLine, "quit")))
+            If lLine Is Nothing Then Exit Do
+            Console.Out.Flush()
+        Loop
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Starts Excel on a thread of its own (its main window and message loop), loads the macro
+    ''' workbook (the BExAnalyzer.xla.dll given, else the one that 001_dramevelbietanalyzeraddin/xla
+    ''' builds, found from the stand-in's own folder) and opens a new workbook, as Excel does.
+    ''' </summary>
+    Public Function Start(Optional ByVal iMacroWorkbook As String = Nothing) As Application
+        If pUiThread IsNot Nothing AndAlso pUiThread.IsAlive Then Throw New InvalidOperationException("Excel is running")
+        Dim lReady As New ManualResetEvent(False)
+        Dim lError As Exception = Nothing
+        pUiThread = New Thread(Sub()
+                                   Try
+                                       _Current = New Application()
+                                       _Current.Window.Show()
+                                       _Current.OpenAddIn(If(iMacroWorkbook, DefaultMacroWorkbook()))
+                                       Try
+                                           _Current.Workbooks.Add()
+                                       Catch ex As Exception
+                                           Log("error: " & Describe(ex))
+                                       End Try
+                                   Catch ex As Exception
+                                       lError = If(TryCast(ex, TargetInvocationException)?.InnerException, ex)
+                                   End Try
+                                   lReady.Set()
+                                   If lError Is Nothing Then System.Windows.Forms.Application.Run(_Current.Window)
+                               End Sub)
+        pUiThread.SetApartmentState(ApartmentState.STA)
+        pUiThread.IsBackground = True
+        pUiThread.Start()
+        lReady.WaitOne()
+        If lError IsNot Nothing Then Throw New InvalidOperationException("Excel could not start: " & lError.Message, lError)
+        Return Current
+    End Function
+
+    ''' <summary>The macro workbook built in the same configuration (bin/Debug/net48) in a folder above the stand-in's own.</summary>
+    Private Function DefaultMacroWorkbook() As String
+        Dim lBin As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Dim lRelative As String = IO.Path.Combine("001_dramevelbietanalyzeraddin", "xla", "bin", lBin.Parent.Name, lBin.Name, "BExAnalyzer.xla.dll")
+        Dim lFolder As IO.DirectoryInfo = lBin
+        Do Until lFolder Is Nothing OrElse IO.File.Exists(IO.Path.Combine(lFolder.FullName, lRelative))
+            lFolder = lFolder.Parent
+        Loop
+        If lFolder Is Nothing Then Throw New IO.FileNotFoundException("No macro workbook " & lRelative & " above " & lBin.FullName)
+        Return IO.Path.Combine(lFolder.FullName, lRelative)
+    End Function
+
+    ''' <summary>
+    ''' Performs one user action (see "help") on Excel's thread and returns what happened. It
+    ''' returns when the action is done, or when it waits for the user in a modal dialog: the
+    ''' next actions (fill, press) then work in that dialog.
+    ''' </summary>
+    Public Function Perform(ByVal iAction As String) As String
+        Dim lWindow As MainWindow = Current.Window
+        Interlocked.Increment(pRunning)
+        lWindow.BeginInvoke(New Action(Sub()
+                                           Try
+                                               UserActions.Perform(Current, iAction.Trim())
+                                           Catch ex As Exception
+                                               Log("error: " & Describe(ex))
+                                           Finally
+                                               Interlocked.Decrement(pRunning)
+                                           End Try
+                                       End Sub))
+        Do
+            Thread.Sleep(20)
+            If Not pUiThread.IsAlive Then Exit Do
+            Try
+                If CBool(lWindow.Invoke(New Func(Of Boolean)(Function() (pRunning = 0 AndAlso Current.Pending = 0) OrElse UserActions.ModalForm() IsNot Nothing))) Then Exit Do
+            Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
+                Exit Do
+            End Try
+        Loop
+        If Current.HasQuit Then pUiThread.Join(10000)
+        Dim lForm As Form = Nothing
+        If pUiThread.IsAlive Then lForm = CType(lWindow.Invoke(New Func(Of Form)(AddressOf UserActions.ModalForm)), Form)
+        If lForm IsNot Nothing Then Log("dialog '" & lForm.Text & "' waits (form, fill, press)")
+        If Not pUiThread.IsAlive Then Log("Excel has quit")
+        Return TakeOutput()
+    End Function
+
+    Friend Function Describe(ByVal iException As Exception) As String
+        Dim lText As String = iException.GetType().Name & ": " & iException.Message
+        If iException.InnerException IsNot Nothing Then lText &= " <- " & Describe(iException.InnerException)
+        Return lText
+    End Function
+
+    ''' <summary>Notes what happened, for the action's answer.</summary>
+    Friend Sub Log(ByVal iLine As String)
+        SyncLock pOutput
+            pOutput.AppendLine(iLine)
+        End SyncLock
+    End Sub
+
+    Private Function TakeOutput() As String
+        SyncLock pOutput
+            Dim lText As String = pOutput.ToString()
+            pOutput.Clear()
+            Return lText
+        End SyncLock
+    End Function
+
+    ''' <summary>
+    ''' The user's choice for the next popup or context menu, by caption; the menu that takes it
+    ''' clears it. It is kept in the environment variable EXCEL_MENU_CHOICE, so that other
+    ''' stand-ins in the process (a native context menu) read the same choice.
+    ''' </summary>
+    Public Property Choice As String
+        Get
+            Return Environment.GetEnvironmentVariable("EXCEL_MENU_CHOICE")
+        End Get
+        Set(ByVal value As String)
+            Environment.SetEnvironmentVariable("EXCEL_MENU_CHOICE", value)
+        End Set
+    End Property
+
+    Friend Function TakeChoice() As String
+        Dim lChoice As String = Choice
+        Choice = Nothing
+        Return lChoice
+    End Function
+End Module
