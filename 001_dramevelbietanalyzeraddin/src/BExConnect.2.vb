@@ -556,14 +556,14 @@ Partial Public NotInheritable Class BExConnect
     End Sub
 
     ''' <summary>
-    ''' Identical to RunQuery except for the object type Analyzer, which marks the name as a
+    ''' Identical to RunQuery except for the object type View, which marks the name as a
     ''' query view.
     ''' </summary>
     Public Sub RunQueryView(ByVal iQueryView As String)
         Dim oOSObjectInformation As BExOpenSaveServices.OSObjectInformation
         oOSObjectInformation = New BExOpenSaveServices.OSObjectInformation
         oOSObjectInformation.ObjTechName = iQueryView
-        oOSObjectInformation.ObjType = BExObjects.BExObjectType.Analyzer
+        oOSObjectInformation.ObjType = BExObjects.BExObjectType.View
         BExExcelApplication.OpenQuery(oOSObjectInformation, "", "")
         BExMenu.SetBExMenuEnabled(True)
     End Sub

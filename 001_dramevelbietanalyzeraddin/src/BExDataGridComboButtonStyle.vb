@@ -68,9 +68,9 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
                 ' Otherwise the marker text itself is stored.
                 If (CType(iDataSource.List, Data.DataView)(iRowNum).Item("IOBJNM").ToString) <> "" Then
                     Try
-                        ' Element 1 of the returned array is taken as the chosen value. A
-                        ' shorter array gives an empty value instead.
-                        lInstantText = (BExHelpWindows.ValueHelp(CType(iDataSource.List, Data.DataView)(iRowNum).Item("IOBJNM").ToString, True, False)(1))
+                        ' Element 0 of the returned array, the chosen key, is taken as the value.
+                        ' An empty array gives an empty value instead.
+                        lInstantText = (BExHelpWindows.ValueHelp(CType(iDataSource.List, Data.DataView)(iRowNum).Item("IOBJNM").ToString, True, False)(0))
                     Catch ex As IndexOutOfRangeException
                         lInstantText = ""
                     End Try

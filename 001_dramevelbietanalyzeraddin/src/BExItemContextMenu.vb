@@ -13,6 +13,8 @@ Partial Public Class BExItemContextMenu
     'Constants
     Private Const TPM_RETURNCMD As Short = &H100S
     Private Const TPM_NONOTIFY As Short = &H80S
+    Private Const MF_STRING As Short = &H0S
+    Private Const MF_POPUP As Short = &H10S
     Private Const cCustom As String = "CUSTOM:"
     Private Const cMenuBack As String = "BACK"
     Private Const cMenuProperties As String = "PROPERTIES"
@@ -1575,6 +1577,8 @@ Partial Public Class BExItemContextMenu
         CreateMenu()
 
         vContextMenuHandle = Me.Handle
+        ' Mono's Forms keeps no native menu (Handle 0): it is built from the entries, as Windows Forms does.
+        If vContextMenuHandle = IntPtr.Zero Then vContextMenuHandle = New IntPtr(CreateNativeMenu(Me.MenuItems))
         Try
             ' If reading BExConnect.HWND fails with a COM or missing-member error, the Excel
             ' main window is found by its window class XLMAIN and the application caption
@@ -1620,6 +1624,21 @@ Partial Public Class BExItemContextMenu
 
     Private Declare Function TrackPopupMenu Lib "user32.dll" (ByVal hMenu As Int32, ByVal uFlags As Int32,
 ByVal x As Int32, ByVal y As Int32, ByVal nReserved As Int32, ByVal hwnd As Int32, ByVal prcRect As Int32) As Int32
+
+    ''' <summary>
+    ''' A native popup menu of the entries, each under its BExMenuId, a submenu for an entry with
+    ''' entries of its own.
+    ''' </summary>
+    Private Shared Function CreateNativeMenu(ByVal iMenuItems As Menu.MenuItemCollection) As Int32
+        Dim vMenuHandle As Int32 = CreatePopupMenu()
+        For Each vMenuItem As BExMenuItem In iMenuItems
+            AppendMenu(vMenuHandle, If(vMenuItem.IsParent, MF_POPUP, MF_STRING), If(vMenuItem.IsParent, CreateNativeMenu(vMenuItem.MenuItems), vMenuItem.BExMenuId), vMenuItem.Text)
+        Next
+        Return vMenuHandle
+    End Function
+
+    Private Declare Function CreatePopupMenu Lib "user32.dll" () As Int32
+    Private Declare Function AppendMenu Lib "user32.dll" Alias "AppendMenuA" (ByVal hMenu As Int32, ByVal uFlags As Int32, ByVal uIDNewItem As Int32, ByVal lpNewItem As String) As Int32
 #End Region
 
 #Region "SelectionDialog"

@@ -379,7 +379,7 @@ Partial Public Class BExItemGrid
         End Try
     End Sub
 
-    Private Sub AfterAutoFit()
+    Private Sub AfterAutoFit() Handles oBExApplication.AfterAutofit
 
         ' Redrawing after auto-fit happens only in Analyzer mode, with a data provider, a
         ' request and submitted variables.

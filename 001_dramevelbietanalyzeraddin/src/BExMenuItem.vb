@@ -19,6 +19,8 @@ Friend Class BExMenuItem
     Private pEnable As Boolean
     Private pLevel As Integer
     Private pVisibility As BExVisibility
+    Private Shared psLastMenuId As Integer
+    Private ReadOnly pMenuId As Integer = Threading.Interlocked.Increment(psLastMenuId)
 
     Public ReadOnly Property Command() As BExThreads.BExExecuter
         Get
@@ -66,6 +68,8 @@ Friend Class BExMenuItem
 
     Public ReadOnly Property BExMenuId() As Integer
         Get
+            ' Mono's Forms gives every entry the MenuID -1: the entry's own id stands in for it.
+            If MyBase.MenuID = -1 Then Return pMenuId
             Return CInt(MyBase.MenuID)
         End Get
     End Property

@@ -155,7 +155,7 @@ Public Class BExSAPConnection
 
 #Region "InitBex"
     ''' <summary>
-    ''' Failures while reading system information are traced and rethrown. The text pool check only
+    ''' Failures while reading system information are traced, log off and are rethrown. The text pool check only
     ''' runs after a successful read.
     ''' </summary>
     Public Sub ObtainSystemInformationandCheckVersion(Optional ByRef iToolVersionMapping As Hashtable = Nothing, Optional ByVal iKeepStatisticInfo As Boolean = False, Optional ByVal iDebugLevel As BExDebugLevel = BExDebugLevel.useDefault)
@@ -166,6 +166,7 @@ Public Class BExSAPConnection
             GetSystemInformation(iToolVersionMapping, iKeepStatisticInfo, iDebugLevel)
         Catch lException As Exception
             BExTrace.WriteException("GetSystemInformation failed: ", lException)
+            CommunicationFactory.LogOff()
             Throw lException
         End Try
 
@@ -1019,7 +1020,6 @@ Public Class BExSAPConnection
                 Dim mySessionProviderToDestroy As SAP.Middleware.Connector.ISessionProvider = mRfcSessionProvider
                 SAP.Middleware.Connector.RfcSessionManager.UnregisterSessionProvider(mySessionProviderToDestroy)
             End If
-            CommunicationFactory.LogOff()
             Throw New ForeignSystem
         End If
 
@@ -1125,7 +1125,6 @@ End Class
         ' An empty tree structure means the backend is not treated as a BW system. The session is
         ' logged off before ForeignSystem is thrown.
         If lTreestructure.Count = 0 Then
-            CommunicationFactory.LogOff()
             Throw New ForeignSystem
         End If
 
@@ -1246,7 +1245,7 @@ End Class
     ''' exactly, because XML names are case-sensitive.
     ''' </summary>
     <System.Xml.Serialization.XmlRoot("OUTPUT")> _
-    Private Structure GetDebugLevelReturnType
+    Public Structure GetDebugLevelReturnType
         Public user_setting As String
         Public current_probclass As String
     End Structure

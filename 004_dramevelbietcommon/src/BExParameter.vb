@@ -8,13 +8,13 @@ Namespace Global.dramevel.bi.et.analyzer.api
         Private ReadOnly mNames As New List(Of String)
         Private ReadOnly mValues As New Dictionary(Of String, SortedList)
 
-        ''' <summary>A name with its value at index 0 (empty when it is left out).</summary>
-        Public Sub Add(ByVal iName As String, Optional ByVal iValue As Object = Nothing)
+        ''' <summary>A name with its value at index 0.</summary>
+        Public Sub Add(ByVal iName As String, ByVal iValue As Object)
             Add(iName, 0, iValue)
         End Sub
 
-        ''' <summary>A name with its value at the given index; the same name and index again replaces the value.</summary>
-        Public Sub Add(ByVal iName As String, ByVal iIndex As Object, ByVal iValue As Object)
+        ''' <summary>A name with its value at the given index (0 when left out); the same name and index again replaces the value.</summary>
+        Public Sub Add(ByVal iName As String, Optional ByVal iIndex As Object = 0, Optional ByVal iValue As Object = Nothing)
             If Not mValues.ContainsKey(iName) Then
                 mNames.Add(iName)
                 mValues.Add(iName, New SortedList)

@@ -28,12 +28,15 @@ Public Class BExDataProvider
     Private pView As String = ""
     Private pViewText As String = ""
     Private pGenUniId As String = ""
-    Private pQueryDescription As Object
+    Private pQueryDescription As BExOpenSaveServices.OSObjectInformation
     Private pPosition As Integer
     Private pCellLimit As String = ""
     Private pProvideResultOffline As Boolean
     Private pReferenceQueryView As Boolean = True
     Private pChangeLog As BExChangeLog
+    ''' <summary>The navigation of the result shown last, and those shown before it (for Back).</summary>
+    Private pShownNavigation As Xml.XmlElement
+    Private pBackSteps As New Stack(Of Xml.XmlElement)
 
     Friend Sub New(ByVal iApplication As BExApplication, ByVal iName As String)
         pApplication = iApplication
@@ -149,10 +152,10 @@ Public Class BExDataProvider
         End Get
     End Property
 
-    ''' <summary>The object description the assignment was made with (from the open dialog), if any.</summary>
-    Public ReadOnly Property QueryDescription As Object
+    ''' <summary>The object description the assignment was made with (from the open dialog), else one of the assignment.</summary>
+    Public ReadOnly Property QueryDescription As BExOpenSaveServices.OSObjectInformation
         Get
-            Return pQueryDescription
+            Return If(pQueryDescription, BExOpenSaveServices.OSObjectInformation.Assigned(Me))
         End Get
     End Property
 
@@ -244,7 +247,7 @@ Public Class BExDataProvider
     End Sub
 
     ''' <summary>Replaces the assignment by the object chosen in the open dialog (query, view or InfoProvider).</summary>
-    Public Sub ResetDataprovider(ByVal iQueryDescription As Object, ByVal iCellLimit As Integer, ByVal iBits As String)
+    Public Sub ResetDataprovider(ByVal iQueryDescription As BExOpenSaveServices.OSObjectInformation, ByVal iCellLimit As Integer, ByVal iBits As String)
         pQueryDescription = iQueryDescription
         Dim lName As String = CStr(iQueryDescription.ObjTechName)
         Select Case CType(iQueryDescription.ObjType, dramevel.bi.et.common.BExObjects.BExObjectType)
@@ -327,6 +330,14 @@ Public Class BExDataProvider
         Invalidate()
     End Sub
 
+    ''' <summary>One navigation step back: the navigation of the result shown before the current one.</summary>
+    Public Sub Back()
+        If pBackSteps.Count = 0 Then Return
+        pShownNavigation = pBackSteps.Pop()
+        pRequest.ReadNavigation(pShownNavigation)
+        Invalidate()
+    End Sub
+
     Public Sub RetrieveResultSet()
         Invalidate()
         Dim lResult As BExResult = Result
@@ -341,6 +352,11 @@ Public Class BExDataProvider
         Get
             If pDirty OrElse pResult Is Nothing Then
                 pDirty = False
+                If pRequest.Dimensions.Count > 0 Then
+                    Dim lNavigation As Xml.XmlElement = pRequest.WriteNavigation()
+                    If pShownNavigation IsNot Nothing AndAlso pShownNavigation.OuterXml <> lNavigation.OuterXml Then pBackSteps.Push(pShownNavigation)
+                    pShownNavigation = lNavigation
+                End If
                 pResult = New BExResult(pRequest)
             End If
             Return pResult

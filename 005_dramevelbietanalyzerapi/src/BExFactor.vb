@@ -45,16 +45,22 @@ Public Class BExFactor
         pFactors = iFactors
     End Sub
 
-    Public ReadOnly Property Low As String
+    Public Property Low As String
         Get
             Return pLow
         End Get
+        Set(ByVal value As String)
+            pLow = value
+        End Set
     End Property
 
-    Public ReadOnly Property High As String
+    Public Property High As String
         Get
             Return pHigh
         End Get
+        Set(ByVal value As String)
+            pHigh = value
+        End Set
     End Property
 
     ''' <summary>"01" to "09": good (1-3), critical (4-6), bad (7-9).</summary>

@@ -147,15 +147,10 @@ Public Class BExFilters
         Changed()
     End Sub
 
-    ''' <summary>Lets the user type the filter values (separated by ";").</summary>
+    ''' <summary>Lets the user select the filter values in the selector, starting from the current ones.</summary>
     Public Sub InvokeSelector()
-        Dim lText As String = Interaction.InputBox(pDimension.Text, "Select Filter Value", If(Count = 0, "", pDimension.GetFilterText(0, BExDimension.BExDimensionPresentation.KEY)))
-        If lText Is Nothing OrElse lText.Trim = "" Then Return
-        If lText.Trim = "All" Then
-            RemoveFilter()
-        Else
-            SetFilterValuesExt(lText.Split(";"c), False)
-        End If
+        Dim lSelector As New selector.BExSelectorDialog.SelUIDialog(pDimension)
+        If lSelector.ShowSelector Then SetFilterValues(lSelector.FilterLines, False, False)
     End Sub
 
     Friend Sub Changed()

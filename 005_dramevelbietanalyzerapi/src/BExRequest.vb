@@ -103,11 +103,11 @@ Public Class BExRequest
     End Function
 
     ''' <summary>
-    ''' Reads a query (or, with an empty query, the InfoProvider itself) with its InfoProvider,
+    ''' Reads a query (or, with an empty query or an InfoProvider's "!!" query, the InfoProvider itself) with its InfoProvider,
     ''' master data and fact rows, and sets the query's start navigation.
     ''' </summary>
     Friend Sub Load(ByVal iQuery As String, ByVal iInfoCube As String)
-        If iQuery <> "" Then
+        If iQuery <> "" AndAlso Not iQuery.StartsWith("!!") Then
             pDefinition = Backend("GET_QUERY", "QUERY", iQuery)
             iInfoCube = pDefinition.GetAttribute("INFOCUBE")
         Else

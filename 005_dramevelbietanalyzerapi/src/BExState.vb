@@ -42,6 +42,13 @@ Public Class BExState
         End Get
     End Property
 
+    ''' <summary>New planning lines can be typed below the grid: the request takes input.</summary>
+    Public ReadOnly Property SupportsNewLines() As Boolean
+        Get
+            Return Input = BExInputMode.EnabledInput
+        End Get
+    End Property
+
     Public ReadOnly Property CurrencyAvailability() As BExCurrencyAvailability
         Get
             If Not HasMember("STRUCTURE/MEMBER[@CURRENCY]") Then Return BExCurrencyAvailability.NoConversion

@@ -24,6 +24,8 @@ Public Class Application
     Private pUndo As Action
 
     Friend ReadOnly Window As MainWindow
+    ''' <summary>The window that holds the workbooks' windows (class XLDESK) in the window system.</summary>
+    Friend ReadOnly DeskHwnd As Integer
     ''' <summary>The last Find's What, LookIn, LookAt and MatchCase, for FindNext.</summary>
     Friend FindSettings() As Object = {"", -4123, 2, False}
     ''' <summary>Scheduled OnTime procedures and other work that has not run yet.</summary>
@@ -44,6 +46,7 @@ Public Class Application
         AddIns = New AddIns()
         Dialogs = New Dialogs(Me)
         Window = New MainWindow(Me)
+        DeskHwnd = User32.StandInWindow(0, User32.StandInWindow(Hwnd, 0, "XLMAIN", Caption), "XLDESK", "")
     End Sub
 
 #Region "Settings"
@@ -95,6 +98,7 @@ Public Class Application
         End Get
         Set(ByVal value As String)
             Window.Text = value
+            User32.SetWindowTextA(Hwnd, value)
         End Set
     End Property
 

@@ -13,6 +13,7 @@ Friend NotInheritable Class UserActions
         "type <cell> <value>            type a value or =formula into a cell" & vbLf &
         "rightclick <cell>              right-click a cell" & vbLf &
         "doubleclick <cell>             double-click a cell" & vbLf &
+        "drag <cell> <cell>             drag with the left mouse button from a cell to another" & vbLf &
         "print [<sheet>]                the used range and shapes of a sheet as text" & vbLf &
         "open <file> | save [<file>] | close | quit" & vbLf &
         "form | fill <field> <value> | press <button>   the open dialog: its fields, fill one, press a button"
@@ -39,6 +40,7 @@ Friend NotInheritable Class UserActions
                 If lVerb = "rightclick" AndAlso lCell.Worksheet.SelectionAreas.Any(Function(a) a.Contains(lCell.AreaList(0))) Then lTarget = lCell.Worksheet.SelectionRange Else SelectCells(lCell)
                 Dim lCancel As Boolean = If(lVerb = "rightclick", iExcel.OnSheetBeforeRightClick(lCell.Worksheet, lTarget), iExcel.OnSheetBeforeDoubleClick(lCell.Worksheet, lTarget))
                 Program.Log(lVerb & " " & lTarget.Address(External:=True) & If(lCancel, ": handled by the add-in", If(lVerb = "rightclick", ": Excel's own cell menu (not modelled)", ": cell edit mode")))
+            Case "drag" : Drag(iExcel, lRest)
             Case "print" : Print(If(lRest = "", CType(iExcel.ActiveSheet, Worksheet), lBook.Worksheets(lRest)))
             Case "open"
                 Program.Log("opened " & iExcel.Workbooks.Open(lRest).FullName)
@@ -93,6 +95,30 @@ Friend NotInheritable Class UserActions
                        End Sub)
         Program.Log("typed '" & lValue & "' into " & lCell.Address(External:=True) & ": " & lCell.Text)
     End Sub
+
+    ''' <summary>
+    ''' The pointer goes to the middle of each cell, and the window gets button down, a move and
+    ''' button up, sent through the window system to the procedure that holds the window.
+    ''' </summary>
+    Private Shared Sub Drag(ByVal iExcel As Application, ByVal iText As String)
+        Dim lTo As String = ""
+        Dim lFrom As Range = CType(iExcel.Range(SplitCells(iText, lTo)), Range)
+        Dim lTarget As Range = CType(iExcel.Range(lTo), Range)
+        Dim lWindow As Window = lFrom.Worksheet.Parent.Window
+        lFrom.Worksheet.Activate()
+        User32.SendMessageA(lWindow.Hwnd, &H201, 1, PointAt(iExcel, lWindow, lFrom)) ' WM_LBUTTONDOWN, MK_LBUTTON
+        User32.SendMessageA(lWindow.Hwnd, &H200, 1, PointAt(iExcel, lWindow, lTarget)) ' WM_MOUSEMOVE
+        User32.SendMessageA(lWindow.Hwnd, &H202, 0, PointAt(iExcel, lWindow, lTarget)) ' WM_LBUTTONUP
+        Program.Log("dragged " & lFrom.Address(External:=True) & " to " & lTarget.Address(External:=True))
+    End Sub
+
+    ''' <summary>Puts the pointer on the middle of the cell; returns the point in the window as a message's lParam.</summary>
+    Private Shared Function PointAt(ByVal iExcel As Application, ByVal iWindow As Window, ByVal iCell As Range) As Integer
+        Dim lScale As Double = iWindow.Zoom / 75
+        Dim lPoint As New System.Drawing.Point(CInt((iCell.Left + iCell.Width / 2) * lScale), CInt((iCell.Top + iCell.Height / 2) * lScale))
+        System.Windows.Forms.Cursor.Position = iExcel.Window.PointToScreen(lPoint)
+        Return lPoint.Y << 16 Or lPoint.X
+    End Function
 
     Private Shared Sub Print(ByVal iSheet As Worksheet)
         Dim lUsed As Area = iSheet.UsedRange.AreaList(0)

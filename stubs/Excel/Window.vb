@@ -4,13 +4,26 @@
 ''' </summary>
 Public Class Window
     Private ReadOnly pWorkbook As Workbook
+    Private pCaption As String
+    ''' <summary>The window (class EXCEL7) in the window system.</summary>
+    Friend ReadOnly Hwnd As Integer
 
     Friend Sub New(ByVal iWorkbook As Workbook)
         pWorkbook = iWorkbook
+        Hwnd = User32.StandInWindow(0, iWorkbook.Application.DeskHwnd, "EXCEL7", iWorkbook.Name)
         Caption = iWorkbook.Name
     End Sub
 
     Public Property Caption As String
+        Get
+            Return pCaption
+        End Get
+        Set(ByVal value As String)
+            pCaption = value
+            User32.SetWindowTextA(Hwnd, value)
+        End Set
+    End Property
+
     Public Property Visible As Boolean = True
     Public Property Zoom As Double = 100
 

@@ -1,5 +1,5 @@
 // Stand-in for the logon pad control (the COM class B24944D6-1501-11CF-8981-0000E8A49FA0): its system
-// list comes from landscape.xml beside this assembly.
+// list and its labels come from landscape.xml beside this assembly.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -50,8 +50,7 @@ namespace SAPLogonCtrl
         public bool ShowR3SystemDialog(int displayDialogMode, string strSystem = "", string strSystemID = "")
         {
             string preset = string.IsNullOrEmpty(strSystem) ? strSystemID : strSystem;
-            List<XElement> systems = XElement.Load(Path.Combine(Path.GetDirectoryName(new Uri(typeof(LogonPad).Assembly.CodeBase).LocalPath), "landscape.xml"))
-                .Elements("System").ToList();
+            List<XElement> systems = Landscape().Elements("System").ToList();
             XElement system = systems.FirstOrDefault(s => preset.Equals((string)s.Attribute("System"), StringComparison.OrdinalIgnoreCase)
                 || preset.Equals((string)s.Attribute("SystemID"), StringComparison.OrdinalIgnoreCase));
             if (displayDialogMode != 1 || system == null)
@@ -85,10 +84,16 @@ namespace SAPLogonCtrl
             }
         }
 
-        // The stand-in has no translated labels: null leaves the dialogs' own texts in place.
+        // landscape.xml beside this assembly (also when a test runner runs a shadow copy).
+        private static XElement Landscape()
+        {
+            return XElement.Load(Path.Combine(Path.GetDirectoryName(new Uri(typeof(LogonPad).Assembly.CodeBase).LocalPath), "landscape.xml"));
+        }
+
+        // null for an id the landscape has no label for.
         public string GetLogonLabelLocalizedText(short nLabelConstantText)
         {
-            return null;
+            return Landscape().Elements("Label").Where(l => (int)l.Attribute("Id") == nLabelConstantText).Select(l => l.Value).FirstOrDefault();
         }
 
         public void SendSystemMessagesToLogOnControlDialog(int nCountOfSysMessages, string strSystemMsg = "")

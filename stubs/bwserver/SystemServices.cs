@@ -139,18 +139,29 @@ namespace BwServer
             return Info(request.Destination, "STATISTICS_QUERY");
         }
 
-        // Ends a statistics step: when the session keeps statistics, the step and the number of front-end
-        // events it brought go to the store (statistics.txt: user, front-end tool, time, events).
+        // Ends a statistics step: when the session keeps statistics, every front-end event it brought
+        // (table IT_STATISTIC_INFO) becomes a fact row of the statistics InfoProvider 0BWTC_STAT, kept in
+        // the store (0BWTC_STAT.facts.txt), which the statistics query reports on.
         [NetCommand("SERVICES", "STAT_STEP_CLOSE")]
         private static string StatisticStepClose(NetRequest request)
         {
             Session session = SessionOf(request.Destination);
-            if (session.KeepStatistic)
+            if (!session.KeepStatistic) return "";
+            string facts = Path.Combine(Backend.StoreFolder, "0BWTC_STAT.facts.txt");
+            if (!File.Exists(facts)) File.WriteAllText(facts, "0BWTC_USER\t0BWTC_TOOL\t0BWTC_EVENT\t0BWTC_HANDLETP\t0BWTC_TIME\t0BWTC_BYTES\t0BWTC_COUNT" + Environment.NewLine);
+            foreach (IRfcStructure e in Table(request, "IT_STATISTIC_INFO"))
             {
-                File.AppendAllText(Path.Combine(Backend.StoreFolder, "statistics.txt"), string.Join("\t", request.Destination.User,
-                    session.FrontendTool, DateTime.Now.ToString("s"), 0 /*TEMP*/) + Environment.NewLine);
+                File.AppendAllText(facts, string.Join("\t", request.Destination.User, session.FrontendTool, e.GetString("EVENTID"),
+                    e.GetString("HANDLETP"), e.GetString("EVTIME"), e.GetString("BYTES"), "1") + Environment.NewLine);
             }
             return "";
+        }
+
+        // A table of the request (until NetRequest offers Table(name), read through its function).
+        private static IRfcTable Table(NetRequest request, string name)
+        {
+            var field = typeof(NetRequest).GetField("function", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            return ((IRfcFunction)field.GetValue(request)).GetTable(name);
         }
 
         [FunctionModule("RSZ_X_SCSI_GET_SYSTEM_INFO")]

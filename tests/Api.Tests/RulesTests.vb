@@ -77,6 +77,9 @@ Public Class RulesTests
         Assert.Equal(774.0, Value(lDataProvider, "FR", "Cost"))
         Assert.Equal(579.0, Value(lDataProvider, "IT", "Cost"))
         Assert.Equal("#NV", Value(lDataProvider, "DE", "Cost"))
+        lCondition.Factors.Cast(Of BExFactor).Single.Low = "600"
+        lCondition.UpdateToServer()
+        Assert.Equal("#NV", Value(lDataProvider, "FR", "Cost"))
 
         ' Assigned to a characteristic that is not drilled down, the condition does not apply.
         lCondition.Characteristics.DeleteAll()

@@ -11,13 +11,16 @@ Public Class CommunicationFactoryTests
         IO.File.Delete(IO.Path.Combine(IO.Path.GetTempPath, "BW", "COMMON", "UserSettings", "BExTextPool.xml"))
     End Sub
 
+    Private ReadOnly mStore As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
+
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
+        Environment.SetEnvironmentVariable("BWSERVER_STORE", mStore)
         CommunicationFactory.LogOff()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CommunicationFactory.LogOff()
+        If IO.Directory.Exists(mStore) Then IO.Directory.Delete(mStore, True)
     End Sub
 
     Private Shared Function LogOnDemo(Optional ByVal iSysNo As Long = 0, Optional ByVal iLanguage As String = "EN", Optional ByVal iWithGUI As Boolean = False, Optional ByVal iKeepStatInfo As Boolean = False, Optional ByVal iDebugLevel As BExSAPConnection.BExDebugLevel = BExSAPConnection.BExDebugLevel.useDefault) As Boolean
@@ -55,6 +58,7 @@ Public Class CommunicationFactoryTests
         Dim lFailure As BExRfcRuntimeException = Assert.Throws(Of BExRfcRuntimeException)(
             Function() CommunicationFactory.LogOnFromVBA(False, "DEMO", "wrong", "BWD", "localhost", 0, "001", "EN", "", ""))
         Assert.IsType(Of RfcLogonException)(lFailure.InnerException)
+        Assert.False(CommunicationFactory.Connected)
     End Sub
 
     <Fact>
@@ -238,6 +242,30 @@ Public Class CommunicationFactoryTests
         Assert.Equal("http://localhost:50000/webdynpro/PLANNING_WORKBENCH", BExURLServices.PlanningWorkbenchUrl)
         CommunicationFactory.LogOff()
         Assert.Throws(Of BExURLServices.CommunicationError)(Function() BExURLServices.GetDocuUrl(BExURLServices.BExTopic.Query))
+    End Sub
+
+    ''' <summary>A front-end statistic event, as the engine collects them.</summary>
+    Public Class StatisticEvent
+        Public Property EVENTID As String
+        Public Property HANDLETP As String
+        Public Property EVTIME As String
+        Public Property BYTES As String
+    End Class
+
+    <Fact>
+    Public Sub StatisticStepClose_KeepsTheStepsEvents_OnlyWhenTheSessionKeepsStatistics()
+        Dim lFacts As String = IO.Path.Combine(mStore, "0BWTC_STAT.facts.txt")
+        Dim lEvents As New RSBOLAP_BICS_CONSUMER.RSSTA_S_EVENTINPUTTable
+        LogOnDemo(iKeepStatInfo:=True)
+        lEvents.Add(New StatisticEvent With {.EVENTID = "3100", .HANDLETP = "XLS", .EVTIME = "0.25", .BYTES = "120"})
+        CommunicationFactory.RSR_XLS_RFC.StatisticStepClose(lEvents, Nothing)
+        Assert.Equal(0, lEvents.Count)
+        Assert.StartsWith("DEMO" & vbTab, IO.File.ReadAllLines(lFacts)(1))
+        Assert.EndsWith(String.Join(vbTab, "3100", "XLS", "0.25", "120", "1"), IO.File.ReadAllLines(lFacts)(1))
+        LogOnDemo()
+        lEvents.Add(New StatisticEvent With {.EVENTID = "3200"})
+        CommunicationFactory.RSR_XLS_RFC.StatisticStepClose(lEvents, Nothing)
+        Assert.Equal(2, IO.File.ReadAllLines(lFacts).Length)
     End Sub
 
 End Class

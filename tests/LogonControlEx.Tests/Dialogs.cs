@@ -3,10 +3,13 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 
+// The dialogs and the backend's store folder are shared by the whole process: one test at a time.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace LogonControlEx.Tests
 {
     // Answers the modal dialogs that open on this thread while it lives: a timer on the test thread
-    // ticks inside their message loop and hands each newly shown form to the answer.
+    // ticks inside their message loop and hands each form to the answer each time it is shown.
     internal sealed class Dialogs : IDisposable
     {
         private readonly Timer timer = new Timer { Interval = 100 };
@@ -17,10 +20,12 @@ namespace LogonControlEx.Tests
             var answered = new HashSet<Form>();
             timer.Tick += (s, e) =>
             {
-                foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible && answered.Add(f)).ToList())
+                List<Form> open = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList();
+                answered.RemoveWhere(f => !open.Contains(f));
+                foreach (Form form in open.Where(answered.Add).ToList())
                 {
                     Seen.Add(form.GetType().Name + ": " + Texts(form));
-                    answer(form);
+                    if (Seen.Count > 10) form.Close(); else answer(form); // a dialog that keeps coming back fails the test
                 }
             };
             timer.Start();

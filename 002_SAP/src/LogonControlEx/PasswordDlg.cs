@@ -125,8 +125,9 @@ namespace SAP.LogonControlEx
 
         private void PasswordDlg_FormClosed(object sender, FormClosedEventArgs e)
         {
-            // Closing the dialog from its title bar counts as Cancel.
-            if(e.CloseReason == CloseReason.UserClosing)
+            // Closing the dialog from its title bar counts as Cancel (Mono reports UserClosing also
+            // when OK set the DialogResult).
+            if(e.CloseReason == CloseReason.UserClosing && this.DialogResult != DialogResult.OK)
             {
                 this.DialogResult = DialogResult.Cancel;
             }
