@@ -208,7 +208,11 @@ Partial Friend NotInheritable Class BExMenu
     ''' spreadsheet's menus.
     ''' </summary>
     Public Shared Function IPictureDisp(ByVal Image As System.Drawing.Image) As stdole.IPictureDisp
-      Return CType(System.Windows.Forms.AxHost.GetIPictureDispFromPicture(Image), stdole.IPictureDisp)
+      Try
+        Return CType(System.Windows.Forms.AxHost.GetIPictureDispFromPicture(Image), stdole.IPictureDisp)
+      Catch ex As NotImplementedException ' Mono has no OLE pictures: the picture object holds the image
+        Return New stdole.StdPicture(Image)
+      End Try
     End Function
   End Class
 

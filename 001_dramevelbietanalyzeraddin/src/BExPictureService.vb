@@ -149,6 +149,10 @@ Friend NotInheritable Class BExPictureService
             AddPictureToDictionary(BExSharedImageList.BExImage.msappBarChart)
             AddPictureToDictionary(BExSharedImageList.BExImage.msappLineChart)
             AddPictureToDictionary(BExSharedImageList.BExImage.msappPieChart)
+            ' The design shapes and item icons (skItem, GridSortASC, ...) are inserted from the same folder.
+            For Each lImage As BExSharedImageList.BExImage In [Enum].GetValues(GetType(BExSharedImageList.BExImage))
+                AddPictureToDictionary(lImage)
+            Next
 
         Catch exception1 As Exception
             Throw New Exception("CriticalProgramError", exception1)
@@ -164,7 +168,9 @@ Friend NotInheritable Class BExPictureService
             If (Not File.Exists(oImageFileName)) Then
                 Dim oImage As Drawing.Image = BExSharedImageList.Image(iImage)
                 If (oImage Is Nothing) Then Throw New Exception("BExPictureService.SavePictureToDisk: " & oImageName & " is not an embedded resource.")
-                oImage.Save(oImageFileName)
+                Using oFile As Stream = File.Create(oImageFileName) ' a stream: the file name goes through the runtime's path mapping
+                    oImage.Save(oFile, Drawing.Imaging.ImageFormat.Png)
+                End Using
             End If
         Catch ex As Exception
             Throw New Exception("CriticalProgramError", ex)

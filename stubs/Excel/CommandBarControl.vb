@@ -33,10 +33,18 @@ Public Class CommandBarControl
         End Get
     End Property
 
+    ''' <summary>Deleted itself or with the popup that holds it: Excel's reference to it is no longer valid.</summary>
+    Friend ReadOnly Property IsDeleted As Boolean
+        Get
+            Return Index = 0 OrElse (pBar.Owner IsNot Nothing AndAlso pBar.Owner.IsDeleted)
+        End Get
+    End Property
+
     ''' <summary>The bar of a popup's entries.</summary>
     Public ReadOnly Property CommandBar As CommandBar
         Get
             If SubBar Is Nothing Then Throw ExcelError.Com("The control is no popup")
+            If IsDeleted Then Throw ExcelError.Com("The control has been deleted")
             Return SubBar
         End Get
     End Property

@@ -22,6 +22,7 @@ Public Module Program
             If lLine Is Nothing Then Exit Do
             Console.Out.Flush()
         Loop
+        If pUiThread.IsAlive Then Environment.Exit(1) ' a dialog still waits: the input has ended without an answer
         Return 0
     End Function
 
@@ -32,12 +33,22 @@ Public Module Program
     ''' </summary>
     Public Function Start(Optional ByVal iMacroWorkbook As String = Nothing) As Application
         If pUiThread IsNot Nothing AndAlso pUiThread.IsAlive Then Throw New InvalidOperationException("Excel is running")
+        ' Windows hands every process its TEMP folder; the add-in keeps its files under it.
+        If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar))
         Dim lReady As New ManualResetEvent(False)
         Dim lError As Exception = Nothing
+        Dim lWaiting As Form = Nothing
+        ' A modal dialog shown while the add-in starts waits for the user: the start returns then.
+        Dim lIdle As EventHandler = Sub()
+                                        If UserActions.ModalForm() Is Nothing Then Return
+                                        lWaiting = UserActions.ModalForm()
+                                        lReady.Set()
+                                    End Sub
         pUiThread = New Thread(Sub()
                                    Try
                                        _Current = New Application()
                                        _Current.Window.Show()
+                                       AddHandler System.Windows.Forms.Application.Idle, lIdle
                                        _Current.OpenAddIn(If(iMacroWorkbook, DefaultMacroWorkbook()))
                                        Try
                                            _Current.Workbooks.Add()
@@ -46,7 +57,9 @@ Public Module Program
                                        End Try
                                    Catch ex As Exception
                                        lError = If(TryCast(ex, TargetInvocationException)?.InnerException, ex)
+                                       If lReady.WaitOne(0) Then Log("Excel could not start: " & Describe(lError))
                                    End Try
+                                   RemoveHandler System.Windows.Forms.Application.Idle, lIdle
                                    lReady.Set()
                                    If lError Is Nothing Then System.Windows.Forms.Application.Run(_Current.Window)
                                End Sub)
@@ -54,7 +67,8 @@ Public Module Program
         pUiThread.IsBackground = True
         pUiThread.Start()
         lReady.WaitOne()
-        If lError IsNot Nothing Then Throw New InvalidOperationException("Excel could not start: " & lError.Message, lError)
+        If lWaiting IsNot Nothing Then Log("dialog '" & lWaiting.Text & "' waits (form, fill, press)")
+        If lError IsNot Nothing AndAlso lWaiting Is Nothing Then Throw New InvalidOperationException("Excel could not start: " & lError.Message, lError)
         Return Current
     End Function
 
@@ -76,6 +90,7 @@ Public Module Program
     ''' next actions (fill, press) then work in that dialog.
     ''' </summary>
     Public Function Perform(ByVal iAction As String) As String
+        If Not pUiThread.IsAlive Then Return "Excel is not running" & vbLf
         Dim lWindow As MainWindow = Current.Window
         Interlocked.Increment(pRunning)
         lWindow.BeginInvoke(New Action(Sub()

@@ -240,9 +240,12 @@ Friend NotInheritable Class UserActions
             Return
         End If
         Program.Log("dialog '" & lForm.Text & "'")
-        For Each c In AllControls(lForm).Where(Function(x) x.Visible AndAlso (TypeOf x Is ButtonBase OrElse TypeOf x Is TextBoxBase OrElse TypeOf x Is ListControl OrElse TypeOf x Is Label OrElse TypeOf x Is NumericUpDown))
+        Dim lMessage As Object = lForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(lForm) ' a message box draws its text
+        If lMessage IsNot Nothing Then Program.Log("  " & CStr(lMessage).Replace(vbCr, vbLf).Replace(vbLf, vbLf & "  "))
+        For Each c In AllControls(lForm).Where(Function(x) x.Visible AndAlso (TypeOf x Is ButtonBase OrElse TypeOf x Is TextBoxBase OrElse TypeOf x Is ListControl OrElse TypeOf x Is Label OrElse TypeOf x Is NumericUpDown OrElse TypeOf x Is ListView))
             Dim lState As String = If(TypeOf c Is CheckBox, If(CType(c, CheckBox).Checked, " [on]", " [off]"), If(TypeOf c Is RadioButton, If(CType(c, RadioButton).Checked, " [on]", " [off]"), ""))
             If TypeOf c Is ComboBox Then lState = " [" & String.Join(", ", CType(c, ComboBox).Items.Cast(Of Object)()) & "]"
+            If TypeOf c Is ListView Then lState = " [" & String.Join(", ", CType(c, ListView).Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(": ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(t) t.Text)))) & "]"
             If TypeOf c Is ListBox Then lState = " [" & String.Join(", ", CType(c, ListBox).Items.Cast(Of Object)()) & "]"
             Program.Log("  " & c.GetType().Name & " " & c.Name & " '" & c.Text & "'" & lState & If(c.Enabled, "", " (disabled)"))
         Next

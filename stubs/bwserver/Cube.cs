@@ -63,7 +63,10 @@ namespace BwServer
         private static string Facts(NetRequest request)
         {
             string cube = request["INFOCUBE"];
-            List<string[]> rows = Backend.ReadTable(Path.Combine(Olap, cube + ".facts.txt"));
+            string file = Path.Combine(Olap, cube + ".facts.txt");
+            // Facts the backend collects itself (the statistics InfoProvider) lie in the store.
+            if (!File.Exists(file)) file = Path.Combine(Backend.StoreFolder, cube + ".facts.txt");
+            List<string[]> rows = Backend.ReadTable(file);
             if (rows.Count == 0)
             {
                 request.AddMessage("E", "InfoProvider " + cube + " has no fact rows", "RSR_OLAP", "002");

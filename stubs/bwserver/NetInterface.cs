@@ -63,6 +63,9 @@ namespace BwServer
             return parameters.ContainsKey(name) ? parameters[name] : new SortedDictionary<int, string>();
         }
 
+        // A table that goes along with the request (e.g. IT_STATISTIC_INFO).
+        public IRfcTable Table(string name) { return function.GetTable(name); }
+
         // C_BINARY, read and written.
         public byte[] Binary
         {

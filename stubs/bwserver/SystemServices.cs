@@ -149,19 +149,12 @@ namespace BwServer
             if (!session.KeepStatistic) return "";
             string facts = Path.Combine(Backend.StoreFolder, "0BWTC_STAT.facts.txt");
             if (!File.Exists(facts)) File.WriteAllText(facts, "0BWTC_USER\t0BWTC_TOOL\t0BWTC_EVENT\t0BWTC_HANDLETP\t0BWTC_TIME\t0BWTC_BYTES\t0BWTC_COUNT" + Environment.NewLine);
-            foreach (IRfcStructure e in Table(request, "IT_STATISTIC_INFO"))
+            foreach (IRfcStructure e in request.Table("IT_STATISTIC_INFO"))
             {
                 File.AppendAllText(facts, string.Join("\t", request.Destination.User, session.FrontendTool, e.GetString("EVENTID"),
                     e.GetString("HANDLETP"), e.GetString("EVTIME"), e.GetString("BYTES"), "1") + Environment.NewLine);
             }
             return "";
-        }
-
-        // A table of the request (until NetRequest offers Table(name), read through its function).
-        private static IRfcTable Table(NetRequest request, string name)
-        {
-            var field = typeof(NetRequest).GetField("function", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
-            return ((IRfcFunction)field.GetValue(request)).GetTable(name);
         }
 
         [FunctionModule("RSZ_X_SCSI_GET_SYSTEM_INFO")]

@@ -199,8 +199,8 @@ Public Class ApplicationTests
         Assert.Equal(2, lEvents.Count)
         CommunicationFactory.RSR_XLS_RFC.StatisticStepClose(BExApplication.StatisticInfo, Nothing)
         Assert.Equal(0, lEvents.Count)
-        Dim lStored As String = IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("BWSERVER_STORE"), "statistics.txt"))
-        Assert.StartsWith("DEMO", lStored)
+        Dim lStored As String() = IO.File.ReadAllLines(IO.Path.Combine(Environment.GetEnvironmentVariable("BWSERVER_STORE"), "0BWTC_STAT.facts.txt"))
+        Assert.Equal(2, lStored.Count(Function(l) l.StartsWith("DEMO" & vbTab)))
     End Sub
 
 End Class

@@ -1,0 +1,105 @@
+Imports System.Threading.Tasks
+Imports dramevel.bi.et.Communication
+
+''' <summary>
+''' The add-in's life in Excel (jobs A1, A2, A3, A5, A11, I6, I9): Excel (the stand-in) starts with
+''' the macro workbook, which loads the add-in; the user works the menu and its dialogs as the
+''' action lines of the stand-in do; Excel quits at the end of each test.
+''' </summary>
+Public Class LifecycleTests
+    Implements IDisposable
+
+    Private ReadOnly pExcel As Excel.Application
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
+        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Perform("quit")
+    End Sub
+
+    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
+    Private Shared Function Perform(ParamArray iActions() As String) As String
+        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
+        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
+        Return lRun.Result
+    End Function
+
+    Private Shared Function Connect() As String
+        Return Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+    End Function
+
+    ''' <summary>The menu or toolbar entry that runs the macro, by its tag.</summary>
+    Private Function Entry(ByVal iTag As String) As Excel.CommandBarControl
+        Return pExcel.CommandBars.FindControl(Tag:=iTag, Recursive:=True)
+    End Function
+
+    <Fact>
+    Public Sub Start_LoadsTheAddIn_BuildsItsMenuAndToolbars()
+        Dim lConnect As Excel.CommandBarControl = Entry("BExAnalyzer.xla!MenuConnectionConnect")
+        Assert.True(lConnect.Visible)
+        Assert.NotNull(lConnect.Picture)
+        Assert.Equal("BExAnalyzer.xla!MenuConnectionConnect", lConnect.OnAction)
+        Assert.Equal(13, pExcel.CommandBars("BEx Design Toolbox").Controls.Count)
+        Assert.Equal("BExAnalyzer.xla!MenuOpen", pExcel.CommandBars("BEx Analysis Toolbox").Controls("BExOpen").OnAction)
+    End Sub
+
+    <Fact>
+    Public Sub Connect_AnswersTheLogonDialog_LogsOnAsTheUser()
+        Dim lAnswer As String = Connect()
+        Assert.Contains("dialog 'Logon BWD' waits", lAnswer)
+        Assert.True(CommunicationFactory.Connected, lAnswer)
+        Assert.Equal("DEMO", CommunicationFactory.SAPConnection.BWUser)
+    End Sub
+
+    <Fact>
+    Public Sub SystemInformation_ShowsTheConnection_DisconnectLogsOff()
+        Connect()
+        Assert.Contains("dialog 'System Information' waits", Perform("menu BEx Analyzer/System Information"))
+        Assert.Contains("User: DEMO", Perform("form"))
+        Perform("press Disconnect")
+        Assert.False(CommunicationFactory.Connected)
+        Assert.True(Entry("BExAnalyzer.xla!MenuConnectionConnect").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub Quit_UnloadsTheAddIn_AndLogsOff()
+        Connect()
+        Perform("quit")
+        Assert.False(CommunicationFactory.Connected)
+        Assert.Null(pExcel.CommandBars(1).Controls.Cast(Of Excel.CommandBarControl).FirstOrDefault(Function(c) c.Caption = "&BEx Analyzer"))
+    End Sub
+
+    <Fact>
+    Public Sub MenuAndToolbars_FollowTheConnectionAndDesignMode()
+        Dim lOpen As Excel.CommandBarControl = pExcel.CommandBars("BEx Analysis Toolbox").Controls("BExOpen")
+        Connect()
+        Assert.False(Entry("BExAnalyzer.xla!MenuConnectionConnect").Visible)
+        Assert.True(Entry("BExAnalyzer.xla!MenuConnectionDisconnect").Visible)
+        Perform("button BEx Design Toolbox Design Mode")
+        Assert.False(lOpen.Enabled)
+        Perform("button BEx Design Toolbox Design Mode")
+        Assert.True(lOpen.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub GlobalSettings_OK_SavesTheSettings()
+        Dim lOld As Integer = BExUserSettings.MaximumHistoryEntries
+        Dim lNew As Integer = (lOld + 1) Mod 50
+        Assert.Contains("dialog 'Global Settings' waits", Perform("menu BEx Analyzer/Global Settings"))
+        Perform("fill nudMaxNumberOfObjects " & lNew, "press btnOkay")
+        Assert.Equal(lNew, BExUserSettings.MaximumHistoryEntries)
+        BExUserSettings.MaximumHistoryEntries = lOld
+    End Sub
+
+    <Fact>
+    Public Sub About_ShowsTheVersion()
+        Dim lAnswer As String = Perform("menu BEx Analyzer/" & Entry("BExAnalyzer.xla!MenuDisplayAboutInfo").Caption, "form")
+        Assert.Contains("dialog 'About' waits", lAnswer)
+        Assert.Contains("Version ", lAnswer)
+        Assert.Contains("no dialog is open", Perform("press OK", "form"))
+    End Sub
+
+End Class
