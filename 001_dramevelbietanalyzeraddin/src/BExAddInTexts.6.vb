@@ -649,6 +649,16 @@ Partial Friend NotInheritable Class BExAddInTexts
             Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "064", "Change " & iText, New String() {iText})
         End Get
     End Property
+    Friend Shared ReadOnly Property Delete(ByVal iText As String) As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "075", "Delete " & iText, New String() {iText})
+        End Get
+    End Property
+    Friend Shared ReadOnly Property DrillAcross(ByVal iText As String) As String
+        Get
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "076", "Add Drilldown According to " & iText & " in Columns", New String() {iText})
+        End Get
+    End Property
     Friend Shared ReadOnly Property CreateNewQueryBasedOn(Optional ByVal iQueryName As String = "") As String
         Get
             If iQueryName = "" Then Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "065", "Create New Query Based On...")

@@ -35,7 +35,8 @@ Partial Public Class BExExcelApplication
     Public Const ClassId As String = "0AF18F89-F1CF-4F19-8C06-17B656196B01"
     Public Const InterfaceId As String = "ACB0AD27-B6C9-4ADE-A2EC-8C12A59EA421"
     Public Const EventsId As String = "DCBE2639-10B2-44CA-9277-4E27AC2BC7A0"
-    Private Const cBexApiTlbName As String = "BExApi"
+    ' The engine's library (BExConnect.Location) carries the engine assembly's name.
+    Private Const cBexApiTlbName As String = "dramevelbietanalyzerapi"
     ''' <summary>
     ''' The cxl constants mirror values of Excel's object model enumerations. They are passed as
     ''' plain integers to calls made through Object, which Option Strict Off allows.

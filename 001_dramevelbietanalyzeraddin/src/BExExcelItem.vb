@@ -1261,6 +1261,9 @@ Public MustInherit Class BExExcelItem
             If m_CurrentRangeAddress <> m_NewRangeAddress Then
                 RangeAddress = m_NewRangeAddress
                 If m_CurrentRangeAddress <> "" Then
+                    ' Events are off while the old range is cleared, so the clear is no input into the item.
+                    Dim lEnableEvents As Boolean = BExConnect.EnableEvents
+                    BExConnect.EnableEvents = False
                     Try
                         Range(Worksheet.Name, m_CurrentRangeAddress).Clear()
                     Catch exc As COMException
@@ -1268,6 +1271,7 @@ Public MustInherit Class BExExcelItem
                     Catch exc As NullReferenceException
 
                     End Try
+                    BExConnect.EnableEvents = lEnableEvents
                 End If
             End If
         End If

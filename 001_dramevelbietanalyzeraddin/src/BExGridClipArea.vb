@@ -59,7 +59,7 @@ Public Class BExGridClipArea
     Private pNewLines As Boolean
     Private pYAddDueToNewLines As Integer
     Private pNewLinesData As New ArrayList
-    Private pChangeLog As Hashtable
+    Private pChangeLog As New Hashtable
 #End Region
 #Region "Properties"
     ''' <summary>
@@ -1231,7 +1231,7 @@ Public Class BExGridClipArea
         aCLE.nValue = value
 
         ' Keyed by model coordinate, so a later edit of the same cell replaces the earlier
-        ' one. pChangeLog is Nothing until clearExistingCellsChangeLog has run.
+        ' one.
         If pChangeLog.Contains(coordInModel) Then
             pChangeLog.Remove(coordInModel)
         End If

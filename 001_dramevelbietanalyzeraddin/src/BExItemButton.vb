@@ -428,6 +428,7 @@ Public Class BExItemButton
       oButton.OnAction = Worksheet.CodeName & "." & Name & "_Click"
       If Placement <> 0 Then oButton.Placement = Placement
     End If
+    oButton.Visible = True
     oButton.Caption = pButtonText
     pButtonAddress = iRange.Address
   End Sub

@@ -90,6 +90,32 @@ Partial Public Class BExItemGrid
        ''' Values are written before formats, indents and comments, and Rendered is raised last, so
        ''' listeners see the finished grid.
        ''' </summary>
+       ''' <summary>
+       ''' Draws the result in the clip area: values, formats, indents and input cells, comments and
+       ''' charts; the item's range and print area then follow the clip area. The icons come with
+       ''' AfterAutoFit. Nothing is drawn in design mode.
+       ''' </summary>
+       Protected Overrides Sub OnRender(Optional ByVal iForceRendering As Boolean = False)
+           MyBase.OnRender(iForceRendering)
+           If Application.Properties.ApplicationMode = BExApplicationProperties.BExApplicationMode.Design Then Exit Sub
+           If Not pGridClipArea.RecalcBuffer(True) Then Exit Sub
+           PrepareRender()
+           RenderValues()
+           RenderFormats1()
+           RenderIndentAndInput(Worksheet)
+           If BExUtil.isActiveANA_SHOW_COMMENTS Then
+               RenderComments()
+           End If
+           UpdateCharts()
+           AdjustItemRange()
+           AdjustPrintArea(Worksheet)
+           pOldRangeAddress = RangeAddress
+       End Sub
+
+       Protected Overrides Sub OnRenderClearOldRange()
+           clearOldRange()
+       End Sub
+
        Friend Sub ScrollRender()
            RenderValues()
            RenderFormats1()
@@ -219,6 +245,42 @@ Partial Public Class BExItemGrid
            Catch ex As Exception
            End Try
        End Sub
+
+       ''' <summary>
+       ''' The counterpart of SetAttributes: each flag as "X" or "", the clip modes and the charts.
+       ''' </summary>
+       Protected Overrides Function GetAttributes() As BExDeSer_ItemProp()
+           Dim lAttributes As New ArrayList
+           Try
+               lAttributes.AddRange(MyBase.GetAttributes())
+           Catch ex As ArgumentNullException
+           End Try
+           Dim lAttribute As BExDeSer_ItemProp
+           Dim lFlags As New Dictionary(Of String, Boolean) From {{"FORMULA", pFormula}, {"REFERENCE_KEYS", pReferenceKeys},
+               {"HIERARCHY_ICONS", pDisplayHierarchyIcons}, {"HIERARCHY_TEXT_PREFIXES", pDisplayHierarchyTextPrefixes},
+               {"SORT_ICONS", pDisplaySortIcons}, {"FORMAT", pFormat}, {"NAVIGATION", pNavigation}, {"AUTOFIT", pAutoFit},
+               {"ADJUST_PRINT_AREA", pAdjustPrintArea}, {"DRILL_DOWN_ON_CONV", pCompleteDrillOnConvertToFormula},
+               {"PROTECTION", pProtection}, {"DO_NOT_DELETE_NUMBER_FORMATS", DoNotDeleteNumberFormat},
+               {"HIGHLIGHT_STRUCTURE_MEMBERS", HighlightStructureMembers}, {"SHOW_COMMENTS_AS_EXCEL_COMMENTS", ShowCommentsAsExcelComments},
+               {"SUPPRESS_NEW_LINES", SuppressNewLines}}
+           For Each lFlag As KeyValuePair(Of String, Boolean) In lFlags
+               lAttribute.Name = lFlag.Key
+               lAttribute.Value = If(lFlag.Value, "X", "")
+               lAttributes.Add(lAttribute)
+           Next
+           pGridClipArea.GetAttributes(lAttributes)
+           For lIndex As Integer = 0 To pCharts.Count - 1
+               Dim lChart As BExChart.ChartDescription = CType(pCharts(lIndex), BExChart.ChartDescription)
+               lAttribute.Index = lIndex + 1
+               lAttribute.Name = "CHART"
+               lAttribute.Value = lChart.ChartName
+               lAttributes.Add(lAttribute)
+               lAttribute.Name = "CHART_SHEET"
+               lAttribute.Value = lChart.SheetName
+               lAttributes.Add(lAttribute)
+           Next
+           Return CType(lAttributes.ToArray(GetType(BExDeSer_ItemProp)), BExDeSer_ItemProp())
+       End Function
 
        ''' <summary>
        ''' Each flag is True only for "X". Any other or missing value sets it False, so every call

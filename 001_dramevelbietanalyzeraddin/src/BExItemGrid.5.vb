@@ -358,6 +358,14 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
     End Sub
 #End Region
 
+#Region "New lines"
+    ''' <summary>Hands the new lines typed into the grid's new-lines area to planning.</summary>
+    Protected Overrides Sub OnNewLines(ByRef cOk As Boolean, ByVal iParameter As BExParameter)
+        MyBase.OnNewLines(cOk, iParameter)
+        If pGridClipArea.areNewLinesEntered Then pGridClipArea.getNewLinesAsParameter(cOk, iParameter)
+    End Sub
+#End Region
+
 #Region "F4 - BExUnsupportedAction"
 
     Protected Overrides Sub OnF4ValueHelp(ByVal iRange As Object, ByRef cHandled As Boolean)

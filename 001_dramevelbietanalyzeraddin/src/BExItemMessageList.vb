@@ -676,8 +676,7 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
 
         If lIsInSelection Then
 
-            ' The standard menu is suppressed whenever the right-click hits the item. The item's
-            ' own menu appears only in design mode.
+            ' The standard menu is suppressed whenever the right-click hits the item.
             eCancel = True
 
             Dim lCursorX As Integer = Windows.Forms.Cursor.Position.X
@@ -689,6 +688,8 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
                 If iRange Is Nothing = False Then
                     lContextMenu.ShowDesignContextMenu(iRange.Areas, lCursorX, lCursorY)
                 End If
+            ElseIf iRange IsNot Nothing Then
+                lContextMenu.ShowContextMenu(iRange.Areas, lCursorX, lCursorY)
             End If
         End If
 

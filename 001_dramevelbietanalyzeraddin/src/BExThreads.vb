@@ -129,7 +129,11 @@ Public NotInheritable Class BExThreads
         Dim lUrl As String = Communication.BExURLServices.ConstructURL3x(Communication.UrlService.cDefault, "cmd=LDOC&DATA_PROVIDER_ID=" & lView _
             & "&TEMPLATE_ID=0ADHOC&CMD_1=CMD%3dPROCESS_HELP_WINDOW%26DATA_PROVIDER%3dDP%26HELP_SERVICE%3dDOCUMENTS" & iParameters, _
             lErrorCode, lErrorText, lMessages, lException)
-        If lUrl <> "" Then System.Diagnostics.Process.Start(lUrl)
+        Try
+            If lUrl <> "" Then System.Diagnostics.Process.Start(lUrl)
+        Catch ex As System.ComponentModel.Win32Exception
+            Trace.WriteLine("BExThreads.ShowDocuments: " & ex.Message)
+        End Try
     End Sub
 
     Private Shared Function UrlParameter(ByVal iName As String, ByVal iValue As String) As String

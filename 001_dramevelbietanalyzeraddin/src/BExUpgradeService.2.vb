@@ -472,7 +472,8 @@ Partial Public Class BExUpgradeService
     End Function
 
     ''' <summary>
-    ''' The navigation pane shows the given characteristics, in this order.
+    ''' The navigation pane shows the given characteristics, in this order. A pane of one characteristic
+    ''' ends its name with it, where the 3.x API (SAPBEXgetDrillState, SAPBEXgetResultRangeByID) reads it.
     ''' </summary>
     Private Shared Function CreateNavblockItem(ByVal iRepositorySheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object, ByVal iDimensions As String()) As BExDeSer_Item
         Dim lAttributes As New ArrayList
@@ -480,7 +481,7 @@ Partial Public Class BExUpgradeService
         For Each lDimension As String In iDimensions
             lAttributes.AddRange(New String() {"DISPLAY_DIMENSIONS", lDimension})
         Next
-        Return CreateItem("ITEM_NAVBLOCK_" & iPrefix & "_" & iId, "BExItemNavBlock", iDPName, iRange, CType(lAttributes.ToArray(GetType(String)), String()))
+        Return CreateItem("ITEM_NAVBLOCK_" & iPrefix & "_" & If(iDimensions.Length = 1, iDimensions(0), CStr(iId)), "BExItemNavBlock", iDPName, iRange, CType(lAttributes.ToArray(GetType(String)), String()))
     End Function
 
     Private Shared Function CreateExceptionListItem(ByVal iFilterSheet As Object, ByVal iPrefix As String, ByVal iDPName As String, ByVal iId As Integer, ByVal iRange As Object) As BExDeSer_Item

@@ -393,27 +393,27 @@ Public Class BExUserSettings
                 lQueryDescription.WorkbookId = iObjectDescription.ObjTechName
                 lQueryDescription.QueryType = QueryType.WorkBook
 
-            Case BExObjectType.Query
-                If iObjectDescription.SubObjType = BExObjectType.InfoObjectCatalog Then
+            Case BExObjectType.CompositeProvider
+                If iObjectDescription.SubObjType = BExObjectType.InfoSet Then
                     ' Only CompId gets the prefix. InfoCube keeps the plain technical name.
                     lQueryDescription.CompId = "!!I" & iObjectDescription.ObjTechName
                 Else
                     lQueryDescription.CompId = "!!A" & iObjectDescription.ObjTechName
                 End If
                 lQueryDescription.InfoCube = iObjectDescription.ObjTechName
-                lQueryDescription.QueryType = QueryType.Query
+                lQueryDescription.QueryType = QueryType.Provider
 
-            Case BExObjectType.VariantDefinition
+            Case BExObjectType.Query
                 lQueryDescription.CompId = iObjectDescription.ObjTechName
-                lQueryDescription.QueryType = QueryType.VariableScreen
+                lQueryDescription.QueryType = QueryType.Query
                 lQueryDescription.GenUniId = iObjectDescription.ObjKey
 
             Case BExObjectType.View
                 lQueryDescription.QueryType = QueryType.View
                 lQueryDescription.ViewName = iObjectDescription.ObjTechName
 
-            Case BExObjectType.Condition
-                ' A condition is stored with the View type, so history entries do not tell it
+            Case BExObjectType.AnalysisDefinition
+                ' An analysis definition is stored with the View type, so history entries do not tell it
                 ' apart from a view.
                 lQueryDescription.QueryType = QueryType.View
                 lQueryDescription.ViewName = iObjectDescription.ObjTechName

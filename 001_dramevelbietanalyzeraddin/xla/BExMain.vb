@@ -10,6 +10,11 @@ Public Module BExMain
         BEx.ExcelInterface.IconClicked(Application.Caller)
     End Sub
 
+    ''' <summary>The add-in's application of a workbook (the active one when none is given): the workbook's own macros call it.</summary>
+    Public Function GetBEx(Optional ByVal iWorkbook As Object = Nothing) As Object
+        Return dramevel.bi.et.analyzer.addin.BExExcelApplication.BExApplication(If(iWorkbook, Application.ActiveWorkbook).Name, False)
+    End Function
+
     Public Sub HookStatusBar()
         BEx.ExcelInterface.HookStatusBar()
     End Sub

@@ -570,8 +570,8 @@ Public Class BExSAPConnection
         B4HanaModeB4H5 = Prepare
         eActive = Prepare
         active = Prepare
-        none = Standard
-        B4HANAMODE_NONE = Standard
+        none = Strict
+        B4HANAMODE_NONE = Strict
     End Enum
     Public ReadOnly Property B4HanaMode() As B4HanaModeValues
         'from S4 Backend which is connected to HANA (not more than one BW)

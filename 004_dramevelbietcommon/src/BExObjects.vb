@@ -7,7 +7,7 @@ Public Class BExObjects
         InfoProvider
         BExOBJTYPE_INFOPROV = InfoProvider
         BExOBJTYPE_INFOCUBE
-        Query
+        Query = 12 ' a jump to a query receiver opens it as 12 (BExExcelApplication.Jump)
         BExOBJTYPE_QUERY = Query
         QueryView
         BExOBJTYPE_QVIEW = QueryView
@@ -19,11 +19,11 @@ Public Class BExObjects
         Dataprovider
         CubeView
         AnalysisDefinition
-        CompositeProvider
-        InfoSet
         InfoObjectCatalog
         VariantDefinition
         Condition
+        CompositeProvider = InfoProvider
+        InfoSet = BExOBJTYPE_INFOCUBE
     End Enum
 
 End Class

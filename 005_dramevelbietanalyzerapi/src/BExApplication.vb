@@ -251,10 +251,9 @@ Public Class BExApplication
         End Get
     End Property
 
-    ''' <summary>The application's name: its description, else its handle.</summary>
+    ''' <summary>The application's name, from its handle: it stays the same while the description changes (the host keys its icons by it).</summary>
     Public ReadOnly Property Name() As String
         Get
-            If Description <> "" Then Return Description
             Return "APPLICATION_" & pHandle
         End Get
     End Property
@@ -458,8 +457,8 @@ Public Class BExApplication
     End Function
 
     ''' <summary>
-    ''' Brings the data providers online (with iForce also those already online); with mode All
-    ''' their data is read and the items get the new result sets.
+    ''' Brings the data providers online (with iForce also those already online), submitting the
+    ''' variables when they need it; with mode All their data is read and the items get the new result sets.
     ''' </summary>
     Public Sub SynchronizeApplication(ByVal iForce As Boolean, ByVal iMode As BExSynchronizationMode)
         If Not CommunicationFactory.Connected Then
@@ -472,6 +471,9 @@ Public Class BExApplication
         Next
         If Not RefreshDataProviders(lDataProviders) Then Return
         pServerStateExists = True
+        If pVariableContainer.Neccessary OrElse Properties.ProcessVariableOnRefresh Then
+            If Not ShowVariableScreen(False, False) Then Return
+        End If
         pSynchronize = True
         If iMode = BExSynchronizationMode.bxcSynchronizationModeAll Then NotifyNewResultSets(Nothing)
     End Sub
@@ -562,12 +564,22 @@ Public Class BExApplication
     Public Function CheckPlanValuesTransferred(ByVal iAsk As Boolean) As Boolean
         Return BExPlanning.CheckTransferred(Me, iAsk)
     End Function
+
+    ''' <summary>For cell formulas: the data provider's data cell of two structure members; with one member only, that member's text.</summary>
+    Public Function BExGetCellData(ByVal iMemberX As String, ByVal iMemberY As String, ByVal iDataProvider As String) As Object
+        Dim lDataProvider As BExDataProvider = pDataProviders.Item(iDataProvider)
+        If iMemberX <> "" AndAlso iMemberY <> "" Then Return lDataProvider.GetCellDataFromXY(iMemberX, iMemberY)
+        For Each lStructure As BExDimension In {lDataProvider.Request.Dimensions.Structure1, lDataProvider.Request.Dimensions.Structure2}
+            If lStructure IsNot Nothing AndAlso lStructure.Members(iMemberX & iMemberY) IsNot Nothing Then Return lStructure.Members(iMemberX & iMemberY).Text
+        Next
+        Return Nothing
+    End Function
 #End Region
 
 #Region "Render"
     ''' <summary>
-    ''' Has the items (all, or iItems) draw themselves: BeforeRender, each item's OnRender (forced
-    ''' in mode Full) and Rendered, AfterRender, then the exits. An item whose objects are gone
+    ''' Has the items (all, or iItems) draw themselves: BeforeRender, each item's OnRenderClearOldRange,
+    ''' OnRender (forced in mode Full) and Rendered, AfterRender, then the exits. An item whose objects are gone
     ''' is deleted.
     ''' </summary>
     Public Sub Render(Optional ByVal iItems As ArrayList = Nothing, Optional ByVal iMode As BExRenderMode = BExRenderMode.Normal, _
@@ -577,6 +589,7 @@ Public Class BExApplication
         Try
             For Each lItem As BExItem In lItems
                 Try
+                    lItem.OnRenderClearOldRange()
                     lItem.OnRender(iMode = BExRenderMode.Full)
                     lItem.RaiseRendered()
                 Catch ex As BExItem.DeleteMe
@@ -756,6 +769,7 @@ Public Class BExApplication
     ''' </summary>
     Public Sub CreateFromDeSer(ByVal iPage As BExDeSer_Page)
         pProperties.Deserialize(iPage.Properties)
+        pProperties.ApplicationMode = BExApplicationProperties.BExApplicationMode.Analysis
         If iPage.DataProviders IsNot Nothing Then
             For Each lDeSer As BExDeSer_DataProvider In iPage.DataProviders
                 lDeSer.ToDataProvider(Me)
@@ -775,7 +789,6 @@ Public Class BExApplication
         End If
         Dim lStored As String = PageDefinition
         If lStored IsNot Nothing AndAlso Not lStored.TrimStart.StartsWith("<") Then pUseCompression = True
-        pProperties.ApplicationMode = BExApplicationProperties.BExApplicationMode.Analysis
     End Sub
 
     ''' <summary>Copies an Excel style (its font, interior and borders) into the theme's style of the same name.</summary>

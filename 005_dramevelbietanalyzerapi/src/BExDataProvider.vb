@@ -284,6 +284,7 @@ Public Class BExDataProvider
     ''' iOverwrite; temporary views (for the web tools) are left out of the view lists.
     ''' </summary>
     Public Sub SaveView(ByVal iViewName As String, ByVal iText As String, ByVal iOverwrite As Boolean, ByVal iTemporary As Boolean)
+        If Not pOnline Then Refresh() ' a data provider of a workbook not yet refreshed reads its query and navigation first
         Dim lView As XmlElement = pRequest.WriteNavigation()
         BExRequest.Backend("SAVE_VIEW", "VIEW", iViewName, "TEXT", iText, "QUERY", pRequest.Query, "INFOCUBE", InfoCube, _
                            "OVERWRITE", If(iOverwrite, "X", ""), "TEMPORARY", If(iTemporary, "X", ""), "DEFINITION", lView.OuterXml)

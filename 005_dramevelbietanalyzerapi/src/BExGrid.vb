@@ -9,7 +9,6 @@ Public Class BExGrid
     Public Enum BExCellType
         NONE = 0
         TEXT = 1
-        CHA_VALUE = 1
         masterdataTextValue = 1
         KEY = 2
         CHA_KEY = 2
@@ -20,6 +19,7 @@ Public Class BExGrid
         DATACELL_HIERARCHY = 4
         hierarchy = 4
         DATACELL_HIERARCHYLEAF = 5
+        CHA_VALUE = 5
         CAPTION_VARIABLES = 6
         CHA_CAPTION = 6
         CAPTION_STRUCTURE = 7

@@ -131,26 +131,35 @@ Friend NotInheritable Class BExPlanning
             AddPlanRow(iDataProvider, lSelection, lSelection("KEYFIGURE"), CDbl(lChange.Value) - lOld)
         Next
         iDataProvider.ChangeLog.Clear()
+        ' Then the new lines typed into the items, once an interaction (the add-in resets NewLinesAsked).
+        If Not iDataProvider.ChangeLog.NewLinesAsked Then
+            iDataProvider.ChangeLog.NewLinesAsked = True
+            Dim lItem As BExItem = iDataProvider.Application.Items.Cast(Of BExItem).FirstOrDefault(Function(i) i.DataProvider Is iDataProvider)
+            If lItem IsNot Nothing Then lItem.ProcessNewLine()
+        End If
         iDataProvider.Invalidate()
     End Sub
 
     ''' <summary>
-    ''' Adds the new planning lines that the items handed over (BExParameter: name a characteristic or
-    ''' key figure, index the line, value), on the characteristic values all the facts share.
+    ''' Adds the new planning lines that the items handed over: per key figure cell n its NEW_VALUE n and
+    ''' the line's values #K_&lt;InfoObject&gt; n (a key; a structure's member) or #T_&lt;InfoObject&gt; n (a
+    ''' text), on the characteristic values all the facts share.
     ''' </summary>
     Private Shared Sub AddNewLines(ByVal iDataProvider As BExDataProvider, ByVal iLines As BExParameter)
-        Dim lLines As New SortedDictionary(Of Integer, Dictionary(Of String, String))
-        For Each lColumn As String In iDataProvider.Request.FactColumns.Keys
-            If Not iLines.Exist(lColumn) Then Continue For
-            For Each lEntry As DictionaryEntry In iLines.ItemList(lColumn)
-                If Not lLines.ContainsKey(CInt(lEntry.Key)) Then lLines(CInt(lEntry.Key)) = Selection(iDataProvider.Result, 0, 0)
-                lLines(CInt(lEntry.Key))(lColumn) = CStr(lEntry.Value)
+        For Each lEntry As DictionaryEntry In iLines.ItemList("NEW_VALUE")
+            Dim lLine As Dictionary(Of String, String) = Selection(iDataProvider.Result, 0, 0)
+            Dim lKeyFigure As String = Nothing
+            For Each lDimension As BExDimension In iDataProvider.Request.Dimensions
+                Dim lKey As String = CStr(If(iLines.ItemList("#K_" & lDimension.InfoObject)(lEntry.Key), "")).TrimStart("'"c)
+                Dim lText As String = CStr(If(iLines.ItemList("#T_" & lDimension.InfoObject)(lEntry.Key), "")).TrimStart("'"c)
+                If lText <> "" Then lKey = lDimension.Members.Cast(Of BExMember).Where(Function(m) m.Text = lText).Select(Function(m) m.ElementUID).DefaultIfEmpty(lText).First
+                If lDimension.IsStructure AndAlso lDimension.Members(lKey) IsNot Nothing Then
+                    lKeyFigure = lDimension.Members(lKey).pKeyFigure
+                ElseIf lKey <> "" Then
+                    lLine(lDimension.InfoObject) = lKey
+                End If
             Next
-        Next
-        For Each lLine As Dictionary(Of String, String) In lLines.Values
-            For Each lKeyFigure As String In lLine.Keys.Where(Function(k) iDataProvider.Request.KeyFigure(k) IsNot Nothing).ToList
-                AddPlanRow(iDataProvider, lLine, lKeyFigure, BExCondition.Number(lLine(lKeyFigure)))
-            Next
+            If lKeyFigure IsNot Nothing Then AddPlanRow(iDataProvider, lLine, lKeyFigure, BExCondition.Number(CStr(lEntry.Value)))
         Next
         iDataProvider.Invalidate()
     End Sub

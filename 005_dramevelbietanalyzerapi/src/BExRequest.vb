@@ -112,6 +112,7 @@ Public Class BExRequest
             iInfoCube = pDefinition.GetAttribute("INFOCUBE")
         Else
             pDefinition = Nothing
+            If iInfoCube = "" AndAlso iQuery.StartsWith("!!") Then iInfoCube = iQuery.Substring(3) ' "!!A<InfoProvider>" names it
         End If
         pInfoProvider = Backend("GET_INFOPROVIDER", "INFOCUBE", iInfoCube)
         If pDefinition Is Nothing Then pDefinition = DefaultDefinition()

@@ -551,13 +551,13 @@ Public Class BExResult
             Dim lNode As BExHierarchy.Node = lDimension.CurrentHierarchy.Find(lKey)
             pGrid.NodeIobjnms(iX, iY) = lNode.Iobjnm
             pGrid.TLevels(iX, iY) = lNode.Level - 1
-            pGrid.Types(iX, iY) = If(lNode.Children.Count > 0, BExGrid.BExCellType.DATACELL_HIERARCHY, BExGrid.BExCellType.TEXT)
+            pGrid.Types(iX, iY) = If(lNode.Children.Count > 0, BExGrid.BExCellType.DATACELL_HIERARCHY, BExGrid.BExCellType.DATACELL_HIERARCHYLEAF)
             If lNode.Children.Count > 0 Then
                 lStyle = "SAPBEXHLevel" & CStr(Math.Min(lNode.Level - 1, 3))
                 If iLine.First Then pSymbols.Add(New BExSymbol(If(iTuple.NodeStates(lIndex) = 1, BExSymbol.SymbolType.HIERARCHY_POSITIVE_NODE, BExSymbol.SymbolType.HIERARCHY_NEGATIVE_NODE), iX, iY, iAxis, lKey, lKey, "", lNode.Level))
             End If
         Else
-            pGrid.Types(iX, iY) = If(iLine.Part = "K", BExGrid.BExCellType.KEY, BExGrid.BExCellType.TEXT)
+            pGrid.Types(iX, iY) = If(iLine.Part = "K", BExGrid.BExCellType.KEY, BExGrid.BExCellType.DATACELL_HIERARCHYLEAF)
         End If
         pFormats.Add(lStyle, "", "T", iX, iY)
     End Sub
@@ -596,10 +596,15 @@ Public Class BExResult
         pTextElements.Add("SYUSER", "Current User", If(lConnection Is Nothing, "", lConnection.BWUser), lGeneral)
         pTextElements.Add("SYUZEIT", "Last Refreshed", Date.Now.ToString, lGeneral)
         pTextElements.Add("ROLLUPTIME", "Status of Data", pRequest.InfoProvider.GetAttribute("LOADTIME"), lGeneral)
-        pTextElements.Add("VIEWNAME", "Query View Technical Name", pRequest.DataProvider.View, lGeneral)
-        pTextElements.Add("VIEWTXT", "Query View Description", pRequest.DataProvider.ViewText, lGeneral)
         For Each lDimension As BExDimension In pRequest.Dimensions
             If lDimension.Filters.Count > 0 Then pTextElements.Add(lDimension.InfoObject, lDimension.Text, lDimension.GetFilterText(0), BExTextElement.BExSymbolType.NotDefined)
+        Next
+        ' Each variable of the query twice: its values as texts (VARIABLE_) and as keys (VARVALUE_).
+        For Each lElement As Xml.XmlElement In lDefinition.SelectNodes("VARIABLE")
+            Dim lVariable As variables.BExVariable = CType(pRequest.DataProvider.VariableContainer.SingleVariables(lElement.GetAttribute("VNAM")), variables.BExVariable)
+            Dim lDimension As BExDimension = pRequest.Dimensions(lVariable.InfoObject)
+            pTextElements.Add("VARIABLE_" & lVariable.Name, lVariable.Text, String.Join("; ", lVariable.Values.Select(Function(l) lDimension.ValueText(l.LowExt) & If(l.HighExt = "", "", " - " & lDimension.ValueText(l.HighExt)))), BExTextElement.BExSymbolType.NotDefined, BExTextElement.BExValueType.Variables)
+            pTextElements.Add("VARVALUE_" & lVariable.Name, lVariable.Text, String.Join("; ", lVariable.Values.Select(Function(l) l.LowExt & If(l.HighExt = "", "", " - " & l.HighExt))), BExTextElement.BExSymbolType.NotDefined, BExTextElement.BExValueType.Variable_values)
         Next
     End Sub
 #End Region

@@ -4,7 +4,7 @@ Public Class BExTextElement
     Public Enum BExSymbolType
         General = 0
         NotDefined = 1
-        Constant = 2
+        Constant = General ' the query's own texts (author, key date, ...), which the properties dialog lists as constants
     End Enum
 
     Public Enum BExValueType

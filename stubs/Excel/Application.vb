@@ -47,6 +47,8 @@ Public Class Application
         Dialogs = New Dialogs(Me)
         Window = New MainWindow(Me)
         DeskHwnd = User32.StandInWindow(0, User32.StandInWindow(Hwnd, 0, "XLMAIN", Caption), "XLDESK", "")
+        ' Its macro projects are open to programs (the trust setting "access to the VBA project object model"), kept where Excel keeps it.
+        Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & Version & "\Excel\Security", "AccessVBOM", 1)
     End Sub
 
 #Region "Settings"
@@ -347,6 +349,13 @@ Public Class Application
                 Finally
                     pCaller = lOldCaller
                 End Try
+            Next
+        Next
+        ' A workbook's own macro ("Module.Name" or "Name"): its calls into the macro workbooks run (CodeModule.Run).
+        Dim lDot As Integer = lName.IndexOf("."c)
+        For Each lBook In lBooks
+            For Each lModule In lBook.VBProject.Modules
+                If (lDot < 0 OrElse String.Equals(lModule.Name, lName.Substring(0, lDot), StringComparison.OrdinalIgnoreCase)) AndAlso lModule.CodeModule.Run(lName.Substring(lDot + 1), lBook) Then Return Nothing
             Next
         Next
         Throw ExcelError.Com("Cannot run the macro '" & iMacro & "'. The macro may not be available in this workbook.")

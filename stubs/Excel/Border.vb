@@ -20,6 +20,16 @@ Public Class Border
         End Set
     End Property
 
+    ''' <summary>The workbook whose palette gives Color (a style's border).</summary>
+    Friend Palette As Workbook
+
+    ''' <summary>The line's colour from the palette (black when automatic).</summary>
+    Public ReadOnly Property Color As Integer
+        Get
+            Return Workbook.PaletteColor(Palette, ColorIndex, 0)
+        End Get
+    End Property
+
     Public Property LineStyle As Integer
         Get
             Return If(pCells Is Nothing OrElse pCells.Count = 0, pLineStyle, pCells(0).LineStyle)

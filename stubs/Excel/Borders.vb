@@ -4,6 +4,8 @@
 ''' </summary>
 Public Class Borders
     Friend ReadOnly Edges As New Dictionary(Of Integer, Border)
+    ''' <summary>The workbook whose palette gives the edges' colours (a style's).</summary>
+    Friend Palette As Workbook
     Private ReadOnly pCells As List(Of Borders)
 
     Friend Sub New(Optional ByVal iCells As List(Of Borders) = Nothing)
@@ -14,7 +16,7 @@ Public Class Borders
         Get
             If Index < 5 OrElse Index > 12 Then Throw ExcelError.Com("Unable to get the Item property of the Borders class")
             If pCells IsNot Nothing Then Return New Border(pCells.Select(Function(b) b(Index)).ToList())
-            If Not Edges.ContainsKey(Index) Then Edges(Index) = New Border()
+            If Not Edges.ContainsKey(Index) Then Edges(Index) = New Border() With {.Palette = Palette}
             Return Edges(Index)
         End Get
     End Property

@@ -42,7 +42,7 @@ Friend NotInheritable Class Calculator
     End Sub
 
     ''' <summary>The arguments of a call, split at commas or semicolons outside quotes.</summary>
-    Private Shared Function SplitArguments(ByVal iText As String) As List(Of String)
+    Friend Shared Function SplitArguments(ByVal iText As String) As List(Of String)
         Dim lArgs As New List(Of String)
         If iText.Trim() = "" Then Return lArgs
         Dim lStart As Integer = 0, lQuoted As Boolean = False

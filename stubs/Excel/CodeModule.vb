@@ -25,6 +25,27 @@ Public Class CodeModule
     End Sub
 
     ''' <summary>
+    ''' Runs the Sub iName of the module, when it has one, as far as the stand-in runs a workbook's
+    ''' own macros: Dim lines, "Set x = Application.Run(...)" and "Call x.Member(...)" with text in
+    ''' quotes, Parent.Name (the workbook's name) or ThisWorkbook as arguments. Any other statement
+    ''' raises Excel's error: the stand-in runs no other VBA.
+    ''' </summary>
+    Friend Function Run(ByVal iName As String, ByVal iWorkbook As Workbook) As Boolean
+        Dim lStart As Integer = LineList.FindIndex(Function(l) Regex.IsMatch(l, "^\s*(Public\s+)?Sub\s+" & Regex.Escape(iName) & "\s*\(", RegexOptions.IgnoreCase))
+        If lStart < 0 Then Return False
+        Dim lObjects As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {{"Application", iWorkbook.Application}}
+        For Each lLine In LineList.Skip(lStart + 1).Select(Function(l) l.Trim()).TakeWhile(Function(l) Not l.StartsWith("End Sub", StringComparison.OrdinalIgnoreCase))
+            If lLine = "" OrElse lLine.StartsWith("Dim ", StringComparison.OrdinalIgnoreCase) Then Continue For
+            Dim m As Match = Regex.Match(lLine, "^(?:Set\s+(\w+)\s*=|Call)\s*(\w+)\.(\w+)\((.*)\)$", RegexOptions.IgnoreCase)
+            If Not m.Success OrElse Not lObjects.ContainsKey(m.Groups(2).Value) Then Throw ExcelError.Com("The stand-in runs no such macro statement: " & lLine)
+            Dim lArgs() As Object = Calculator.SplitArguments(m.Groups(4).Value).Select(Function(a) If(a.StartsWith(""""), a.Trim(""""c), If(String.Equals(a, "Parent.Name", StringComparison.OrdinalIgnoreCase), CObj(iWorkbook.Name), iWorkbook))).ToArray()
+            Dim lResult As Object = CompilerServices.NewLateBinding.LateGet(lObjects(m.Groups(2).Value), Nothing, m.Groups(3).Value, lArgs, Nothing, Nothing, Nothing)
+            If m.Groups(1).Success Then lObjects(m.Groups(1).Value) = lResult
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Whether the text occurs from StartLine/StartColumn to EndLine/EndColumn (-1: to the
     ''' end); on success the four positions are moved onto the match.
     ''' </summary>

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Excel stand-in: a button (Type 1) or popup (Type 10) on a command bar. Clicking it runs its
-''' OnAction macro, with Application.Caller giving {its index, the bar's name}; a popup runs
+''' OnAction macro, with Application.Caller giving {its position, the bar's name}; a popup runs
 ''' its OnAction when it opens.
 ''' </summary>
 Public Class CommandBarControl
@@ -30,6 +30,14 @@ Public Class CommandBarControl
     Public ReadOnly Property Index As Integer
         Get
             Return pBar.Controls.Items.IndexOf(Me) + 1
+        End Get
+    End Property
+
+    ''' <summary>Its position as Application.Caller gives it: the visible entries up to it, each group separator counting as one.</summary>
+    Friend ReadOnly Property Position As Integer
+        Get
+            Dim lVisible = pBar.Controls.Items.Take(Index).Where(Function(c) c.Visible)
+            Return lVisible.Count() + lVisible.Skip(1).Count(Function(c) c.BeginGroup)
         End Get
     End Property
 
@@ -66,7 +74,7 @@ Public Class CommandBarControl
             Return False
         End If
         Program.Log("clicked '" & Caption & "'" & If(OnAction = "", "", " (" & OnAction & ")"))
-        If OnAction <> "" Then pBar.Bars.Application.RunMacro(OnAction, New Object() {}, New Object() {Index, pBar.Name})
+        If OnAction <> "" Then pBar.Bars.Application.RunMacro(OnAction, New Object() {}, New Object() {Position, pBar.Name})
         Return True
     End Function
 End Class

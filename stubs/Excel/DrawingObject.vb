@@ -79,10 +79,13 @@ Public Class DrawingObject
         End Set
     End Property
 
-    Public ReadOnly Property Placement As Integer
+    Public Property Placement As Integer
         Get
             Return pShape.Placement
         End Get
+        Set(ByVal value As Integer)
+            pShape.Placement = value
+        End Set
     End Property
 
     Public Property Caption As String
@@ -167,6 +170,7 @@ Public Class DrawingObject
             Return pShape.ControlValue
         End Get
         Set(ByVal value As Integer)
+            If value = -1 OrElse value = 0 Then value = If(value = -1, 1, -4146) ' True / False, which Excel takes as xlOn / xlOff
             pShape.ControlValue = value
             If pShape.Kind = ShapeKind.OptionButton AndAlso value = 1 Then
                 Dim lGroup As Shape = GroupOf(pShape)

@@ -10,6 +10,15 @@ Public Class Font
     Public Property Subscript As Boolean
     Public Property Superscript As Boolean
     Public Property ColorIndex As Integer = -4105
+    ''' <summary>The workbook whose palette gives Color (a style's font).</summary>
+    Friend Palette As Workbook
+
+    ''' <summary>The font's colour from the palette (black when automatic).</summary>
+    Public ReadOnly Property Color As Integer
+        Get
+            Return Workbook.PaletteColor(Palette, ColorIndex, 0)
+        End Get
+    End Property
 
     Friend Sub CopyFrom(ByVal iFont As Font)
         Name = iFont.Name : Size = iFont.Size : Bold = iFont.Bold : Italic = iFont.Italic

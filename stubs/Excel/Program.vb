@@ -22,7 +22,6 @@ Public Module Program
             If lLine Is Nothing Then Exit Do
             Console.Out.Flush()
         Loop
-        If pUiThread.IsAlive Then Environment.Exit(1) ' a dialog still waits: the input has ended without an answer
         Return 0
     End Function
 
@@ -32,9 +31,14 @@ Public Module Program
     ''' builds, found from the stand-in's own folder) and opens a new workbook, as Excel does.
     ''' </summary>
     Public Function Start(Optional ByVal iMacroWorkbook As String = Nothing) As Application
+        If pUiThread IsNot Nothing Then EndExcel()
         If pUiThread IsNot Nothing AndAlso pUiThread.IsAlive Then Throw New InvalidOperationException("Excel is running")
         ' Windows hands every process its TEMP folder; the add-in keeps its files under it.
         If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar))
+        If pUiThread Is Nothing Then
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() EndExcel()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() EndExcel()
+        End If
         Dim lReady As New ManualResetEvent(False)
         Dim lError As Exception = Nothing
         Dim lWaiting As Form = Nothing
@@ -71,6 +75,32 @@ Public Module Program
         If lError IsNot Nothing AndAlso lWaiting Is Nothing Then Throw New InvalidOperationException("Excel could not start: " & lError.Message, lError)
         Return Current
     End Function
+
+    ''' <summary>
+    ''' Ends Excel as a user who gives up: the dialogs that wait are closed as their close box
+    ''' does, the workbooks count as saved, and Excel quits; at last every window is closed. Start
+    ''' does it to an Excel that an earlier run left, and so does the end of the process (or of the
+    ''' application domain that a test host unloads): Mono does not end a process whose window
+    ''' thread waits in a dialog.
+    ''' </summary>
+    Private Sub EndExcel()
+        For i As Integer = 1 To 20
+            If Not pUiThread.IsAlive Then Return
+            Dim lLast As Boolean = i > 10
+            Current.Window.BeginInvoke(New Action(Sub()
+                                                      Dim lForm As Form = UserActions.ModalForm()
+                                                      If lLast Then
+                                                          For Each lForm In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToArray() : lForm.Close() : Next
+                                                      ElseIf lForm IsNot Nothing Then
+                                                          lForm.Close()
+                                                      Else
+                                                          For Each lBook In Current.Workbooks.Items : lBook.Saved = True : Next
+                                                          Current.Quit()
+                                                      End If
+                                                  End Sub))
+            pUiThread.Join(200)
+        Next
+    End Sub
 
     ''' <summary>The macro workbook built in the same configuration (bin/Debug/net48) in a folder above the stand-in's own.</summary>
     Private Function DefaultMacroWorkbook() As String

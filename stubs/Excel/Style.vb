@@ -7,6 +7,7 @@ Public Class Style
     Friend Sub New(ByVal iWorkbook As Workbook, ByVal iName As String)
         pWorkbook = iWorkbook
         Name = iName
+        Font.Palette = iWorkbook : Interior.Palette = iWorkbook : Borders.Palette = iWorkbook
     End Sub
 
     Public ReadOnly Property Name As String

@@ -16,7 +16,7 @@ Friend NotInheritable Class UserActions
         "drag <cell> <cell>             drag with the left mouse button from a cell to another" & vbLf &
         "print [<sheet>]                the used range and shapes of a sheet as text" & vbLf &
         "open <file> | save [<file>] | close | quit" & vbLf &
-        "form | fill <field> <value> | press <button>   the open dialog: its fields, fill one, press a button"
+        "form | fill <field> <value> | press <button>   the open dialog: its fields, fill one (a tab: its page; a grid: <row> <column> <value>), press a button"
 
     Friend Shared Sub Perform(ByVal iExcel As Application, ByVal iLine As String)
         Dim lSpace As Integer = iLine.IndexOf(" "c)
@@ -152,7 +152,7 @@ Friend NotInheritable Class UserActions
                 Program.Log("'" & lControl.Caption & "' is disabled")
                 Return
             End If
-            If lControl.OnAction <> "" Then iExcel.RunMacro(lControl.OnAction, New Object() {}, New Object() {lControl.Index, lBar.Name})
+            If lControl.OnAction <> "" Then iExcel.RunMacro(lControl.OnAction, New Object() {}, New Object() {lControl.Position, lBar.Name})
             lBar = lControl.SubBar
         Next
     End Sub
@@ -220,7 +220,7 @@ Friend NotInheritable Class UserActions
     Private Shared Function FindControl(ByVal iText As String, ByRef eRest As String) As Control
         Dim lForm As Form = ActiveForm()
         If lForm Is Nothing Then Return Nothing
-        Dim lKeys As Func(Of Control, IEnumerable(Of String)) = Function(c) {c.Name, c.Text.Replace("&", ""), c.AccessibleName}
+        Dim lKeys As Func(Of Control, IEnumerable(Of String)) = Function(c) {If(c.Name = "", c.GetType().Name, c.Name), c.Text.Replace("&", ""), c.AccessibleName} ' a field without a name (an input box's): its kind
         Dim lBest As Control = Nothing, lBestKey As String = ""
         For Each c In AllControls(lForm).OrderBy(Function(x) If(x.Visible, 0, 1))
             For Each k In lKeys(c)
@@ -242,14 +242,24 @@ Friend NotInheritable Class UserActions
         Program.Log("dialog '" & lForm.Text & "'")
         Dim lMessage As Object = lForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(lForm) ' a message box draws its text
         If lMessage IsNot Nothing Then Program.Log("  " & CStr(lMessage).Replace(vbCr, vbLf).Replace(vbLf, vbLf & "  "))
-        For Each c In AllControls(lForm).Where(Function(x) x.Visible AndAlso (TypeOf x Is ButtonBase OrElse TypeOf x Is TextBoxBase OrElse TypeOf x Is ListControl OrElse TypeOf x Is Label OrElse TypeOf x Is NumericUpDown OrElse TypeOf x Is ListView))
+        For Each c In AllControls(lForm).Where(Function(x) x.Visible AndAlso (TypeOf x Is ButtonBase OrElse TypeOf x Is TextBoxBase OrElse TypeOf x Is ListControl OrElse TypeOf x Is Label OrElse TypeOf x Is NumericUpDown OrElse TypeOf x Is ListView OrElse TypeOf x Is TabControl OrElse TypeOf x Is DataGrid))
             Dim lState As String = If(TypeOf c Is CheckBox, If(CType(c, CheckBox).Checked, " [on]", " [off]"), If(TypeOf c Is RadioButton, If(CType(c, RadioButton).Checked, " [on]", " [off]"), ""))
-            If TypeOf c Is ComboBox Then lState = " [" & String.Join(", ", CType(c, ComboBox).Items.Cast(Of Object)()) & "]"
+            If TypeOf c Is ComboBox Then lState = " [" & String.Join(", ", CType(c, ComboBox).Items.Cast(Of Object)().Select(AddressOf CType(c, ComboBox).GetItemText)) & "]"
             If TypeOf c Is ListView Then lState = " [" & String.Join(", ", CType(c, ListView).Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(": ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(t) t.Text)))) & "]"
-            If TypeOf c Is ListBox Then lState = " [" & String.Join(", ", CType(c, ListBox).Items.Cast(Of Object)()) & "]"
+            If TypeOf c Is TabControl Then lState = " [" & String.Join(", ", CType(c, TabControl).TabPages.Cast(Of TabPage)().Select(Function(t) t.Text)) & "]"
+            If TypeOf c Is DataGrid Then lState = " [" & String.Join(", ", GridRows(CType(c, DataGrid))) & "]"
+            If TypeOf c Is ListBox Then lState = " [" & String.Join(", ", CType(c, ListBox).Items.Cast(Of Object)().Select(AddressOf CType(c, ListBox).GetItemText)) & "]"
             Program.Log("  " & c.GetType().Name & " " & c.Name & " '" & c.Text & "'" & lState & If(c.Enabled, "", " (disabled)"))
         Next
     End Sub
+
+    ''' <summary>The rows of a grid's data, the cells of a row joined by ": ".</summary>
+    Private Shared Function GridRows(ByVal iGrid As DataGrid) As IEnumerable(Of String)
+        If iGrid.DataSource Is Nothing Then Return New String() {}
+        Dim lRows As CurrencyManager = CType(iGrid.BindingContext(iGrid.DataSource, iGrid.DataMember), CurrencyManager)
+        Dim lColumns = lRows.GetItemProperties().Cast(Of ComponentModel.PropertyDescriptor)()
+        Return Enumerable.Range(0, lRows.Count).Select(Function(r) String.Join(": ", lColumns.Select(Function(p) Convert.ToString(p.GetValue(lRows.List(r))))))
+    End Function
 
     Private Shared Sub Fill(ByVal iText As String)
         Dim lValue As String = ""
@@ -265,6 +275,19 @@ Friend NotInheritable Class UserActions
             CType(lControl, RadioButton).Checked = lOn
         ElseIf TypeOf lControl Is NumericUpDown Then
             CType(lControl, NumericUpDown).Value = CDec(lValue)
+        ElseIf TypeOf lControl Is TabControl Then
+            CType(lControl, TabControl).SelectedTab = CType(lControl, TabControl).TabPages.Cast(Of TabPage)().First(Function(t) String.Equals(t.Text.Replace("&", ""), lValue, StringComparison.OrdinalIgnoreCase))
+        ElseIf TypeOf lControl Is DataGrid Then ' "<row> <column> <value>": the cell takes the value, as the cell's editor writes it
+            Dim lCell() As String = lValue.Split({" "c}, 3)
+            CType(lControl, DataGrid)(CInt(lCell(0)), CInt(lCell(1))) = If(lCell.Length > 2, lCell(2), "")
+        ElseIf TypeOf lControl Is ListView OrElse TypeOf lControl Is CheckedListBox Then ' "<entry> on|off": the entry's check box
+            Dim lEntry As String = lValue.Substring(0, Math.Max(lValue.LastIndexOf(" "c), 0))
+            Dim lTick As Boolean = lValue.EndsWith(" on", StringComparison.OrdinalIgnoreCase)
+            If TypeOf lControl Is ListView Then
+                CType(lControl, ListView).Items.Cast(Of ListViewItem)().First(Function(i) i.Text = lEntry).Checked = lTick
+            Else
+                CType(lControl, CheckedListBox).SetItemChecked(CType(lControl, CheckedListBox).FindString(lEntry), lTick) ' the first entry that starts so
+            End If
         ElseIf TypeOf lControl Is ListControl AndAlso CallByName(lControl, "FindStringExact", CallType.Method, lValue) >= 0 Then
             CType(lControl, ListControl).SelectedIndex = CInt(CallByName(lControl, "FindStringExact", CallType.Method, lValue))
         Else

@@ -102,6 +102,11 @@ Public Class Workbook
         End Set
     End Property
 
+    ''' <summary>The palette colour of a ColorIndex in iWorkbook, iDefault for an automatic one or without a workbook.</summary>
+    Friend Shared Function PaletteColor(ByVal iWorkbook As Workbook, ByVal iColorIndex As Integer, ByVal iDefault As Integer) As Integer
+        Return If(iWorkbook IsNot Nothing AndAlso iColorIndex >= 1 AndAlso iColorIndex <= 56, iWorkbook.pColors(iColorIndex - 1), iDefault)
+    End Function
+
     ''' <summary>The 56 palette colours (1-based), or one of them.</summary>
     Public Property Colors(Optional ByVal Index As Object = Nothing) As Object
         Get
@@ -208,7 +213,7 @@ Public Class Workbook
 
     Public Sub SaveAs(ByVal Filename As String, Optional ByVal FileFormat As Object = Nothing)
         If pApplication.OnWorkbookBeforeSave(Me, False) Then Return
-        Dim lPath As String = IO.Path.GetFullPath(Filename)
+        Dim lPath As String = IO.Path.GetFullPath(Filename.Replace("\"c, "/"c)) ' a Windows path (as the add-in builds them) works too
         If FileFormat IsNot Nothing Then
             Me.FileFormat = CInt(FileFormat)
         Else

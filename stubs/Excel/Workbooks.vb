@@ -31,7 +31,7 @@ Public Class Workbooks
 
     ''' <summary>Opens a workbook file (the stand-in's own format); a workbook already open under that name is activated.</summary>
     Public Function Open(ByVal Filename As String) As Workbook
-        Dim lPath As String = IO.Path.GetFullPath(Filename)
+        Dim lPath As String = IO.Path.GetFullPath(Filename.Replace("\"c, "/"c)) ' a Windows path (as the add-in builds them) works too
         Dim lOpen As Workbook = Find(IO.Path.GetFileName(lPath))
         If lOpen IsNot Nothing Then
             pApplication.Activate(lOpen)

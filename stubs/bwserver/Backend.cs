@@ -50,7 +50,9 @@ namespace BwServer
         public static IDictionary<string, string> Logon(IDictionary<string, string> parameters)
         {
             Func<string, string> get = k => parameters.ContainsKey(k) ? parameters[k] ?? "" : "";
-            BackendUser user = BackendUser.Check(get("CLIENT"), get("USER"), get("PASSWD"));
+            BackendUser user = get("PASSWD").Length == 0 && get("MYSAPSSO2").Length > 0
+                ? BackendUser.FromTicket(get("MYSAPSSO2"))
+                : BackendUser.Check(get("CLIENT"), get("USER"), get("PASSWD"));
             var confirmed = new Dictionary<string, string>
             {
                 { "USER", user.Name }, { "CLIENT", user.Client },

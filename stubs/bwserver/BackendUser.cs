@@ -1,4 +1,5 @@
-// Backend stand-in: the users (data/users.txt) and the passwords they changed (passwords.txt in the store).
+// Backend stand-in: the users (data/users.txt), the passwords they changed (passwords.txt in the store) and
+// the logon tickets it trusts (data/tickets.txt).
 using System;
 using System.IO;
 using System.Linq;
@@ -45,6 +46,18 @@ namespace BwServer
             if (user == null || user.Password != password)
             {
                 throw new RfcLogonException("Name or password is incorrect (repeat logon)");
+            }
+            return user;
+        }
+
+        // A logon ticket stands for its client and user: the tickets this backend trusts are in data/tickets.txt.
+        public static BackendUser FromTicket(string ticket)
+        {
+            string[] row = Backend.ReadTable(Path.Combine(Backend.DataFolder, "tickets.txt")).FirstOrDefault(r => r[0] == ticket);
+            BackendUser user = row == null ? null : Find(row[1], row[2]);
+            if (user == null)
+            {
+                throw new RfcLogonException("The logon ticket is not valid");
             }
             return user;
         }

@@ -39,10 +39,11 @@ namespace BwServer
             return int.TryParse(systemNumber, out a) && int.TryParse(destination.SystemNumber, out b) && a == b;
         }
 
-        // Rows of a data file whose first column is the caller's system number, without that column.
+        // Rows of a data file whose first column is the caller's system number, without that column; the store's
+        // file of the same name adds the rows an administrator set (e.g. the switches of the property bag).
         private static List<string[]> SystemRows(string file, RfcDestination destination)
         {
-            return Backend.ReadTable(Path.Combine(Backend.DataFolder, file))
+            return Backend.ReadTable(Path.Combine(Backend.DataFolder, file)).Concat(Backend.ReadTable(Path.Combine(Backend.StoreFolder, file)))
                 .Where(r => SameSystem(r[0], destination)).Select(r => r.Skip(1).ToArray()).ToList();
         }
 

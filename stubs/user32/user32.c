@@ -6,6 +6,7 @@
    top menu down, joined by "/"). Handles and procedure handles are small integers, as the
    add-in passes them in 32 bits. Built into libuser32.so; Mono maps "user32" to it. */
 #include <stdint.h>
+#include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
@@ -111,6 +112,7 @@ static int set_window_long(int hwnd, int index, intptr_t value)
     if (!w || index != GWL_WNDPROC) return 0;
     int previous = w->proc;
     w->proc = procedure_handle(value);
+    if (getenv("USER32_DEBUG")) fprintf(stderr, "setwindowlong %d -> %d (was %d)\n", hwnd, w->proc, previous);
     return previous;
 }
 
@@ -129,6 +131,7 @@ int SendMessageA(int hwnd, int msg, int wparam, int lparam)
     struct window *w = window_of(hwnd);
     if (msg == WM_LBUTTONDOWN) button_down = 1;
     if (msg == WM_LBUTTONUP) button_down = 0;
+    if (getenv("USER32_DEBUG")) fprintf(stderr, "send %d msg %x to proc %d\n", hwnd, msg, w ? w->proc : -1);
     return w ? CallWindowProcA(w->proc, hwnd, msg, wparam, lparam) : 0;
 }
 
@@ -202,8 +205,18 @@ static int chosen_id(int hmenu, const char *choice)
 
 /* The add-in asks for TPM_RETURNCMD: the id of the entry chosen, 0 when the menu is dismissed.
    The choice holds for this menu only. */
+#include <stdio.h>
+static void dump(int hmenu, int depth)
+{
+    struct menu *m = menu_of(hmenu);
+    for (int i = 0; m && i < m->count; i++) {
+        fprintf(stderr, "%*s%s [%d]\n", depth * 2, "", m->items[i].text, m->items[i].id);
+        if (m->items[i].flags & MF_POPUP) dump(m->items[i].id, depth + 1);
+    }
+}
 int TrackPopupMenu(int hmenu, int flags, int x, int y, int reserved, int hwnd, int rect)
 {
+    if (getenv("USER32_DEBUG")) dump(hmenu, 0);
     const char *choice = getenv("EXCEL_MENU_CHOICE");
     int id = choice ? chosen_id(hmenu, choice) : 0;
     unsetenv("EXCEL_MENU_CHOICE");

@@ -17,7 +17,7 @@ Public Class LifecycleTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Perform("quit")
+        If Perform("quit").Contains("'Save Workbook Before Close' waits") Then Perform("press No")
     End Sub
 
     ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
@@ -43,7 +43,7 @@ Public Class LifecycleTests
         Assert.NotNull(lConnect.Picture)
         Assert.Equal("BExAnalyzer.xla!MenuConnectionConnect", lConnect.OnAction)
         Assert.Equal(13, pExcel.CommandBars("BEx Design Toolbox").Controls.Count)
-        Assert.Equal("BExAnalyzer.xla!MenuOpen", pExcel.CommandBars("BEx Analysis Toolbox").Controls("BExOpen").OnAction)
+        Assert.Equal("BExAnalyzer.xla!MenuOpen", Entry("BExOpen").OnAction)
     End Sub
 
     <Fact>
@@ -74,13 +74,13 @@ Public Class LifecycleTests
 
     <Fact>
     Public Sub MenuAndToolbars_FollowTheConnectionAndDesignMode()
-        Dim lOpen As Excel.CommandBarControl = pExcel.CommandBars("BEx Analysis Toolbox").Controls("BExOpen")
+        Dim lOpen As Excel.CommandBarControl = Entry("BExOpen")
         Connect()
         Assert.False(Entry("BExAnalyzer.xla!MenuConnectionConnect").Visible)
         Assert.True(Entry("BExAnalyzer.xla!MenuConnectionDisconnect").Visible)
         Perform("button BEx Design Toolbox Design Mode")
         Assert.False(lOpen.Enabled)
-        Perform("button BEx Design Toolbox Design Mode")
+        Perform("button BEx Design Toolbox Exit Design Mode")
         Assert.True(lOpen.Enabled)
     End Sub
 

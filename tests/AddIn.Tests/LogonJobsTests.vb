@@ -13,59 +13,79 @@ Public Class LogonJobsTests
         pUser.Dispose()
     End Sub
 
-    ''' <summary>What a macro gets from CreateObject: the add-in's COM class.</summary>
+    ''' <summary>The add-in as a macro reaches it: the macro workbook's public BEx (its BExConnect).</summary>
     Private Shared Function BEx() As Object
-        Return CreateObject("dramevel.bi.et.analyzer.addin.BExConnect")
+        Return BExAnalyzer.ThisWorkbook.BEx
+    End Function
+
+    Private Function Macro(ByVal iMacro As Func(Of Object)) As Object
+        Return ToolsTests.UserAtExcel.Finished(pUser.RunMacro(iMacro))
     End Function
 
     <Fact>
-    Public Sub Macro_LogsOnWithParameters()
-        Dim lLogon As Object = ToolsTests.UserAtExcel.Finished(pUser.RunMacro(Function()
-                                                                                Dim lNCo3 As Object = BEx().ExcelInterface.NCo3Logon
-                                                                                lNCo3.User = "DEMO"
-                                                                                lNCo3.Password = "welcome"
-                                                                                lNCo3.System = "BWD"
-                                                                                lNCo3.ApplicationServer = "localhost"
-                                                                                lNCo3.SystemNumber = 0
-                                                                                lNCo3.Client = "001"
-                                                                                lNCo3.Language = "EN"
-                                                                                lNCo3.LogOn(0, True)
-                                                                                Return lNCo3
-                                                                            End Function))
-        Assert.True(CommunicationFactory.Connected)
-        Assert.Equal(1, lLogon.IsConnected)
-        Assert.Equal("DEMO", lLogon.User)
+    Public Sub Macro_LogsOnWithATicketHandedInTwoParts()
+        Dim lTicket As String = "TICKET-BWD-001-DEMO-2F9C41A7D05E8B36"
+        Assert.True(Macro(Function() BEx().ExcelInterface.LogOn("", "BWD", "localhost", 0, "EN", "001", "", "", lTicket.Substring(0, 20), "", False, lTicket.Substring(20))))
+        Assert.Equal("DEMO", CommunicationFactory.SAPConnection.BWUser)
     End Sub
 
-    Private Shared Function Tryy(ByVal f As Func(Of Boolean)) As String
-        Try
-            Return CStr(f())
-        Catch ex As Exception
-            Return "ex " & ex.InnerException.Message
-        End Try
-    End Function
+    <Fact>
+    Public Sub LogonDialog_WrongPassword_ShowsTheErrorAndLetsTheUserTryAgain()
+        Dim lAnswer As String = pUser.Connect("DEMO", "wrong") & pUser.Perform("form")
+        Assert.Contains("Name or password is incorrect", lAnswer)
+        Assert.False(CommunicationFactory.Connected)
+        pUser.Perform("press butOk")
+        pUser.Perform("press OK", "fill txtPassword welcome", "press butOk")
+        Assert.True(CommunicationFactory.Connected)
+    End Sub
 
     <Fact>
-    Public Sub Explore()
-        Dim lLog As String = ""
-        Dim lRun = pUser.RunMacro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "DEMO", "welcome", "BWD", "bwhost.example", 0, "001", "EN", "", ""))
-        lLog &= pUser.Perform("form")
-        lLog &= pUser.Perform("press OK", "form")
-        lLog &= "done: " & Tryy(Function() lRun.Wait(5000)) & " " & If(lRun.IsFaulted, lRun.Exception.ToString, If(lRun.IsCompleted, CStr(lRun.Result), "")) & vbLf
-        lLog &= "connected " & CommunicationFactory.Connected & vbLf
-        lRun = pUser.RunMacro(Function() BEx().ExcelInterface.LogOn("DEMO", "BWD", "localhost", 0, "EN", "001", "", ""))
-        lLog &= pUser.Perform("form")
-        lLog &= pUser.Perform("fill txtPassword welcome", "press butOk", "form")
-        lLog &= "done: " & Tryy(Function() lRun.Wait(5000)) & " " & If(lRun.IsFaulted, lRun.Exception.ToString, If(lRun.IsCompleted, CStr(lRun.Result), "")) & vbLf
-        lRun = pUser.RunMacro(Function()
-                                  Dim b = BEx()
-                                  Dim n = b.ExcelInterface.NCo3Logon
-                                  Return String.Join("|", {CStr(b.GetConnection().BWUser), CStr(b.IsPrecalculating), CStr(b.IsViaRRMX), CStr(b.ExcelInterface.IsNCo3), CStr(b.ExcelInterface.IsSaveClicked), CStr(n.IsConnected), n.BExCommunicationVersion, n.User, n.Client, n.Language, CStr(n.SystemNumber), n.System, n.ApplicationServer, n.SAPRouter, n.SAPRelease, n.HostName, CStr(n.TraceLevel), CStr(n.SNC), n.SNCName, CStr(n.RfcWithDialog), CStr(New BExComUserSettings().LaunchLegacyVersion)})
-                              End Function)
-        lLog &= "done: " & Tryy(Function() lRun.Wait(5000)) & " " & If(lRun.IsFaulted, lRun.Exception.ToString, If(lRun.IsCompleted, CStr(lRun.Result), "")) & vbLf
-        lRun = pUser.RunMacro(Function() BEx().DefaultBrowser)
-        lLog &= "done: " & Tryy(Function() lRun.Wait(5000)) & " " & If(lRun.IsFaulted, lRun.Exception.ToString, If(lRun.IsCompleted, CStr(lRun.Result), "")) & vbLf
-        IO.File.WriteAllText("/tmp/p2t/explore.txt", lLog)
+    Public Sub LogonDialog_InitialPassword_IsChangedBeforeTheLogon()
+        Assert.Contains("dialog 'Change Password' waits", pUser.Connect("NEWUSER", "initial"))
+        pUser.Perform("fill txtNewPassword secret7", "fill txtRepeatPassword secret7", "press butOK")
+        Assert.Equal("NEWUSER", CommunicationFactory.SAPConnection.BWUser)
+        pUser.Perform("menu BEx Analyzer/System Information", "press Disconnect")
+        Assert.True(Macro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "NEWUSER", "secret7", "BWD", "localhost", 0, "001", "EN", "", "")))
+    End Sub
+
+    <Fact>
+    Public Sub Macro_ReadsTheConnectionAndTheAddInState()
+        pUser.Connect()
+        Dim lState As String = Macro(Function()
+                                         Dim lBEx As Object = BEx()
+                                         Dim lConnection As Object = lBEx.GetConnection()
+                                         Return String.Join("|", lConnection.BWUser, lConnection.BWSystem, lBEx.ExcelInterface.IsNCo3, lBEx.IsPrecalculating, lBEx.IsViaRRMX,
+                                                            New BExComUserSettings().LaunchLegacyVersion)
+                                     End Function)
+        Assert.Equal("DEMO|BWD|True|False|False|False", lState)
+    End Sub
+
+    <Fact>
+    Public Sub BackendNotReached_ShowsTheServerError_AndLogsOff()
+        Dim lLogOn As Threading.Tasks.Task(Of Object) = pUser.RunMacro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "DEMO", "welcome", "BWD", "bwhost.invalid", 0, "001", "EN", "", ""))
+        Dim lAnswer As String = pUser.Perform("form")
+        Assert.Contains("dialog 'BW Server Error'", lAnswer)
+        Assert.Contains("Disconnected from back-end system", lAnswer)
+        pUser.Perform("press OK")
+        Assert.Throws(Of AggregateException)(Function() ToolsTests.UserAtExcel.Finished(lLogOn))
+        Assert.False(CommunicationFactory.Connected)
+    End Sub
+
+    <Fact>
+    Public Sub CriticalError_InDebugMode_TheUserMayKeepExcelRunning()
+        pUser.Connect()
+        Dim lKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SAP\BEx\Analyzer")
+        lKey.SetValue("DEBUG_FEATURE", "X")
+        Try
+            Dim lAnswer As String = pUser.Perform("menu BEx Analyzer/Tools/BEx Report Designer...", "form")
+            Assert.Contains("A critical program error has occurred.", lAnswer)
+            Assert.Contains("Kill Process?", lAnswer)
+            Assert.Contains("no dialog is open", pUser.Perform("press No", "form"))
+        Finally
+            lKey.DeleteValue("DEBUG_FEATURE")
+        End Try
+        Assert.Contains("dialog 'System Information' waits", pUser.Perform("menu BEx Analyzer/System Information"))
+        pUser.Perform("press Close")
     End Sub
 
 End Class

@@ -23,7 +23,7 @@ Public Class ThreadsAndClipAreaTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Excel.Program.Perform("quit")
+        If Excel.Program.Perform("quit").Contains("'Save Workbook Before Close' waits") Then Excel.Program.Perform("press No")
         CommunicationFactory.LogOff()
     End Sub
 

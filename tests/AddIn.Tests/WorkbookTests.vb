@@ -1,41 +1,271 @@
 Imports System.Threading.Tasks
+Imports Microsoft.Win32
 
+''' <summary>
+''' Opening, saving and closing workbooks (jobs B1-B13, B16, B17) and the analysis grid (H1): Excel
+''' (the stand-in) starts with the macro workbook, the user logs on and works the menu, the toolbar
+''' and the dialogs as the stand-in's action lines do; the sheet, the add-in's workbook and the
+''' backend store are checked. The query ZSALES_Q01 (Sales by Product) shows Product | | Revenue |
+''' Quantity with P100, P200, P300 and the overall result 6830 | 171.
+''' </summary>
 Public Class WorkbookTests
     Implements IDisposable
 
+    Private Const cOverallResult As String = "5: Overall Result |  | 6830 | 171"
     Private ReadOnly pExcel As Excel.Application
+    Private ReadOnly pStore As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
+        Environment.SetEnvironmentVariable("BWSERVER_STORE", pStore)
         pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
+        Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Perform("quit")
+        Dim lAnswer As String = Perform("quit")
+        For i As Integer = 1 To 5 ' unsaved workbooks: No; a message left open by a failed step: OK
+            If lAnswer.Contains("Excel has quit") Then Exit For
+            lAnswer = Perform(If(lAnswer.Contains("'Save Workbook Before Close' waits"), "press No", If(lAnswer.Contains(" waits"), "press OK", "quit")))
+        Next
     End Sub
 
+    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
     Private Shared Function Perform(ParamArray iActions() As String) As String
         Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
         Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
         Return lRun.Result
     End Function
 
-    <Fact>
-    Public Sub Debug_OpenQuery()
-        Dim lL As New Diagnostics.TextWriterTraceListener("/tmp/scratch/trace.txt")
-        Diagnostics.Trace.Listeners.Add(lL) : Diagnostics.Trace.AutoFlush = True
-        Dim s As String = Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
-        s &= Perform("menu BEx Analyzer/Open Query...", "fill txtTechName ZSALES_Q01", "press Open", "print")
-        Dim lApp As BExExcelApplication = BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False)
-        s &= "items " & lApp.Items.Count & " dps " & lApp.DataProviders.Count & vbLf
-        For Each dp As BExDataProvider In lApp.DataProviders
-            s &= dp.Name & " q=" & dp.Query & " assigned=" & dp.IsAssigned & vbLf
-            Dim g = dp.Result.Grid
-            s &= "grid " & g.Rows & "x" & g.Columns & vbLf
-        Next
-        For Each m As BExMessage In lApp.Messages
-            s &= "msg " & m.Text & vbLf
-        Next
-        IO.File.WriteAllText("/tmp/scratch/out.txt", s)
+    ''' <summary>Opens the query (by technical name in the Open Query dialog) and prints the sheet.</summary>
+    Private Shared Function OpenQuery(ByVal iQuery As String) As String
+        Return Perform("menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open", "print")
+    End Function
+
+    ''' <summary>Saves the active workbook as a new server workbook "My sales" and returns its id.</summary>
+    Private Function SaveAs() As String
+        Perform("menu BEx Analyzer/Save Workbook As...", "fill txtDescription My sales", "press btnOk")
+        Return Workbook.Properties.WorkbookId
+    End Function
+
+    ''' <summary>Opens the server workbook from the favourites of the Open Workbook dialog.</summary>
+    Private Shared Function OpenWorkbook(ByVal iId As String) As String
+        Return Perform("menu BEx Analyzer/Open Workbook...", "fill cmbView Favorites", "fill lstObjects My sales [" & iId & "]", "press Open", "print")
+    End Function
+
+    Private Function Store(ByVal iFile As String) As String
+        Dim lPath As String = IO.Path.Combine(pStore, iFile)
+        Return If(IO.File.Exists(lPath), IO.File.ReadAllText(lPath), "")
+    End Function
+
+    ''' <summary>Runs the action with a value of the add-in's registry key set, as the user's machine has it.</summary>
+    Private Shared Sub WithRegistry(ByVal iName As String, ByVal iValue As Object, ByVal iAction As Action)
+        Dim lKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\SAP\BEx\Analyzer")
+        Dim lOld As Object = lKey.GetValue(iName)
+        lKey.SetValue(iName, iValue)
+        Try
+            iAction()
+        Finally
+            If lOld Is Nothing Then lKey.DeleteValue(iName) Else lKey.SetValue(iName, lOld)
+        End Try
     End Sub
+
+    ''' <summary>The add-in's application of the active workbook.</summary>
+    Private ReadOnly Property Workbook As BExExcelApplication
+        Get
+            Return BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False)
+        End Get
+    End Property
+
+    ''' <summary>The shape of the add-in's icon with that command on the active sheet.</summary>
+    Private Function Icon(ByVal iCommand As String) As Object
+        Return Sheet.Shapes.Cast(Of Object).First(Function(s) BExShape.Item(CStr(s.Name), Workbook)?.Command = iCommand)
+    End Function
+
+    Private ReadOnly Property Sheet As Excel.Worksheet
+        Get
+            Return CType(pExcel.ActiveSheet, Excel.Worksheet)
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub OpenQuery_OpensTheDefaultWorkbook_WithTheQuerysGrid()
+        Assert.Contains(cOverallResult, OpenQuery("ZSALES_Q01"))
+        Assert.Equal("ZSALES_Q01.xlsm", pExcel.ActiveWorkbook.Name)
+        Assert.Equal("Sales by Product", pExcel.ActiveWorkbook.Windows(1).Caption)
+        Assert.IsType(Of BExItemGrid)(Workbook.Items("GRID_1"))
+        Assert.Equal("ZSALES_Q01", Workbook.DataProviders("DP_1").Query)
+    End Sub
+
+    <Fact>
+    Public Sub OpenQuery_AnInfoProviderOfTheInfoAreas_ShowsItsKeyFigures()
+        Perform("menu BEx Analyzer/Open Query...", "fill cmbView InfoAreas", "fill lstObjects Sales and Distribution [ZSD]", "press btnExpand", "fill lstObjects Sales [ZSALES]")
+        Dim lSheet As String = Perform("press Open", "print")
+        Assert.Contains("1: Revenue | Cost | Quantity", lSheet)
+        Assert.Contains("2: 12980 | 7788 | 325", lSheet)
+    End Sub
+
+    <Fact>
+    Public Sub Grid_DrawsTheResultWithItsStylesAndIcons_ASortIconSorts_ANewResultReplacesTheOld()
+        OpenQuery("ZSALES_Q01")
+        Assert.Equal("SAPBEXstdItem", Sheet.Range("A2").Style.Name)
+        Assert.Equal("SAPBEXstdData", Sheet.Range("C2").Style.Name)
+        Assert.Equal("SAPBEXresData", Sheet.Range("C5").Style.Name)
+        Assert.Equal("$C$1", Icon("SortValueAscending:REVENUE:1STRUC").TopLeftCell.Address)
+        Assert.Contains("2: P300 | Keyboard | 455 | 91", Perform("click " & CStr(Icon("SortValueAscending:REVENUE:1STRUC").Name), "print"))
+        Workbook.DataProviders("DP_1").Request.Dimensions("ZPRODUCT").Filters.SetFilterValues({"P100", "P200"}, False, False)
+        Dim lSheet As String = Perform("click " & CStr(Icon("SortValueDescending:REVENUE:1STRUC").Name), "print")
+        Assert.Contains("2: P100 | Laptop 14 | 4550 | 45", lSheet)
+        Assert.Contains("4: Overall Result |  | 6375 | 80", lSheet)
+        Assert.DoesNotContain("6830", lSheet)
+        Assert.Equal("$A$1:$D$4", CType(Workbook.Items("GRID_1"), BExItemGrid).Range.Address)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWorkbookAs_StoresItOnTheServer_InTheFavorites()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Assert.StartsWith(lId & vbTab & "My sales" & vbTab & "DEMO", Store("workbooks.txt"))
+        Assert.Contains("FAVORITES" & vbTab & "DEMO" & vbTab & "WORKBOOK" & vbTab & lId, Store("refs.txt"))
+        Assert.True(pExcel.ActiveWorkbook.Saved)
+    End Sub
+
+    <Fact>
+    Public Sub OpenWorkbook_FromTheServer_ShowsTheSavedWorkbook()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("close")
+        Assert.Contains(cOverallResult, OpenWorkbook(lId))
+        Assert.Equal("My sales.xlsm", pExcel.ActiveWorkbook.Name)
+        Assert.Equal(lId, Workbook.Properties.WorkbookId)
+    End Sub
+
+    <Fact>
+    Public Sub OpenWorkbookDirectInput_OpensTheWorkbookOfTheTypedId()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("close")
+        WithRegistry("ANA_OPEN_WORKBOOK_DIRECT_INPUT", "X",
+                     Sub() Assert.Contains("dialog 'Workbook ID Direct Input' waits", Perform("choose Open Workbook Direct Input", "button BEx Analysis Toolbox Open")))
+        Assert.Contains(cOverallResult, Perform("fill TextBox " & lId, "press OK", "print"))
+        Assert.Equal(lId, Workbook.Properties.WorkbookId)
+    End Sub
+
+    <Fact>
+    Public Sub History_ReopensTheQueryAndTheInfoProvider()
+        Dim lOld As Integer = BExUserSettings.MaximumHistoryEntries
+        Perform("menu BEx Analyzer/Global Settings", "fill nudMaxNumberOfObjects 5", "fill cbxDisplaySystemName off", "press btnOkay")
+        Try
+            OpenQuery("ZSALES_Q01")
+            OpenQuery("ZSALES_Q02")
+            Perform("menu BEx Analyzer/Open Query...", "fill cmbView InfoAreas", "fill lstObjects Sales and Distribution [ZSD]", "press btnExpand", "fill lstObjects Sales [ZSALES]", "press Open")
+            Assert.Contains(cOverallResult, Perform("choose Sales by Product", "button BEx Analysis Toolbox Open", "print"))
+            Assert.Contains("2: 12980 | 7788 | 325", Perform("choose Sales", "button BEx Analysis Toolbox Open", "print"))
+        Finally
+            BExUserSettings.MaximumHistoryEntries = lOld
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveWorkbook_StoresTheChangesAsTheNextRevision()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("type F1 remark", "menu BEx Analyzer/Save Workbook")
+        Assert.Contains(lId & vbTab & "My sales" & vbTab & "DEMO" & vbTab & "01" & vbTab, Store("workbooks.txt"))
+        Assert.Equal("2", Store("workbooks.txt").Split(vbTab(0))(5))
+        Assert.Contains("remark", IO.File.ReadAllText(IO.Path.Combine(pStore, "workbooks", lId & ".wb")))
+    End Sub
+
+    <Fact>
+    Public Sub SaveView_OfAWorkbookNotYetRefreshed_KeepsItsNavigation()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("close")
+        OpenWorkbook(lId)
+        Perform("select B2", "choose Save view...", "button BEx Analysis Toolbox Save", "fill txtDescription Products", "fill txtTechName ZPRODUCTS", "press btnOk")
+        Assert.Contains("QUERY=""ZSALES_Q01""", Store("views/ZPRODUCTS.xml"))
+        Assert.Contains(cOverallResult, OpenQuery("ZPRODUCTS"))
+        Assert.Equal("ZPRODUCTS", Workbook.DataProviders("DP_1").View)
+    End Sub
+
+    <Fact>
+    Public Sub PersonalizeWorkbook_StoresTheUsersOwnCopy()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("type F1 mine")
+        WithRegistry("BONUS_FEATURE", "X", Sub() Perform("choose Personalize Workbook", "button BEx Analysis Toolbox Save"))
+        Assert.Contains("mine", IO.File.ReadAllText(IO.Path.Combine(pStore, "workbooks", lId & ".DEMO.wb")))
+        Assert.DoesNotContain("mine", IO.File.ReadAllText(IO.Path.Combine(pStore, "workbooks", lId & ".wb")))
+    End Sub
+
+    <Fact>
+    Public Sub RemovePersonalizedWorkbook_DeletesTheUsersCopy()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        WithRegistry("BONUS_FEATURE", "X", Sub()
+                                                Perform("choose Personalize Workbook", "button BEx Analysis Toolbox Save")
+                                                Assert.True(IO.File.Exists(IO.Path.Combine(pStore, "workbooks", lId & ".DEMO.wb")))
+                                                Perform("choose Remove Personalized Workbook", "button BEx Analysis Toolbox Save")
+                                            End Sub)
+        Assert.False(IO.File.Exists(IO.Path.Combine(pStore, "workbooks", lId & ".DEMO.wb")))
+        Assert.True(IO.File.Exists(IO.Path.Combine(pStore, "workbooks", lId & ".wb")))
+    End Sub
+
+    <Fact>
+    Public Sub AssignToRole_PutsTheWorkbookIntoTheRole()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("choose Assign To Role...", "button BEx Analysis Toolbox Save", "fill lstObjects Sales Analyst [ZSALES_ANALYST]", "press btnOk")
+        Assert.Contains("ROLES" & vbTab & "ZSALES_ANALYST" & vbTab & "WORKBOOK" & vbTab & lId, Store("refs.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub SaveLocally_ThenOpen_BindsTheWorkbookWithItsDesign()
+        Dim lFile As String = IO.Path.Combine(pStore, "local.xlsm")
+        OpenQuery("ZSALES_Q01")
+        Assert.Contains("saved", Perform("save " & lFile))
+        Assert.Contains("GRID_1", IO.File.ReadAllText(lFile))
+        Assert.Contains("no dialog is open", Perform("close", "form"))
+        Assert.Null(BExExcelApplication.BExApplication("local.xlsm", False))
+        Assert.Contains(cOverallResult, Perform("open " & lFile, "print"))
+        Assert.Equal("ZSALES_Q01", Workbook.DataProviders("DP_1").Query)
+        Assert.IsType(Of BExItemGrid)(Workbook.Items("GRID_1"))
+    End Sub
+
+    <Fact>
+    Public Sub Close_AsksAboutUnsavedChanges_CancelKeepsTheWorkbook()
+        OpenQuery("ZSALES_Q01")
+        Assert.Contains("Do you want to save the changes you made to 'ZSALES_Q01.xlsm'?", Perform("close", "form"))
+        Perform("press Cancel")
+        Assert.Equal("ZSALES_Q01.xlsm", pExcel.ActiveWorkbook.Name)
+        Assert.Contains("closed ZSALES_Q01.xlsm", Perform("close", "press No"))
+        Assert.Null(BExExcelApplication.BExApplication("ZSALES_Q01.xlsm", False))
+    End Sub
+
+    <Fact>
+    Public Sub Password_ProtectedWorkbook_AsksForItBeforeDesignMode()
+        Dim lFile As String = IO.Path.Combine(pStore, "protected.xlsm")
+        OpenQuery("ZSALES_Q01")
+        Perform("menu BEx Analyzer/Design Toolbar/Workbook Settings", "fill cbxProtectWorkbook on", "fill tbxPassword secret", "fill tbxConfirmPassword secret", "press btnOk",
+                "menu BEx Analyzer/Design Toolbar/Exit Design Mode", "save " & lFile, "close", "open " & lFile)
+        Assert.Contains("dialog 'Password' waits", Perform("menu BEx Analyzer/Design Toolbar/Design Mode"))
+        Assert.Contains("Incorrect Password", Perform("fill txtPassword wrong", "press cmdOk", "form"))
+        Perform("press OK")
+        Assert.Equal(BExApplicationProperties.BExApplicationMode.Analysis, Workbook.Properties.ApplicationMode)
+        Perform("menu BEx Analyzer/Design Toolbar/Design Mode", "fill txtPassword secret", "press cmdOk")
+        Assert.Equal(BExApplicationProperties.BExApplicationMode.Design, Workbook.Properties.ApplicationMode)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultWorkbook_TheCurrentOne_OpensTheNextQuery()
+        OpenQuery("ZSALES_Q01")
+        Dim lId As String = SaveAs()
+        Perform("type J1 template", "menu BEx Analyzer/Save Workbook", "menu BEx Analyzer/Global Settings", "fill tabCtrlGlobalSettings Default Workbook",
+                "press btnUseCurrentAsDefaultWorkbook", "press btnOkay")
+        Assert.StartsWith("DEMO" & vbTab & lId, Store("defaultworkbooks.txt"))
+        Dim lSheet As String = OpenQuery("ZSALES_Q02")
+        Assert.Contains("1: Calendar Year | 2023 |  | 2024", lSheet)
+        Assert.Equal("template", CStr(Sheet.Range("J1").Value))
+        Assert.Equal("", Workbook.Properties.WorkbookId)
+    End Sub
+
 End Class

@@ -1,0 +1,310 @@
+Imports System.Threading.Tasks
+
+''' <summary>
+''' Navigation on the sheet (jobs E1-E28): Excel (the stand-in) starts with the macro workbook, the user
+''' logs on, opens a query into a new workbook and navigates as the stand-in's action lines do: right-click
+''' a cell and choose a context-menu entry, answer the dialogs, click, double-click, drag, type. The sheet
+''' is checked against sums worked out by hand from stubs/bwserver/data/olap (ZSALES.facts.txt; the
+''' queries filter the year 2024 unless said otherwise).
+''' </summary>
+Public Class NavigationTests
+    Implements IDisposable
+
+    Private ReadOnly pExcel As Excel.Application
+    Private ReadOnly pStore As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("BWSERVER_STORE", pStore)
+        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
+        Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Excel.Program.Choice = Nothing
+        Dim lAnswer As String = Perform("quit")
+        Do While lAnswer.Contains("'Save Workbook Before Close' waits")
+            lAnswer = Perform("press No")
+        Loop
+    End Sub
+
+    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
+    Private Shared Function Perform(ParamArray iActions() As String) As String
+        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
+        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
+        Return lRun.Result
+    End Function
+
+    ''' <summary>Opens the query into a new workbook (its analysis grid at A1) and returns the sheet's rows.</summary>
+    Private Shared Function Open(ByVal iQuery As String) As String
+        Perform("menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open")
+        Return Perform("print")
+    End Function
+
+    ''' <summary>Right-clicks the cell, takes the entry (captions from the top menu down, joined by "/") and returns the sheet's rows.</summary>
+    Private Shared Function Choose(ByVal iCell As String, ByVal iEntry As String) As String
+        Dim lAnswer As String = Perform("choose " & iEntry, "rightclick " & iCell)
+        Assert.True(Excel.Program.Choice Is Nothing, "no menu took '" & iEntry & "'")
+        Return lAnswer & Perform("print")
+    End Function
+
+    ''' <summary>Inserts an item of the Design Toolbox on the data provider DP_1 at the cell (in design mode) and goes back to analysis mode.</summary>
+    Private Shared Function Insert(ByVal iItem As String, ByVal iCell As String) As String
+        Return Perform("button BEx Design Toolbox Design Mode", "select " & iCell, "button BEx Design Toolbox Insert " & iItem,
+                       "fill drdnDataProviderName DP_1", "press OK", "button BEx Design Toolbox Exit Design Mode", "print")
+    End Function
+
+    Private ReadOnly Property Workbook As BExExcelApplication
+        Get
+            Return BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False)
+        End Get
+    End Property
+
+    Private ReadOnly Property Sheet As Excel.Worksheet
+        Get
+            Return CType(pExcel.ActiveSheet, Excel.Worksheet)
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub ContextMenu_NoChoiceRunsNothing_TheChosenEntryRunsItsCommand()
+        Dim lStart As String = Open("ZSALES_Q01")
+        Assert.Contains("2: P100 | Laptop 14 | 4550 | 45", lStart)
+        Perform("rightclick B2")
+        Assert.Equal(lStart, Perform("print"))
+        Dim lRows As String = Choose("B2", "Add Drilldown According To/Country")
+        Assert.Contains("2: P100 | Laptop 14 | Canada | 550 | 5", lRows)
+        Assert.Contains("7:  |  | Result | 4550 | 45", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub Back_UndoesTheLastStep_BackToStartShowsTheQuerysStart()
+        Dim lStart As String = Open("ZSALES_Q01")
+        Dim lDrilled As String = Choose("B2", "Add Drilldown According To/Country")
+        Assert.Contains("1: Product | P100 |", Choose("B2", "Swap Axes"))
+        Assert.Equal(lDrilled, Choose("B2", "Back One Navigation Step"))
+        Assert.Equal(lStart, Choose("B2", "Back to Start"))
+    End Sub
+
+    <Fact>
+    Public Sub DrillAcross_FromAKeyFigure_PutsTheCharacteristicOnTheColumns()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("C1", "Add Drilldown According To/Add Drilldown According to Country in Columns")
+        Assert.Contains("2: P100 | Laptop 14 | 550 | 1100 | 900 | 700 | 1300 | 4550 | 5 | 11 | 9 | 7 | 13 | 45", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveDrillDown_TakesTheCharacteristicOffTheAxis()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("B2", "Remove Drilldown")
+        Assert.Contains("1: Revenue | Quantity", lRows)
+        Assert.Contains("2: 6830 | 171", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub SwapWith_AnotherCharacteristic_TakesItsPlace()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("B2", "Swap Product With/Country")
+        Assert.Contains("2: Canada | 895 | 24", lRows)
+        Assert.Contains("6: United States | 2010 | 56", lRows)
+        Assert.DoesNotContain("Laptop 14", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub KeepFilterValue_FiltersTheValue_AndTakesTheCharacteristicOffTheAxis()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("B3", "Keep Filter Value")
+        Assert.Contains("1: Revenue | Quantity", lRows)
+        Assert.Contains("2: 1825 | 35", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub SelectFilterValue_TheSelectorsChoiceFiltersTheGrid()
+        Open("ZSALES_Q01")
+        Assert.Contains("dialog 'Select Values: Product' waits", Perform("choose Select Filter Value...", "rightclick B2"))
+        Perform("fill lstValues P300 Keyboard", "press btnAdd", "press btnOk")
+        Dim lRows As String = Perform("print")
+        Assert.Contains("2: P300 | Keyboard | 455 | 91", lRows)
+        Assert.Contains("3: Overall Result |  | 455 | 91", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveFilter_OnTheNavigationPane_ShowsAllYears()
+        Open("ZSALES_Q01")
+        Assert.Contains("3: P200 | Monitor 27 | 1825 | 35 |  |  |  |  |  |  |  |  |  |  |  |  |  |  |  | Calendar Year | Year 2024", Insert("Navigation Pane", "T1"))
+        Dim lRows As String = Choose("T3", "Remove Filter")
+        Assert.Contains("2: P100 | Laptop 14 | 8650 | 86", lRows)
+        Assert.Contains("5: Overall Result |  | 12980 | 325", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub FilterAndDrillDown_FiltersTheValue_AndDrillsDownTheOther()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("B2", "Filter and Drill Down By/Country")
+        Assert.Contains("2: Canada | 550 | 5", lRows)
+        Assert.Contains("7: Overall Result | 4550 | 45", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub Sort_DescendingByText_OrdersTheRows()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("B2", "Sort Product/Sort Descending by Text")
+        Assert.Contains("2: P200 | Monitor 27 | 1825 | 35" & vbLf & "3: P100 | Laptop 14 | 4550 | 45" & vbLf & "4: P300 | Keyboard | 455 | 91", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub HierarchyNode_ItsIconExpandsIt_TheMenuCollapsesIt()
+        Dim lStart As String = Open("ZSALES_Q02")
+        Assert.Contains("4: Europe | 3490 | 2094 | 3925 | 2355 | 7415 | 4449", lStart)
+        Dim lIcon As Excel.Shape = Sheet.Shapes.Cast(Of Excel.Shape)().Single(Function(s) s.TopLeftCell.Address = "$A$4")
+        Perform("click " & lIcon.Name)
+        Dim lRows As String = Perform("print")
+        Assert.Contains("5: Germany | 1500 | 900 | 1670 | 1002 | 3170 | 1902", lRows)
+        Assert.Contains("8: Americas | 2660 | 1596 | 2905 | 1743 | 5565 | 3339", lRows)
+        Assert.Equal(lStart.Split(CChar(vbLf)).Length, Choose("A4", "Collapse Hierarchy Node").Split(CChar(vbLf)).Length - 2)
+    End Sub
+
+    <Fact>
+    Public Sub ExpandToLevel_ShowsEveryNodeDownToThatLevel()
+        Open("ZSALES_Q02")
+        Dim lRows As String = Choose("A3", "Expand to Level/Level 3")
+        Assert.Contains("7: Italy | 840 | 504 | 965 | 579 | 1805 | 1083", lRows)
+        Assert.Contains("9: United States | 1850 | 1110 | 2010 | 1206 | 3860 | 2316", lRows)
+        Assert.Contains("10: Canada | 810 | 486 | 895 | 537 | 1705 | 1023", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub DrillAcrossSheets_MakesASheetForEachValue()
+        Open("ZSALES_Q01")
+        Insert("Navigation Pane", "T1")
+        Choose("T4", "Add Drilldown According to Country in Columns")
+        Choose("T4", "Drill Country Across Sheets")
+        Assert.Equal(6, pExcel.ActiveWorkbook.Worksheets.Count)
+        Dim lGermany As Excel.Worksheet = CType(pExcel.ActiveWorkbook.Worksheets(3), Excel.Worksheet)
+        Assert.Contains("P100 | Laptop 14 | 1100 | 11", Perform("print " & lGermany.Name))
+    End Sub
+
+    <Fact>
+    Public Sub Jump_ToTheReceiver_OpensItWithTheSendersSelection()
+        Assert.Contains("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
+        Dim lRows As String = Choose("B2", "Goto/Products of the country")
+        Assert.Contains("ZSALES_Q11.xlsm Sheet1", lRows)
+        Assert.Contains("2: P100 | 1100", lRows)
+        Assert.Contains("5: Overall Result | 1670", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub Documents_OpenInTheWebRuntime_TheViewIsSaved()
+        Open("ZSALES_Q01")
+        Assert.DoesNotContain("waits", Choose("C2", "Goto/Documents"))
+        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pStore, "views"), "DOC_*.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub QueryProperties_MovingACharacteristicToTheRows_DrillsDown()
+        Open("ZSALES_Q01")
+        Assert.Contains("dialog 'Local Query Properties of Sales by Product' waits", Perform("choose Query Properties...", "rightclick B2"))
+        Perform("fill lbxNavigationStateSlicer Country", "press btnNavigationStateMoveSlicerToRow", "press btnOkay")
+        Assert.Contains("3:  |  | Germany | 1100 | 11", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub CharacteristicProperties_DisplayText_DropsTheKey()
+        Open("ZSALES_Q01")
+        Assert.Contains("dialog 'Properties For Characteristic Product' waits", Perform("choose Properties...", "rightclick A1"))
+        Perform("fill drdnPresentation Text", "press btnOkay")
+        Assert.Contains("2: Laptop 14 | 4550 | 45", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub KeyFigureProperties_ScalingFactor_DividesTheValues()
+        Open("ZSALES_Q01")
+        Assert.Contains("dialog 'Properties for Quantity' waits", Perform("choose Properties...", "rightclick D2"))
+        Perform("fill drdnScalingFactor 10", "press btnOkay")
+        Assert.Contains("2: P100 | Laptop 14 | 4550 | 4.5", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub LocalFormula_AddedFromAKeyFigure_ThenDeleted()
+        Open("ZSALES_Q01")
+        Assert.Contains("dialog 'Local Formula' waits", Perform("choose Add Local Formula", "rightclick C1"))
+        Perform("fill tbxText 'Revenue' / 'Quantity'", "fill tbxName Price", "press btnOkay")
+        Assert.Contains("4: P300 | Keyboard | 455 | 91 | 5", Perform("print"))
+        Assert.Contains("4: P300 | Keyboard | 455 | 91" & vbLf, Choose("E1", "Delete Price"))
+    End Sub
+
+    <Fact>
+    Public Sub CreateCondition_FromADataCell_HidesTheRowsThatFailIt()
+        Open("ZSALES_Q01")
+        Dim lRows As String = Choose("C3", "Create Condition/Revenue > " & 1825.0.ToString("N2", BExApiSession.OriginalCultureInfo))
+        Assert.Contains("2: P100 | Laptop 14 | 4550 | 45" & vbLf & "3: Overall Result |  | 6830 | 171", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub ToggleCondition_SwitchesTheQuerysTopThreeOff()
+        Assert.Contains("4: US | 2010 | 1206" & vbLf & "5: Overall Result", Open("ZSALES_Q10"))
+        Dim lRows As String = Choose("B2", "Toggle Condition State/Top 3 countries by revenue (Active)")
+        Assert.Contains("2: CA | 895 | 537", lRows)
+        Assert.Contains("5: IT | 965 | 579", lRows)
+        Assert.Contains("6: US | 2010 | 1206", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub Exception_SwitchedOffInTheListOfExceptions_ClearsTheAlert()
+        Open("ZSALES_Q10")
+        Assert.Equal("SAPBEXexcGood1", CStr(CType(Sheet.Range("B4"), Excel.Range).Style.Name))
+        Insert("List of Exceptions", "T1")
+        Choose("T1", "Deactivate")
+        Assert.Equal("SAPBEXstdData", CStr(CType(Sheet.Range("B4"), Excel.Range).Style.Name))
+    End Sub
+
+    <Fact>
+    Public Sub Explain_OpensTheWebRuntime_TheViewIsSaved()
+        Open("ZSALES_Q01")
+        Assert.DoesNotContain("waits", Choose("C2", "Explain"))
+        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pStore, "views"), "EXP_*.xml"))
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClick_OnTheNavigationPane_DrillsDown()
+        Open("ZSALES_Q01")
+        Insert("Navigation Pane", "T1")
+        Assert.Contains("handled by the add-in", Perform("doubleclick T4"))
+        Assert.Contains("2: P100 | Laptop 14 | Canada | 550 | 5", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub NavigationPane_SelectorAndTypedValue_FilterTheGrid()
+        Open("ZSALES_Q01")
+        Insert("Navigation Pane", "T1")
+        Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Select Filter Value...", "rightclick T4"))
+        Perform("fill lstValues FR France", "press btnAdd", "press btnOk")
+        Assert.Contains("2: P100 | Laptop 14 | 900 | 9", Perform("print"))
+        Perform("type U4 DE")
+        Assert.Contains("2: P100 | Laptop 14 | 1100 | 11", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub DragAndDrop_TheCharacteristicHeaderOntoTheKeyFigures_MovesItToTheColumns()
+        Open("ZSALES_Q01")
+        Perform("drag A1 C1")
+        Assert.Contains("4: 4550 | 1825 | 455 | 6830 | 45 | 35 | 91 | 171", Perform("print"))
+    End Sub
+
+    <Fact>
+    Public Sub DisplayMessages_ShowsTheWorkbooksMessages()
+        Open("ZSALES_Q01")
+        Workbook.Messages.AddRenderMessage("Data is two days old", BExMessage.MessageType.Warning)
+        Perform("rightclick B2")
+        Assert.Contains("dialog 'Messages' waits", Perform("menu BEx Analyzer/Display Messages"))
+        Assert.Contains("Data is two days old", Perform("form"))
+    End Sub
+
+    <Fact>
+    Public Sub MessageList_DisplaySuccessMessages_ListsThem()
+        Open("ZSALES_Q01")
+        Insert("Messages", "T1")
+        Workbook.Messages.AddRenderMessage("Saved", BExMessage.MessageType.Success)
+        Assert.DoesNotContain("| Saved", Perform("print"))
+        Assert.Contains("| Saved", Choose("T1", "Display Success Messages"))
+    End Sub
+End Class
