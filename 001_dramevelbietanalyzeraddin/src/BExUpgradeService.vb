@@ -148,6 +148,10 @@ Partial Public Class BExUpgradeService
 			lQueryName = lRepositorySheet.cells(rowIndex, 6).value
 			' The handle is trimmed because the cell text may carry padding.
 			lQueryHandle = CStr(lRepositorySheet.cells(rowIndex, 16).value).Trim
+			' The query itself: its GENUNIID, InfoProvider and InfoProvider text in columns 3 to 5 of its row.
+			pDataProviderGenuniid = CStr(lRepositorySheet.cells(rowIndex, 3).value)
+			pDataProviderInfocube = CStr(lRepositorySheet.cells(rowIndex, 4).value)
+			pDataProviderInfocubeText = CStr(lRepositorySheet.cells(rowIndex, 5).value)
 			Trace.WriteLine("Upgrade Query - " & lQueryName & " : Begin...")
 			Trace.WriteLine("")
 			Trace.WriteLine("Read tables from repository sheets")

@@ -78,8 +78,8 @@ Public Class BExTextPool
     End Function
 
     Private Shared Function FindChild(ByVal iParent As Xml.XmlElement, ByVal iName As String, ByVal iAttribute As String, ByVal iValue As String) As Xml.XmlElement
-        For Each lChild As Xml.XmlElement In iParent.GetElementsByTagName(iName)
-            If lChild.GetAttribute(iAttribute) = iValue Then Return lChild
+        For Each lChild As Xml.XmlNode In iParent.ChildNodes
+            If lChild.Name = iName AndAlso CType(lChild, Xml.XmlElement).GetAttribute(iAttribute) = iValue Then Return CType(lChild, Xml.XmlElement)
         Next
         Return Nothing
     End Function

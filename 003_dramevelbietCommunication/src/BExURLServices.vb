@@ -90,8 +90,10 @@ Public Class BExURLServices
         End Get
     End Property
 
+    ''' <summary>The kind by its first name: the enum gives a kind several names, of which ToString picks any.</summary>
     Private Shared Function ObjectUrl(ByVal iObjectType As BExObjects.BExObjectType, ByVal iObjectID As String) As String
-        Return "OBJECT_TYPE=" & iObjectType.ToString.ToUpper & "&OBJECT_ID=" & Uri.EscapeDataString(If(iObjectID, ""))
+        Dim lType As String = GetType(BExObjects.BExObjectType).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).First(Function(f) iObjectType.Equals(f.GetValue(Nothing))).Name
+        Return "OBJECT_TYPE=" & lType.ToUpper & "&OBJECT_ID=" & Uri.EscapeDataString(If(iObjectID, ""))
     End Function
 
     Private Shared Sub StartBrowser(ByVal iUrl As String)

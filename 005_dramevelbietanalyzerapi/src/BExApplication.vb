@@ -540,7 +540,7 @@ Public Class BExApplication
                 Try
                     lItem.OnNewResultSet()
                 Catch ex As BExItem.DeleteMe
-                    pItems.Delete(lItem.Name)
+                    Trace.WriteLine("DBGDELETE2 " & lItem.Name & ex.StackTrace) : pItems.Delete(lItem.Name)
                 End Try
             End If
         Next
@@ -593,7 +593,7 @@ Public Class BExApplication
                     lItem.OnRender(iMode = BExRenderMode.Full)
                     lItem.RaiseRendered()
                 Catch ex As BExItem.DeleteMe
-                    pItems.Delete(lItem.Name)
+                    Trace.WriteLine("DBGDELETE " & lItem.Name & ex.StackTrace) : pItems.Delete(lItem.Name)
                 Catch ex As BExItem.CreationFailed
                     pMessages.AddRenderMessage(lItem.Name & ": " & ex.Message, BExMessage.MessageType.Error, "BExApplication.Render")
                 End Try

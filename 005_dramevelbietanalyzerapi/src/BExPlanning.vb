@@ -141,22 +141,21 @@ Friend NotInheritable Class BExPlanning
     End Sub
 
     ''' <summary>
-    ''' Adds the new planning lines that the items handed over: per key figure cell n its NEW_VALUE n and
-    ''' the line's values #K_&lt;InfoObject&gt; n (a key; a structure's member) or #T_&lt;InfoObject&gt; n (a
-    ''' text), on the characteristic values all the facts share.
+    ''' Adds the new planning lines that the items handed over: per key figure cell n its NEW_VALUE n and the
+    ''' line's values as key (#K_&lt;InfoObject&gt; n; a structure's: the member) or text (#T_&lt;InfoObject&gt; n),
+    ''' on the characteristic values all the facts share.
     ''' </summary>
     Private Shared Sub AddNewLines(ByVal iDataProvider As BExDataProvider, ByVal iLines As BExParameter)
         For Each lEntry As DictionaryEntry In iLines.ItemList("NEW_VALUE")
             Dim lLine As Dictionary(Of String, String) = Selection(iDataProvider.Result, 0, 0)
             Dim lKeyFigure As String = Nothing
             For Each lDimension As BExDimension In iDataProvider.Request.Dimensions
-                Dim lKey As String = CStr(If(iLines.ItemList("#K_" & lDimension.InfoObject)(lEntry.Key), "")).TrimStart("'"c)
-                Dim lText As String = CStr(If(iLines.ItemList("#T_" & lDimension.InfoObject)(lEntry.Key), "")).TrimStart("'"c)
-                If lText <> "" Then lKey = lDimension.Members.Cast(Of BExMember).Where(Function(m) m.Text = lText).Select(Function(m) m.ElementUID).DefaultIfEmpty(lText).First
-                If lDimension.IsStructure AndAlso lDimension.Members(lKey) IsNot Nothing Then
-                    lKeyFigure = lDimension.Members(lKey).pKeyFigure
-                ElseIf lKey <> "" Then
-                    lLine(lDimension.InfoObject) = lKey
+                Dim lValue As String = CStr(If(If(iLines.ItemList("#K_" & lDimension.InfoObject)(lEntry.Key), iLines.ItemList("#T_" & lDimension.InfoObject)(lEntry.Key)), "")).TrimStart("'"c)
+                If lDimension.IsStructure AndAlso lDimension.Members(lValue) IsNot Nothing Then
+                    lKeyFigure = lDimension.Members(lValue).pKeyFigure
+                ElseIf lValue <> "" Then
+                    lDimension.CharacteristicMembers.ResolveKey(lValue, lValue)
+                    lLine(lDimension.InfoObject) = lValue
                 End If
             Next
             If lKeyFigure IsNot Nothing Then AddPlanRow(iDataProvider, lLine, lKeyFigure, BExCondition.Number(CStr(lEntry.Value)))
@@ -188,15 +187,14 @@ Friend NotInheritable Class BExPlanning
     ''' <summary>
     ''' Runs a planning function of the backend (GET_PLANNING_FUNCTION) on the selection of the data
     ''' provider DATA_PROVIDER_FILTER (else every data provider of its InfoProvider): REVALUATE adds
-    ''' to each fact row's key figure the percentage that its variable (VAR_NAME_n / VAR_VALUE_n) gives.
+    ''' to each fact row's key figure the percentage that its variable (VAR_NAME / VAR_VALUE of one index) gives.
     ''' With PROCESS_CHANGED_DATA the typed values are transferred first.
     ''' </summary>
     Private Shared Sub ExecuteFunction(ByVal iApplication As BExApplication, ByVal iName As String, ByVal iParameter As BExParameter)
         Dim lFunction As XmlElement = BExRequest.Backend("GET_PLANNING_FUNCTION", "PLANNING_FUNCTION_NAME", iName)
         Dim lVariables As New Dictionary(Of String, String)
-        For lIndex As Integer = 1 To 99
-            If Not iParameter.Exist("VAR_NAME_" & lIndex) Then Exit For
-            lVariables(iParameter("VAR_NAME_" & lIndex)) = iParameter("VAR_VALUE_" & lIndex)
+        For Each lName As DictionaryEntry In iParameter.ItemList("VAR_NAME")
+            lVariables(CStr(lName.Value)) = CStr(iParameter.ItemList("VAR_VALUE")(lName.Key))
         Next
         Dim lPercent As Double = BExCondition.Number(If(lVariables.ContainsKey(lFunction.GetAttribute("VARIABLE")), lVariables(lFunction.GetAttribute("VARIABLE")), lFunction.GetAttribute("DEFAULT")))
         For Each lDataProvider As BExDataProvider In iApplication.DataProviders

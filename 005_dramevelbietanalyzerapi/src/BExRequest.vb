@@ -103,12 +103,12 @@ Public Class BExRequest
     End Function
 
     ''' <summary>
-    ''' Reads a query (or, with an empty query or an InfoProvider's "!!" query, the InfoProvider itself) with its InfoProvider,
+    ''' Reads a query (by name, else by the data provider's GENUNIID; or, with neither or an InfoProvider's "!!" query, the InfoProvider itself) with its InfoProvider,
     ''' master data and fact rows, and sets the query's start navigation.
     ''' </summary>
     Friend Sub Load(ByVal iQuery As String, ByVal iInfoCube As String)
-        If iQuery <> "" AndAlso Not iQuery.StartsWith("!!") Then
-            pDefinition = Backend("GET_QUERY", "QUERY", iQuery)
+        If (iQuery <> "" OrElse pDataProvider.GenUniId <> "") AndAlso Not iQuery.StartsWith("!!") Then
+            pDefinition = Backend("GET_QUERY", "QUERY", iQuery, "GENUNIID", pDataProvider.GenUniId)
             iInfoCube = pDefinition.GetAttribute("INFOCUBE")
         Else
             pDefinition = Nothing

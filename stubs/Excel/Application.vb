@@ -413,7 +413,11 @@ Public Class Application
             lBook.CloseBook()
         Next
         HasQuit = True
-        Window.BeginInvoke(New Action(AddressOf Window.Close))
+        ' A dialog that hid itself instead of closing (Mono) leaves its owner disabled, and a disabled form does not close.
+        Window.BeginInvoke(New Action(Sub()
+                                          Window.Enabled = True
+                                          Window.Close()
+                                      End Sub))
     End Sub
 
     Friend HasQuit As Boolean

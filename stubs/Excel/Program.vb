@@ -136,7 +136,7 @@ Public Module Program
             Thread.Sleep(20)
             If Not pUiThread.IsAlive Then Exit Do
             Try
-                If CBool(lWindow.Invoke(New Func(Of Boolean)(Function() (pRunning = 0 AndAlso Current.Pending = 0) OrElse UserActions.ModalForm() IsNot Nothing))) Then Exit Do
+                If CBool(lWindow.Invoke(New Func(Of Boolean)(Function() (pRunning = 0 AndAlso Current.Pending = 0) OrElse (UserActions.ModalForm() IsNot Nothing AndAlso Not UserActions.DialogClosing())))) Then Exit Do
             Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
                 Exit Do
             End Try

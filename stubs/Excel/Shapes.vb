@@ -15,6 +15,11 @@ Public Class Shapes
         Return iItem.Name
     End Function
 
+    ''' <summary>Excel raises E_INVALIDARG for a shape it does not hold, which .NET raises as ArgumentException.</summary>
+    Protected Overrides Function NotFound(ByVal iIndex As Object) As Exception
+        Return New ArgumentException("The item with the specified name wasn't found: " & CStr(iIndex))
+    End Function
+
     ''' <summary>A picture from a file (which must exist); Width and Height -1 keep the picture's own size.</summary>
     Public Function AddPicture(ByVal Filename As String, ByVal LinkToFile As Object, ByVal SaveWithDocument As Object, ByVal Left As Double, ByVal Top As Double, ByVal Width As Double, ByVal Height As Double) As Shape
         If Not IO.File.Exists(Filename) Then Throw ExcelError.Com("Unable to insert the picture " & Filename)

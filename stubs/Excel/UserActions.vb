@@ -202,7 +202,18 @@ Friend NotInheritable Class UserActions
 #Region "Dialogs"
     ''' <summary>The modal dialog that waits for the user, if any.</summary>
     Friend Shared Function ModalForm() As Form
-        Return System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso f.DialogResult = DialogResult.None)
+        Return System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not IsClosing(f))
+    End Function
+
+    ''' <summary>Whether a dialog is still closing: the code after it runs before the dialog under it waits again.</summary>
+    Friend Shared Function DialogClosing() As Boolean
+        Return System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible AndAlso IsClosing(f))
+    End Function
+
+    ''' <summary>A dialog whose result is set closes. Mono keeps the result of an earlier ShowDialog of the form; its field closing tells.</summary>
+    Private Shared Function IsClosing(ByVal iForm As Form) As Boolean
+        Dim lClosing As FieldInfo = GetType(Form).GetField("closing", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(lClosing Is Nothing, iForm.DialogResult <> DialogResult.None, CBool(lClosing.GetValue(iForm)))
     End Function
 
     Private Shared Function ActiveForm() As Form

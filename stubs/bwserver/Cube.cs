@@ -36,7 +36,11 @@ namespace BwServer
         [NetCommand("OLAP", "GET_QUERY")]
         private static string Query(NetRequest request)
         {
-            return Object(request, Path.Combine(Olap, "queries", request["QUERY"] + ".xml"), "Query", request["QUERY"]);
+            string query = request["QUERY"];
+            if (query.Length == 0) // a query given by its GENUNIID only (a 3.x workbook's data provider)
+                query = Directory.GetFiles(Path.Combine(Olap, "queries"), "*.xml").Select(p => XElement.Load(p))
+                    .Where(q => (string)q.Attribute("GENUNIID") == request["GENUNIID"]).Select(q => (string)q.Attribute("NAME")).FirstOrDefault() ?? "";
+            return Object(request, Path.Combine(Olap, "queries", query + ".xml"), "Query", query.Length > 0 ? query : request["GENUNIID"]);
         }
 
         [NetCommand("OLAP", "GET_INFOPROVIDER")]

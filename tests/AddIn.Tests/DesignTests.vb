@@ -183,6 +183,7 @@ Public Class DesignTests
 
     <Fact>
     Public Sub CopySheet_CopiesTheItemsWithNewDataProviders()
+        Diagnostics.Trace.Listeners.Add(New Diagnostics.TextWriterTraceListener("/tmp/g/s/trace.txt")) : Diagnostics.Trace.AutoFlush = True
         InsertGrid("B2", "ZSALES_Q01")
         Perform("button BEx Design Toolbox Exit Design Mode", "menu BEx Analyzer/Tools/Copy Sheet")
         Assert.Equal("Sheet1 (2)", Sheet.Name)

@@ -21,9 +21,7 @@ Public Class ItemsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim lQ As String = Perform("quit") : IO.File.AppendAllText("/tmp/items/quit.txt", lQ & vbLf & "----" & vbLf)
-        If lQ.Contains("dialog 'Save Workbook Before Close' waits") Then IO.File.AppendAllText("/tmp/items/quit.txt", Perform("press No"))
-        For i As Integer = 1 To 20 : Threading.Thread.Sleep(500) : IO.File.AppendAllText("/tmp/items/quit.txt", i & ": " & Perform("form")) : Next
+        If Perform("quit").Contains("dialog 'Save Workbook Before Close' waits") Then Perform("press No")
     End Sub
 
     ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>

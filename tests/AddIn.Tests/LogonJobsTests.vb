@@ -35,7 +35,8 @@ Public Class LogonJobsTests
         Assert.Contains("Name or password is incorrect", lAnswer)
         Assert.False(CommunicationFactory.Connected)
         pUser.Perform("press butOk")
-        pUser.Perform("press OK", "fill txtPassword welcome", "press butOk")
+        Assert.Contains("dialog 'Logon BWD' waits", pUser.Perform("press OK"))
+        pUser.Perform("fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
         Assert.True(CommunicationFactory.Connected)
     End Sub
 
@@ -66,7 +67,10 @@ Public Class LogonJobsTests
         Dim lAnswer As String = pUser.Perform("form")
         Assert.Contains("dialog 'BW Server Error'", lAnswer)
         Assert.Contains("Disconnected from back-end system", lAnswer)
-        pUser.Perform("press OK")
+        ' Each Excel started in this process has added the add-in's handler once: each shows the box.
+        Do
+            pUser.Perform("press OK")
+        Loop While pUser.Perform("form").Contains("dialog 'BW Server Error'")
         Assert.Throws(Of AggregateException)(Function() ToolsTests.UserAtExcel.Finished(lLogOn))
         Assert.False(CommunicationFactory.Connected)
     End Sub

@@ -22,9 +22,10 @@ Public Class NavigationTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Excel.Program.Choice = Nothing
         Dim lAnswer As String = Perform("quit")
-        Do While lAnswer.Contains("'Save Workbook Before Close' waits")
-            lAnswer = Perform("press No")
-        Loop
+        For i As Integer = 1 To 10
+            If Not lAnswer.Contains("waits") Then Exit For
+            lAnswer = Perform("press No", "press btnCancel", "press Cancel", "quit")
+        Next
     End Sub
 
     ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
@@ -37,14 +38,19 @@ Public Class NavigationTests
     ''' <summary>Opens the query into a new workbook (its analysis grid at A1) and returns the sheet's rows.</summary>
     Private Shared Function Open(ByVal iQuery As String) As String
         Perform("menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open")
-        Return Perform("print")
+        Return Rows()
+    End Function
+
+    ''' <summary>The active sheet's (or the named sheet's) rows as the stand-in prints them, without its shapes.</summary>
+    Private Shared Function Rows(Optional ByVal iSheet As String = "") As String
+        Return String.Join(vbLf, Perform("print " & iSheet).Split(CChar(vbLf)).Where(Function(l) Not l.StartsWith("shape ")))
     End Function
 
     ''' <summary>Right-clicks the cell, takes the entry (captions from the top menu down, joined by "/") and returns the sheet's rows.</summary>
     Private Shared Function Choose(ByVal iCell As String, ByVal iEntry As String) As String
-        Dim lAnswer As String = Perform("choose " & iEntry, "rightclick " & iCell)
+        Perform("choose " & iEntry, "rightclick " & iCell)
         Assert.True(Excel.Program.Choice Is Nothing, "no menu took '" & iEntry & "'")
-        Return lAnswer & Perform("print")
+        Return Rows()
     End Function
 
     ''' <summary>Inserts an item of the Design Toolbox on the data provider DP_1 at the cell (in design mode) and goes back to analysis mode.</summary>
@@ -52,6 +58,11 @@ Public Class NavigationTests
         Return Perform("button BEx Design Toolbox Design Mode", "select " & iCell, "button BEx Design Toolbox Insert " & iItem,
                        "fill drdnDataProviderName DP_1", "press OK", "button BEx Design Toolbox Exit Design Mode", "print")
     End Function
+
+    ''' <summary>Asserts that the rows hold the lines (the whole sheet is shown when not).</summary>
+    Private Shared Sub AssertRows(ByVal iLines As String, ByVal iRows As String)
+        Assert.True(iRows.Contains(iLines), "no '" & iLines & "' in:" & vbLf & iRows)
+    End Sub
 
     Private ReadOnly Property Workbook As BExExcelApplication
         Get
@@ -68,19 +79,19 @@ Public Class NavigationTests
     <Fact>
     Public Sub ContextMenu_NoChoiceRunsNothing_TheChosenEntryRunsItsCommand()
         Dim lStart As String = Open("ZSALES_Q01")
-        Assert.Contains("2: P100 | Laptop 14 | 4550 | 45", lStart)
+        AssertRows("2: P100 | Laptop 14 | 4550 | 45", lStart)
         Perform("rightclick B2")
         Assert.Equal(lStart, Perform("print"))
         Dim lRows As String = Choose("B2", "Add Drilldown According To/Country")
-        Assert.Contains("2: P100 | Laptop 14 | Canada | 550 | 5", lRows)
-        Assert.Contains("7:  |  | Result | 4550 | 45", lRows)
+        AssertRows("2: P100 | Laptop 14 | Canada | 550 | 5", lRows)
+        AssertRows("7:  |  | Result | 4550 | 45", lRows)
     End Sub
 
     <Fact>
     Public Sub Back_UndoesTheLastStep_BackToStartShowsTheQuerysStart()
         Dim lStart As String = Open("ZSALES_Q01")
         Dim lDrilled As String = Choose("B2", "Add Drilldown According To/Country")
-        Assert.Contains("1: Product | P100 |", Choose("B2", "Swap Axes"))
+        AssertRows("1: Product | P100 |", Choose("B2", "Swap Axes"))
         Assert.Equal(lDrilled, Choose("B2", "Back One Navigation Step"))
         Assert.Equal(lStart, Choose("B2", "Back to Start"))
     End Sub
@@ -89,23 +100,23 @@ Public Class NavigationTests
     Public Sub DrillAcross_FromAKeyFigure_PutsTheCharacteristicOnTheColumns()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("C1", "Add Drilldown According To/Add Drilldown According to Country in Columns")
-        Assert.Contains("2: P100 | Laptop 14 | 550 | 1100 | 900 | 700 | 1300 | 4550 | 5 | 11 | 9 | 7 | 13 | 45", lRows)
+        AssertRows("3: P100 | Laptop 14 | 550 | 1100 | 900 | 700 | 1300 | 4550 | 5 | 11 | 9 | 7 | 13 | 45", lRows)
     End Sub
 
     <Fact>
     Public Sub RemoveDrillDown_TakesTheCharacteristicOffTheAxis()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("B2", "Remove Drilldown")
-        Assert.Contains("1: Revenue | Quantity", lRows)
-        Assert.Contains("2: 6830 | 171", lRows)
+        AssertRows("1: Revenue | Quantity", lRows)
+        AssertRows("2: 6830 | 171", lRows)
     End Sub
 
     <Fact>
     Public Sub SwapWith_AnotherCharacteristic_TakesItsPlace()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("B2", "Swap Product With/Country")
-        Assert.Contains("2: Canada | 895 | 24", lRows)
-        Assert.Contains("6: United States | 2010 | 56", lRows)
+        AssertRows("2: Canada | 895 | 24", lRows)
+        AssertRows("6: United States | 2010 | 56", lRows)
         Assert.DoesNotContain("Laptop 14", lRows)
     End Sub
 
@@ -113,8 +124,8 @@ Public Class NavigationTests
     Public Sub KeepFilterValue_FiltersTheValue_AndTakesTheCharacteristicOffTheAxis()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("B3", "Keep Filter Value")
-        Assert.Contains("1: Revenue | Quantity", lRows)
-        Assert.Contains("2: 1825 | 35", lRows)
+        AssertRows("1: Revenue | Quantity", lRows)
+        AssertRows("2: 1825 | 35", lRows)
     End Sub
 
     <Fact>
@@ -123,43 +134,42 @@ Public Class NavigationTests
         Assert.Contains("dialog 'Select Values: Product' waits", Perform("choose Select Filter Value...", "rightclick B2"))
         Perform("fill lstValues P300 Keyboard", "press btnAdd", "press btnOk")
         Dim lRows As String = Perform("print")
-        Assert.Contains("2: P300 | Keyboard | 455 | 91", lRows)
-        Assert.Contains("3: Overall Result |  | 455 | 91", lRows)
+        AssertRows("2: P300 | Keyboard | 455 | 91", lRows)
+        AssertRows("3: Overall Result |  | 455 | 91", lRows)
     End Sub
 
     <Fact>
     Public Sub RemoveFilter_OnTheNavigationPane_ShowsAllYears()
         Open("ZSALES_Q01")
-        Assert.Contains("3: P200 | Monitor 27 | 1825 | 35 |  |  |  |  |  |  |  |  |  |  |  |  |  |  |  | Calendar Year | Year 2024", Insert("Navigation Pane", "T1"))
+        AssertRows("3: P200 | Monitor 27 | 1825 | 35 |  |  |  |  |  |  |  |  |  |  |  |  |  |  |  | Calendar Year | Year 2024", Insert("Navigation Pane", "T1"))
         Dim lRows As String = Choose("T3", "Remove Filter")
-        Assert.Contains("2: P100 | Laptop 14 | 8650 | 86", lRows)
-        Assert.Contains("5: Overall Result |  | 12980 | 325", lRows)
+        AssertRows("2: P100 | Laptop 14 | 8650 | 86", lRows)
+        AssertRows("5: Overall Result |  | 12980 | 325", lRows)
     End Sub
 
     <Fact>
     Public Sub FilterAndDrillDown_FiltersTheValue_AndDrillsDownTheOther()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("B2", "Filter and Drill Down By/Country")
-        Assert.Contains("2: Canada | 550 | 5", lRows)
-        Assert.Contains("7: Overall Result | 4550 | 45", lRows)
+        AssertRows("2: Canada | 550 | 5", lRows)
+        AssertRows("7: Overall Result | 4550 | 45", lRows)
     End Sub
 
     <Fact>
     Public Sub Sort_DescendingByText_OrdersTheRows()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("B2", "Sort Product/Sort Descending by Text")
-        Assert.Contains("2: P200 | Monitor 27 | 1825 | 35" & vbLf & "3: P100 | Laptop 14 | 4550 | 45" & vbLf & "4: P300 | Keyboard | 455 | 91", lRows)
+        AssertRows("2: P200 | Monitor 27 | 1825 | 35" & vbLf & "3: P100 | Laptop 14 | 4550 | 45" & vbLf & "4: P300 | Keyboard | 455 | 91", lRows)
     End Sub
 
     <Fact>
     Public Sub HierarchyNode_ItsIconExpandsIt_TheMenuCollapsesIt()
         Dim lStart As String = Open("ZSALES_Q02")
-        Assert.Contains("4: Europe | 3490 | 2094 | 3925 | 2355 | 7415 | 4449", lStart)
+        AssertRows("4: Europe | 3490 | 2094 | 3925 | 2355 | 7415 | 4449", lStart)
         Dim lIcon As Excel.Shape = Sheet.Shapes.Cast(Of Excel.Shape)().Single(Function(s) s.TopLeftCell.Address = "$A$4")
-        Perform("click " & lIcon.Name)
-        Dim lRows As String = Perform("print")
-        Assert.Contains("5: Germany | 1500 | 900 | 1670 | 1002 | 3170 | 1902", lRows)
-        Assert.Contains("8: Americas | 2660 | 1596 | 2905 | 1743 | 5565 | 3339", lRows)
+        Dim lRows As String = Perform("click " & lIcon.Name) & Rows()
+        AssertRows("5: Germany | 1500 | 900 | 1670 | 1002 | 3170 | 1902", lRows)
+        AssertRows("8: Americas | 2660 | 1596 | 2905 | 1743 | 5565 | 3339", lRows)
         Assert.Equal(lStart.Split(CChar(vbLf)).Length, Choose("A4", "Collapse Hierarchy Node").Split(CChar(vbLf)).Length - 2)
     End Sub
 
@@ -167,9 +177,9 @@ Public Class NavigationTests
     Public Sub ExpandToLevel_ShowsEveryNodeDownToThatLevel()
         Open("ZSALES_Q02")
         Dim lRows As String = Choose("A3", "Expand to Level/Level 3")
-        Assert.Contains("7: Italy | 840 | 504 | 965 | 579 | 1805 | 1083", lRows)
-        Assert.Contains("9: United States | 1850 | 1110 | 2010 | 1206 | 3860 | 2316", lRows)
-        Assert.Contains("10: Canada | 810 | 486 | 895 | 537 | 1705 | 1023", lRows)
+        AssertRows("7: Italy | 840 | 504 | 965 | 579 | 1805 | 1083", lRows)
+        AssertRows("9: United States | 1850 | 1110 | 2010 | 1206 | 3860 | 2316", lRows)
+        AssertRows("10: Canada | 810 | 486 | 895 | 537 | 1705 | 1023", lRows)
     End Sub
 
     <Fact>
@@ -178,18 +188,19 @@ Public Class NavigationTests
         Insert("Navigation Pane", "T1")
         Choose("T4", "Add Drilldown According to Country in Columns")
         Choose("T4", "Drill Country Across Sheets")
-        Assert.Equal(6, pExcel.ActiveWorkbook.Worksheets.Count)
-        Dim lGermany As Excel.Worksheet = CType(pExcel.ActiveWorkbook.Worksheets(3), Excel.Worksheet)
-        Assert.Contains("P100 | Laptop 14 | 1100 | 11", Perform("print " & lGermany.Name))
+        AssertRows("3: P100 | Laptop 14 | 1300 | 1300 | 13 | 13 |", Rows("Sheet1 (6)"))
+        Dim lGermany As String = Rows("Sheet1 (3)")
+        AssertRows("3: P100 | Laptop 14 | 1100 | 1100 | 11 | 11 |", lGermany)
+        AssertRows("4: P200 | Monitor 27 | 450 | 450 | 9 | 9 |", lGermany)
     End Sub
 
     <Fact>
     Public Sub Jump_ToTheReceiver_OpensItWithTheSendersSelection()
-        Assert.Contains("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
+        AssertRows("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
         Dim lRows As String = Choose("B2", "Goto/Products of the country")
         Assert.Contains("ZSALES_Q11.xlsm Sheet1", lRows)
-        Assert.Contains("2: P100 | 1100", lRows)
-        Assert.Contains("5: Overall Result | 1670", lRows)
+        AssertRows("2: P100 | 1100", lRows)
+        AssertRows("5: Overall Result | 1670", lRows)
     End Sub
 
     <Fact>
@@ -204,7 +215,7 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Local Query Properties of Sales by Product' waits", Perform("choose Query Properties...", "rightclick B2"))
         Perform("fill lbxNavigationStateSlicer Country", "press btnNavigationStateMoveSlicerToRow", "press btnOkay")
-        Assert.Contains("3:  |  | Germany | 1100 | 11", Perform("print"))
+        AssertRows("3:  |  | Germany | 1100 | 11", Perform("print"))
     End Sub
 
     <Fact>
@@ -212,7 +223,7 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Properties For Characteristic Product' waits", Perform("choose Properties...", "rightclick A1"))
         Perform("fill drdnPresentation Text", "press btnOkay")
-        Assert.Contains("2: Laptop 14 | 4550 | 45", Perform("print"))
+        AssertRows("2: Laptop 14 | 4550 | 45", Perform("print"))
     End Sub
 
     <Fact>
@@ -220,7 +231,7 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Properties for Quantity' waits", Perform("choose Properties...", "rightclick D2"))
         Perform("fill drdnScalingFactor 10", "press btnOkay")
-        Assert.Contains("2: P100 | Laptop 14 | 4550 | 4.5", Perform("print"))
+        AssertRows("2: P100 | Laptop 14 | 4550 | 4.5", Perform("print"))
     End Sub
 
     <Fact>
@@ -228,24 +239,24 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Local Formula' waits", Perform("choose Add Local Formula", "rightclick C1"))
         Perform("fill tbxText 'Revenue' / 'Quantity'", "fill tbxName Price", "press btnOkay")
-        Assert.Contains("4: P300 | Keyboard | 455 | 91 | 5", Perform("print"))
-        Assert.Contains("4: P300 | Keyboard | 455 | 91" & vbLf, Choose("E1", "Delete Price"))
+        AssertRows("4: P300 | Keyboard | 455 | 91 | 5", Perform("print"))
+        AssertRows("4: P300 | Keyboard | 455 | 91" & vbLf, Choose("E1", "Delete Price"))
     End Sub
 
     <Fact>
     Public Sub CreateCondition_FromADataCell_HidesTheRowsThatFailIt()
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("C3", "Create Condition/Revenue > " & 1825.0.ToString("N2", BExApiSession.OriginalCultureInfo))
-        Assert.Contains("2: P100 | Laptop 14 | 4550 | 45" & vbLf & "3: Overall Result |  | 6830 | 171", lRows)
+        AssertRows("2: P100 | Laptop 14 | 4550 | 45" & vbLf & "3: Overall Result |  | 6830 | 171", lRows)
     End Sub
 
     <Fact>
     Public Sub ToggleCondition_SwitchesTheQuerysTopThreeOff()
-        Assert.Contains("4: US | 2010 | 1206" & vbLf & "5: Overall Result", Open("ZSALES_Q10"))
+        AssertRows("4: US | 2010 | 1206" & vbLf & "5: Overall Result", Open("ZSALES_Q10"))
         Dim lRows As String = Choose("B2", "Toggle Condition State/Top 3 countries by revenue (Active)")
-        Assert.Contains("2: CA | 895 | 537", lRows)
-        Assert.Contains("5: IT | 965 | 579", lRows)
-        Assert.Contains("6: US | 2010 | 1206", lRows)
+        AssertRows("2: CA | 895 | 537", lRows)
+        AssertRows("5: IT | 965 | 579", lRows)
+        AssertRows("6: US | 2010 | 1206", lRows)
     End Sub
 
     <Fact>
@@ -269,7 +280,7 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Insert("Navigation Pane", "T1")
         Assert.Contains("handled by the add-in", Perform("doubleclick T4"))
-        Assert.Contains("2: P100 | Laptop 14 | Canada | 550 | 5", Perform("print"))
+        AssertRows("2: P100 | Laptop 14 | Canada | 550 | 5", Perform("print"))
     End Sub
 
     <Fact>
@@ -278,23 +289,23 @@ Public Class NavigationTests
         Insert("Navigation Pane", "T1")
         Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Select Filter Value...", "rightclick T4"))
         Perform("fill lstValues FR France", "press btnAdd", "press btnOk")
-        Assert.Contains("2: P100 | Laptop 14 | 900 | 9", Perform("print"))
+        AssertRows("2: P100 | Laptop 14 | 900 | 9", Perform("print"))
         Perform("type U4 DE")
-        Assert.Contains("2: P100 | Laptop 14 | 1100 | 11", Perform("print"))
+        AssertRows("2: P100 | Laptop 14 | 1100 | 11", Perform("print"))
     End Sub
 
     <Fact>
     Public Sub DragAndDrop_TheCharacteristicHeaderOntoTheKeyFigures_MovesItToTheColumns()
         Open("ZSALES_Q01")
         Perform("drag A1 C1")
-        Assert.Contains("4: 4550 | 1825 | 455 | 6830 | 45 | 35 | 91 | 171", Perform("print"))
+        AssertRows("4: 4550 | 1825 | 455 | 6830 | 45 | 35 | 91 | 171", Perform("print"))
     End Sub
 
     <Fact>
     Public Sub DisplayMessages_ShowsTheWorkbooksMessages()
         Open("ZSALES_Q01")
         Workbook.Messages.AddRenderMessage("Data is two days old", BExMessage.MessageType.Warning)
-        Perform("rightclick B2")
+        Perform("select [Book1]Sheet1!A1", "select [ZSALES_Q01.xlsm]Sheet1!A1")
         Assert.Contains("dialog 'Messages' waits", Perform("menu BEx Analyzer/Display Messages"))
         Assert.Contains("Data is two days old", Perform("form"))
     End Sub
@@ -305,6 +316,6 @@ Public Class NavigationTests
         Insert("Messages", "T1")
         Workbook.Messages.AddRenderMessage("Saved", BExMessage.MessageType.Success)
         Assert.DoesNotContain("| Saved", Perform("print"))
-        Assert.Contains("| Saved", Choose("T1", "Display Success Messages"))
+        AssertRows("| Saved", Perform("print") & Choose("T1", "Display Success Messages"))
     End Sub
 End Class

@@ -28,11 +28,13 @@ Public Class RefreshTests
                     "menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open")
         End Sub
 
+        ''' <summary>Quits Excel, letting unsaved workbooks and plan values go.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             Dim lAnswer As String = Perform("quit")
-            While lAnswer.Contains("'Save Workbook Before Close' waits")
-                lAnswer = Perform("press No")
-                End While
+            For i As Integer = 1 To 5
+                If Not lAnswer.Contains(" waits") Then Exit For
+                lAnswer = Perform(If(lAnswer.Contains("'Save Workbook Before Close'"), "press No", "press btnOkay"))
+            Next
         End Sub
 
         ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
@@ -229,9 +231,23 @@ Public Class RefreshTests
             lUser.Excel.ActiveWorkbook.VBProject.VBComponents.Add(1).CodeModule.AddFromString(String.Join(vbLf,
                 "Sub SAPBEXonRefresh(queryID As String, resultArea As Range)", "  Dim BEx1 As Object", "  Set BEx1 = Application.Run(""BExAnalyzer.xla!GetBEx"")",
                 "  Set BExConnect = BEx1.Connect()", "  Call BExConnect.WriteToTrace(""SAPBEXonRefresh ran"")", "End Sub"))
-            lUser.Perform("button BEx Design Toolbox Workbook Settings", "fill tabCtrlProperties Exits", "fill rbRefreshExit on", "fill tbxRefreshMacro SAPBEXonRefresh", "press btnOk")
+            SetExitMacro(lUser, "SAPBEXonRefresh")
             Assert.Contains("XLA: " & vbTab & " SAPBEXonRefresh ran", QueryAtExcel.Traced(Sub() lUser.Perform("menu BEx Analyzer/Pause Automatic Refresh")))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExitMacro_NotInTheWorkbook_IsReported()
+        Using lUser As New QueryAtExcel("ZSALES_Q10")
+            SetExitMacro(lUser, "NoSuchMacro")
+            lUser.Perform("menu BEx Analyzer/Pause Automatic Refresh")
+            Assert.Contains(lUser.Workbook.Messages.Cast(Of BExMessage), Function(m) m.Text.Contains("Specified Macro 'NoSuchMacro' is not found in the workbook"))
+        End Using
+    End Sub
+
+    ''' <summary>The workbook's exit macro on refresh, set in the Exits tab of the workbook settings.</summary>
+    Private Shared Sub SetExitMacro(ByVal iUser As QueryAtExcel, ByVal iMacro As String)
+        iUser.Perform("button BEx Design Toolbox Workbook Settings", "fill tabCtrlProperties Exits", "fill rbRefreshExit on", "fill tbxRefreshMacro " & iMacro, "press btnOk")
     End Sub
 
 End Class

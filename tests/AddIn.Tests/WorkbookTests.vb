@@ -232,13 +232,32 @@ Public Class WorkbookTests
     End Sub
 
     <Fact>
-    Public Sub Close_AsksAboutUnsavedChanges_CancelKeepsTheWorkbook()
-        OpenQuery("ZSALES_Q01")
-        Assert.Contains("Do you want to save the changes you made to 'ZSALES_Q01.xlsm'?", Perform("close", "form"))
-        Perform("press Cancel")
-        Assert.Equal("ZSALES_Q01.xlsm", pExcel.ActiveWorkbook.Name)
-        Assert.Contains("closed ZSALES_Q01.xlsm", Perform("close", "press No"))
-        Assert.Null(BExExcelApplication.BExApplication("ZSALES_Q01.xlsm", False))
+    Public Sub Close_AsksAboutPlanValuesAndUnsavedChanges_CancelKeepsTheWorkbook()
+        OpenQuery("ZSALES_PLAN")
+        Perform("type C2 9999")
+        Assert.Contains("Unsaved Plan Values Will Get Lost", Perform("close", "form"))
+        Perform("press btnCancel")
+        Assert.Equal("ZSALES_PLAN.xlsm", pExcel.ActiveWorkbook.Name)
+        Assert.Contains("Do you want to save the changes you made to 'ZSALES_PLAN.xlsm'?", Perform("close", "press btnOkay", "form"))
+        Assert.Contains("closed ZSALES_PLAN.xlsm", Perform("press No"))
+        Assert.Null(BExExcelApplication.BExApplication("ZSALES_PLAN.xlsm", False))
+    End Sub
+
+    <Fact>
+    Public Sub Open3xWorkbook_UpgradesItToAnAnalysisGridOnItsQuery()
+        ' A 3.x workbook (Excel stand-in file) in the plainest form the upgrade reads: the query's row 4 in the
+        ' hidden sheet SAPBEXqueries (its GENUNIID, InfoProvider, result area SAPBEXq0001 and handle), the
+        ' result area a name of that sheet.
+        Dim lFile As String = IO.Path.Combine(pStore, "old.xls")
+        IO.File.WriteAllText(lFile, "<workbook format='56' activeSheet='Sheet1'><name name='SAPBEXqueries!SAPBEXq0001' value='=Sheet1!$B$2:$E$6'/>" &
+            "<sheet name='SAPBEXqueries' visible='2'><cell r='4' c='3' value='ZSALES_Q01_0001'/><cell r='4' c='4' value='ZSALES'/>" &
+            "<cell r='4' c='6' value='SAPBEXq0001'/><cell r='4' c='16' value='0001'/></sheet><sheet name='SAPBEXfilters' visible='2'/><sheet name='Sheet1'/></workbook>")
+        Assert.Contains("Opening 3.x workbook for upgrade", Perform("open " & lFile, "form"))
+        Assert.Contains("3.x Workbook: old.xls opened for Upgrade", Perform("press OK", "form"))
+        Perform("press cmdOk")
+        Assert.Equal({"SAPBEXfiltersDefunct", "SAPBEXqueriesDefunct", "Sheet1"}, pExcel.ActiveWorkbook.Worksheets.Cast(Of Object).Select(Function(x) CStr(x.Name)).Where(Function(n) Not n.StartsWith("BEx")).OrderBy(Function(n) n))
+        Assert.Equal("$B$2:$E$6", Workbook.Items.OfType(Of BExItemGrid).Single().Range.Address)
+        Assert.Contains("6: Overall Result |  | 6830 | 171", Perform("button BEx Analysis Toolbox Refresh", "print"))
     End Sub
 
     <Fact>

@@ -231,7 +231,7 @@ Public Class RulesTests
     <Fact>
     Public Sub PlanningCommands_FunctionSequenceAndStatus()
         Dim lDataProvider As BExDataProvider = Open("ZSALES_PLAN")
-        Process("CMD", "EXECUTE_PLANNING_FUNCTION", "PLANNING_FUNCTION_NAME", "ZPF_REVALUE", "DATA_PROVIDER_FILTER", "DP_1", "VAR_NAME_1", "ZV_PERCENT", "VAR_VALUE_1", "20")
+        Process("CMD", "EXECUTE_PLANNING_FUNCTION", "PLANNING_FUNCTION_NAME", "ZPF_REVALUE", "DATA_PROVIDER_FILTER", "DP_1", "VAR_NAME", "ZV_PERCENT", "VAR_VALUE", "20")
         Assert.Equal(1320.0, CDbl(Value(lDataProvider, "DE", "P100", "Revenue")), 6)
         Process("CMD", "EXECUTE_PLANNING_SEQUENCE", "PLANNING_SEQUENCE_NAME", "ZPS_PLAN")
         Assert.Equal(1452.0, CDbl(Value(lDataProvider, "DE", "P100", "Revenue")), 6)
