@@ -301,6 +301,7 @@ Partial Public NotInheritable Class BExConnect
 
         RemoveHandler AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomain_UnhandledException
         RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf Application_ThreadException
+        RemoveHandler BExApplication.BackendConnectionCut, AddressOf BExApplication_BackendConnectionCut
 
         'dispose temp objects
         BExFileUtilities.Dispose()

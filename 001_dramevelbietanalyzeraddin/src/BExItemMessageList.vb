@@ -297,6 +297,7 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
 
         MyBase.SetAttributes(iParameter)
         pMessageAddress = Me.RangeAddress
+        pMessages = Application.Messages
 
         pMessageListClipArea.SetAttributes(iParameter)
 
@@ -698,6 +699,7 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
 
     Private Sub pMessages_DataChanged() Handles pMessages.DataChanged
         ' Any change to the message collection forces a re-render.
+        OnRenderClearOldRange()
         OnRender(True)
     End Sub
 

@@ -230,9 +230,7 @@ Partial Friend NotInheritable Class BExMenu
             Next
 
             Dim newItems As New ArrayList
-            Trace.WriteLine("DBGCOPY " & iComponentInSheet.Count)
             For Each item In iComponentInSheet  'copy the items
-                Trace.WriteLine("DBGCOPY item " & item.Name & " dp=" & (item.DataProvider Is Nothing) & " dps=" & String.Join(",", xl.DataProviders.Cast(Of BExDataProvider).Select(Function(d) d.Name)) & " attr=" & BExExcelItem.CopyTo(item.Serialize).Item("DATA_PROVIDER") & " sheet=" & oSheet.Name)
                 ' Items without a data provider are not copied to the new sheet.
                 If item.DataProvider Is Nothing Then
                     Continue For
@@ -273,7 +271,6 @@ Partial Friend NotInheritable Class BExMenu
 
                 ' note: copysheet calls also switchtodesign in begin
                 Dim changedItem As BExExcelItem = item.CopyToSheet(oSheet.name, newName, dpName)
-                Trace.WriteLine("DBGCOPY made " & newName & " " & (changedItem Is Nothing) & " count=" & xl.Items.Count)
 
                 If Not changedItem Is Nothing Then
                     changedItem.AfterCopyToSheet(oldSheetName, oSheet.Name, item.DataProvider.Name, dpName)
@@ -321,7 +318,6 @@ Partial Friend NotInheritable Class BExMenu
                 xl.Render(Nothing, BExApplication.BExRenderMode.iDesign, Nothing)
             End If
 
-            Trace.WriteLine("DBGCOPY end count=" & xl.Items.Count)
             Trace.WriteLine("BExMenu.ProcessCopySheet: Synchronizing took: " & CStr((System.DateTime.Now.Ticks - startTime) / CDbl(10000000.ToString)))
         End If
 

@@ -134,6 +134,8 @@ Public Class BExNavBlockClipArea
             End If
             lY2 = oItem.Application.MaxRow
         End If
+        ' An item being created (a 3.x upgrade) has no last row yet: nothing to buffer.
+        If lY2 < lY1 Then Return False
         ' The scroll bar takes the last row, so a scrolling area keeps at least one row above it.
         If pScrollY AndAlso lY2 = lY1 Then lY2 += 1
 
@@ -174,6 +176,8 @@ Public Class BExNavBlockClipArea
             pOffsetY = 0
             pOldClipModeY = oClipModeY
         End If
+        ' The item's (new) range is the area's from now on: the block's AdjustRange keeps it when clipping.
+        RecalcBuffer()
     End Sub
 
     Friend Sub OnDispose()

@@ -38,7 +38,7 @@ Public Class BExSharedImageList
         DocumentURL = 20
         Dokumentbibliotheksweb = 21
         Dokumentweb = 22
-        Drill = 23
+        Drill = ExpandHierarchy
         DropDownBox = 24
         Einstellungen = 25
         EtRadarScreen = 26
@@ -120,7 +120,7 @@ Public Class BExSharedImageList
         SymbolException = 102
         Tabellen_und_Formatvorlagen = 103
         TextElement = 104
-        UnDrill = 105
+        UnDrill = CollapseHierarchy
         Value_Selector = 106
         Variable_Setzen = 107
         Variablebearbeiten = 108

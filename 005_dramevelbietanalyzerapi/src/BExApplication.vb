@@ -471,7 +471,7 @@ Public Class BExApplication
         Next
         If Not RefreshDataProviders(lDataProviders) Then Return
         pServerStateExists = True
-        If pVariableContainer.Neccessary OrElse Properties.ProcessVariableOnRefresh Then
+        If pVariableContainer.Neccessary OrElse Properties.ProcessVariableOnRefresh OrElse Not pVariableContainer.Submitted Then
             If Not ShowVariableScreen(False, False) Then Return
         End If
         pSynchronize = True
@@ -488,7 +488,7 @@ Public Class BExApplication
         If Not CommunicationFactory.Connected Then Return
         If Not RefreshDataProviders(AssignedDataProviders(iDataProviders)) Then Return
         pServerStateExists = True
-        If iSubmitVariables OrElse iShowVariableScreen OrElse pVariableContainer.Neccessary OrElse Properties.ProcessVariableOnRefresh Then
+        If iSubmitVariables OrElse iShowVariableScreen OrElse pVariableContainer.Neccessary OrElse Properties.ProcessVariableOnRefresh OrElse Not pVariableContainer.Submitted Then
             If Not ShowVariableScreen(iShowVariableScreen, False) Then Return
         End If
         pSynchronize = True
@@ -521,6 +521,7 @@ Public Class BExApplication
         If Not iDoNotReadData AndAlso CommunicationFactory.Connected Then
             Dim lOffline As List(Of BExDataProvider) = AssignedDataProviders(iDataProviders).FindAll(Function(d) Not d.Online)
             If Not RefreshDataProviders(lOffline) Then Return
+            If lOffline.Count > 0 AndAlso Not pVariableContainer.Submitted Then ShowVariableScreen(False, False)
         End If
         NotifyNewResultSets(iDataProviders)
         If pMessages.Count > lMessageCount Then ShowNewMessages()
@@ -540,7 +541,7 @@ Public Class BExApplication
                 Try
                     lItem.OnNewResultSet()
                 Catch ex As BExItem.DeleteMe
-                    Trace.WriteLine("DBGDELETE2 " & lItem.Name & ex.StackTrace) : pItems.Delete(lItem.Name)
+                    pItems.Delete(lItem.Name)
                 End Try
             End If
         Next
@@ -552,10 +553,21 @@ Public Class BExApplication
     End Sub
 
     ''' <summary>
-    ''' Gives the variables their values: the first commit has no variable screen, so the entered
-    ''' values (or the defaults) are submitted; returns whether they were accepted.
+    ''' Gives the variables their values: with iForce the user enters them first, in the selector of each
+    ''' variable's characteristic (Cancel submits nothing); then the entered values (or the defaults) are
+    ''' submitted; returns whether they were accepted.
     ''' </summary>
     Public Function ShowVariableScreen(ByVal iForce As Boolean, ByVal iPersonalize As Boolean, Optional ByVal iDataProvider As Object = Nothing) As Boolean
+        If iForce AndAlso Not Precalculation AndAlso BExApiSession.UiFactory IsNot Nothing Then
+            For Each lVariable As BExVariable In pVariableContainer
+                Dim lName As String = lVariable.InfoObject
+                Dim lDimension As BExDimension = AssignedDataProviders().Select(Function(d) d.Request.Dimensions(lName)).FirstOrDefault(Function(d) d IsNot Nothing)
+                If lDimension Is Nothing Then Continue For
+                Dim lSelector As New selector.BExSelectorDialog.SelUIDialog(lDimension, lVariable.Values)
+                If Not lSelector.ShowSelector Then Return False
+                lVariable.Values = lSelector.FilterLines
+            Next
+        End If
         pVariableContainer.SubmitVariables(False, False)
         Return pVariableContainer.Submitted
     End Function
@@ -593,7 +605,7 @@ Public Class BExApplication
                     lItem.OnRender(iMode = BExRenderMode.Full)
                     lItem.RaiseRendered()
                 Catch ex As BExItem.DeleteMe
-                    Trace.WriteLine("DBGDELETE " & lItem.Name & ex.StackTrace) : pItems.Delete(lItem.Name)
+                    pItems.Delete(lItem.Name)
                 Catch ex As BExItem.CreationFailed
                     pMessages.AddRenderMessage(lItem.Name & ": " & ex.Message, BExMessage.MessageType.Error, "BExApplication.Render")
                 End Try

@@ -233,9 +233,10 @@ Public MustInherit Class BExItem
         Next
     End Sub
 
-    ''' <summary>Draws the item again.</summary>
+    ''' <summary>Draws the item again (a scrolling clip area: it has cleared the item's range and runs the host's steps around the render).</summary>
     Public Sub Render()
-        pApplication.Render(New ArrayList({Me}), BExApplication.BExRenderMode.Full)
+        OnRender(True)
+        RaiseRendered()
     End Sub
 
     ''' <summary>

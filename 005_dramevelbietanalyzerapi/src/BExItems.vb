@@ -61,7 +61,6 @@ Public Class BExItems
     Public Sub Delete(ByVal iName As String)
         Dim lItem As BExItem = Item(iName)
         If lItem Is Nothing Then Return
-        Trace.WriteLine("DBGITEMDEL " & iName & Environment.StackTrace)
         pItems.Remove(lItem)
         Try
             lItem.OnDelete()

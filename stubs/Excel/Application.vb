@@ -428,6 +428,7 @@ Public Class Application
     Public Function GetSaveAsFilename() As Object
         Using lDialog As New System.Windows.Forms.SaveFileDialog()
             lDialog.FileName = ActiveWorkbook?.Name
+            If ActiveWorkbook?.Path <> "" Then lDialog.InitialDirectory = ActiveWorkbook.Path.Replace("\"c, "/"c) ' Excel opens in the workbook's folder
             If lDialog.ShowDialog(Window) = System.Windows.Forms.DialogResult.OK Then Return lDialog.FileName
         End Using
         Return False

@@ -18,9 +18,10 @@ Public Class Dialog
         If lBook Is Nothing Then Return False
         Select Case pIndex
             Case 5
+                If pApplication.OnWorkbookBeforeSave(lBook, True) Then Return False
                 Dim lFile As Object = pApplication.GetSaveAsFilename()
                 If TypeOf lFile Is Boolean Then Return False
-                lBook.SaveAs(CStr(lFile))
+                lBook.SaveFile(CStr(lFile))
             Case 161
                 Dim lIndex As Integer = Pick("Colors", Enumerable.Range(1, 56).Select(Function(i) i & ": " & CInt(lBook.Colors(i)).ToString("X6")))
                 If lIndex < 0 Then Return False

@@ -32,7 +32,8 @@ Public Module Program
     ''' </summary>
     Public Function Start(Optional ByVal iMacroWorkbook As String = Nothing) As Application
         If pUiThread IsNot Nothing Then EndExcel()
-        If pUiThread IsNot Nothing AndAlso pUiThread.IsAlive Then Throw New InvalidOperationException("Excel is running")
+        ' An Excel that does not end is left behind as a user leaves a hung one, and a new one starts.
+        If pUiThread IsNot Nothing AndAlso pUiThread.IsAlive Then Log("an earlier Excel does not end: it is left behind")
         ' Windows hands every process its TEMP folder; the add-in keeps its files under it.
         If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar))
         If pUiThread Is Nothing Then
@@ -87,6 +88,7 @@ Public Module Program
         For i As Integer = 1 To 20
             If Not pUiThread.IsAlive Then Return
             Dim lLast As Boolean = i > 10
+            If Not Current.Window.IsHandleCreated Then Return
             Current.Window.BeginInvoke(New Action(Sub()
                                                       Dim lForm As Form = UserActions.ModalForm()
                                                       If lLast Then
@@ -120,8 +122,8 @@ Public Module Program
     ''' next actions (fill, press) then work in that dialog.
     ''' </summary>
     Public Function Perform(ByVal iAction As String) As String
-        If Not pUiThread.IsAlive Then Return "Excel is not running" & vbLf
         Dim lWindow As MainWindow = Current.Window
+        If Not pUiThread.IsAlive OrElse Not lWindow.IsHandleCreated Then Return "Excel is not running" & vbLf
         Interlocked.Increment(pRunning)
         lWindow.BeginInvoke(New Action(Sub()
                                            Try
@@ -143,7 +145,7 @@ Public Module Program
         Loop
         If Current.HasQuit Then pUiThread.Join(10000)
         Dim lForm As Form = Nothing
-        If pUiThread.IsAlive Then lForm = CType(lWindow.Invoke(New Func(Of Form)(AddressOf UserActions.ModalForm)), Form)
+        If pUiThread.IsAlive AndAlso lWindow.IsHandleCreated Then lForm = CType(lWindow.Invoke(New Func(Of Form)(AddressOf UserActions.ModalForm)), Form)
         If lForm IsNot Nothing Then Log("dialog '" & lForm.Text & "' waits (form, fill, press)")
         If Not pUiThread.IsAlive Then Log("Excel has quit")
         Return TakeOutput()

@@ -16,7 +16,7 @@ Friend NotInheritable Class UserActions
         "drag <cell> <cell>             drag with the left mouse button from a cell to another" & vbLf &
         "print [<sheet>]                the used range and shapes of a sheet as text" & vbLf &
         "open <file> | save [<file>] | close | quit" & vbLf &
-        "form | fill <field> <value> | press <button>   the open dialog: its fields, fill one (a tab: its page; a grid: <row> <column> <value>), press a button"
+        "form | fill <field> <value> | press <button>   the open dialog: its fields, fill one (a tab: its page; a grid: <row> <column> <value>), press a button (a field: <entry> of its context menu)"
 
     Friend Shared Sub Perform(ByVal iExcel As Application, ByVal iLine As String)
         Dim lSpace As Integer = iLine.IndexOf(" "c)
@@ -45,7 +45,7 @@ Friend NotInheritable Class UserActions
             Case "open"
                 Program.Log("opened " & iExcel.Workbooks.Open(lRest).FullName)
             Case "save"
-                If lRest = "" Then lBook.Save() Else lBook.SaveAs(lRest)
+                If lRest = "" Then lBook.Save() Else If Not iExcel.OnWorkbookBeforeSave(lBook, True) Then lBook.SaveFile(lRest) ' Save As: the user names the file
                 Program.Log(If(lBook.Saved, "saved " & lBook.FullName, "not saved"))
             Case "close"
                 Program.Log(If(lBook.CloseBook(), "closed " & lBook.Name, lBook.Name & " stays open"))
@@ -309,7 +309,17 @@ Friend NotInheritable Class UserActions
 
     Private Shared Sub Press(ByVal iText As String)
         Dim lRest As String = ""
-        Dim lButton As ButtonBase = TryCast(FindControl(iText, lRest), ButtonBase)
+        Dim lField As Control = FindControl(iText, lRest)
+        Dim lButton As ButtonBase = TryCast(lField, ButtonBase)
+        If lButton Is Nothing AndAlso lField IsNot Nothing AndAlso lField.ContextMenu IsNot Nothing Then ' a field's context menu: it opens on the field, the entry is clicked
+            Dim lMenu As ContextMenu = lField.ContextMenu
+            GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(lMenu, lField)
+            GetType(ContextMenu).GetMethod("OnPopup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lMenu, {EventArgs.Empty})
+            Dim lEntry As MenuItem = lMenu.MenuItems.Cast(Of MenuItem)().FirstOrDefault(Function(m) m.Enabled AndAlso String.Equals(m.Text.Replace("&", ""), lRest, StringComparison.OrdinalIgnoreCase))
+            Program.Log(If(lEntry Is Nothing, "no entry '" & lRest & "' in the context menu of " & lField.Name & "; there are: " & String.Join(" | ", lMenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text)), "took '" & lRest & "' in the context menu of " & lField.Name))
+            lEntry?.PerformClick()
+            Return
+        End If
         If lButton Is Nothing Then
             Program.Log("no button '" & iText & "' (form lists them)")
             Return

@@ -53,6 +53,13 @@ Public Class Workbook
         End Get
     End Property
 
+    ''' <summary>The folder of a file as the caller wrote it when it is a Windows path (Excel reports the add-in's own folder
+    ''' names unchanged, which the add-in compares its folders with), else the full folder.</summary>
+    Friend Shared Function Folder(ByVal iFilename As String, ByVal iFullPath As String) As String
+        Dim lEnd As Integer = iFilename.LastIndexOf("\"c)
+        Return If(lEnd > 0, iFilename.Substring(0, lEnd), IO.Path.GetDirectoryName(iFullPath))
+    End Function
+
     Friend Sub Rename(ByVal iName As String, ByVal iPath As String)
         pName = iName
         pPath = iPath
@@ -213,6 +220,11 @@ Public Class Workbook
 
     Public Sub SaveAs(ByVal Filename As String, Optional ByVal FileFormat As Object = Nothing)
         If pApplication.OnWorkbookBeforeSave(Me, False) Then Return
+        SaveFile(Filename, FileFormat)
+    End Sub
+
+    ''' <summary>Writes the workbook to the file; the user's Save As (its dialog) raises BeforeSave itself, with SaveAsUI.</summary>
+    Friend Sub SaveFile(ByVal Filename As String, Optional ByVal FileFormat As Object = Nothing)
         Dim lPath As String = IO.Path.GetFullPath(Filename.Replace("\"c, "/"c)) ' a Windows path (as the add-in builds them) works too
         If FileFormat IsNot Nothing Then
             Me.FileFormat = CInt(FileFormat)
@@ -224,7 +236,7 @@ Public Class Workbook
                 Case Else : Me.FileFormat = 51
             End Select
         End If
-        Rename(IO.Path.GetFileName(lPath), IO.Path.GetDirectoryName(lPath))
+        Rename(IO.Path.GetFileName(lPath), Folder(Filename, lPath))
         WorkbookFile.Save(Me, lPath)
         Saved = True
     End Sub

@@ -39,7 +39,7 @@ Public Class Workbooks
         End If
         If Not IO.File.Exists(lPath) Then Throw ExcelError.Com("'" & Filename & "' could not be found.")
         Dim lBook As Workbook = WorkbookFile.Load(pApplication, lPath)
-        lBook.Rename(IO.Path.GetFileName(lPath), IO.Path.GetDirectoryName(lPath))
+        lBook.Rename(IO.Path.GetFileName(lPath), Workbook.Folder(Filename, lPath))
         lBook.Saved = True
         Items.Add(lBook)
         pApplication.OnWorkbookOpen(lBook)

@@ -1,6 +1,3 @@
-Imports System.Threading.Tasks
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' The design items at run time (jobs H2-H11): Excel (the stand-in) starts with the macro workbook,
 ''' the user logs on, inserts an analysis grid at B2 with DP_1 and an item at H2 on DP_1 from the
@@ -12,28 +9,19 @@ Imports System.Windows.Forms
 Public Class ItemsTests
     Implements IDisposable
 
-    Private ReadOnly pExcel As Excel.Application
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
-        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-        Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+        pAt.Connect()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Perform("quit").Contains("dialog 'Save Workbook Before Close' waits") Then Perform("press No")
+        pAt.Dispose()
     End Sub
-
-    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
-    Private Shared Function Perform(ParamArray iActions() As String) As String
-        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
-        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
-        Return lRun.Result
-    End Function
 
     Private ReadOnly Property DataProvider As BExDataProvider
         Get
-            Return BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False).DataProviders("DP_1")
+            Return pAt.Workbook.DataProviders("DP_1")
         End Get
     End Property
 
@@ -42,10 +30,10 @@ Public Class ItemsTests
     ''' chosen), OK, and analysis mode; returns the sheet as `print` shows it.
     ''' </summary>
     Private Shared Function Insert(ByVal iQuery As String, ByVal iItem As String, ParamArray iSettings() As String) As String
-        Perform("select B2", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
-                "fill txtTechName " & iQuery, "press btnOk", "press btnOkay", "press btnOkay")
-        Perform({"select H2", "button BEx Design Toolbox Insert " & iItem, "fill drdnDataProviderName DP_1"}.Concat(iSettings).Concat({"press OK"}).ToArray)
-        Return Perform("button BEx Design Toolbox Exit Design Mode", "print")
+        AtExcel.Perform("select B2", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
+                        "fill txtTechName " & iQuery, "press btnOk", "press btnOkay", "press btnOkay")
+        AtExcel.Perform({"select H2", "button BEx Design Toolbox Insert " & iItem, "fill drdnDataProviderName DP_1"}.Concat(iSettings).Concat({"press OK"}).ToArray)
+        Return AtExcel.Perform("button BEx Design Toolbox Exit Design Mode", "print")
     End Function
 
     ''' <summary>The name of the first shape that the sheet's `print` shows at the cell ("@I2") or with the text.</summary>
@@ -80,32 +68,32 @@ Public Class ItemsTests
         Dim lSheet As String = Insert("ZSALES_Q01", "Dropdown Box", "fill tabCtrlProperties Selection", "fill cbxDisplayAllEntry on",
                                       "fill tabCtrlProperties Target Data Provider", "fill listDataProviders DP_1 on")
         Assert.Contains("shape DROPDOWN_2 (DropDown) at H2:  [All, Laptop 14, Monitor 27, Keyboard]", lSheet)
-        lSheet = Perform("click DROPDOWN_2 Monitor 27", "print")
+        lSheet = AtExcel.Perform("click DROPDOWN_2 Monitor 27", "print")
         Assert.Contains("3: P200 | Monitor 27 | 1825 | 35", lSheet)
         Assert.Contains("4: Overall Result |  | 1825 | 35", lSheet)
-        Assert.Contains("Overall Result |  | 6830 | 171", Perform("click DROPDOWN_2 All", "print"))
+        Assert.Contains("Overall Result |  | 6830 | 171", AtExcel.Perform("click DROPDOWN_2 All", "print"))
     End Sub
 
     <Fact>
     Public Sub DropdownBox_OfQueryViews_SwitchesTheView()
         Insert("ZSALES_Q01", "Dropdown Box", "fill tabCtrlProperties Selection", "fill rbFilterViews on", "fill cbxFilterViewOwn on")
         DataProvider.Request.Dimensions("ZPRODUCT").Filters.SetFilterValue("P300")
-        Perform("select C3", "choose Save view...", "button BEx Analysis Toolbox Save", "fill txtDescription Keyboards", "fill txtTechName ZKEYBOARDS", "press btnOk")
+        AtExcel.Perform("select C3", "choose Save view...", "button BEx Analysis Toolbox Save", "fill txtDescription Keyboards", "fill txtTechName ZKEYBOARDS", "press btnOk")
         DataProvider.Request.Dimensions("ZPRODUCT").Filters.RemoveFilter()
-        Assert.Contains("[Keyboards, Sales by Product (Default)]", Perform("button BEx Design Toolbox Design Mode", "button BEx Design Toolbox Exit Design Mode", "print"))
-        Assert.Contains("3: P300 | Keyboard | 455 | 91", Perform("click DROPDOWN_2 Keyboards", "print"))
+        Assert.Contains("[Keyboards, Sales by Product (Default)]", AtExcel.Perform("button BEx Design Toolbox Design Mode", "button BEx Design Toolbox Exit Design Mode", "print"))
+        Assert.Contains("3: P300 | Keyboard | 455 | 91", AtExcel.Perform("click DROPDOWN_2 Keyboards", "print"))
         Assert.Equal("ZKEYBOARDS", DataProvider.View)
     End Sub
 
     <Fact>
     Public Sub CheckboxGroup_SubmitFiltersTheCheckedValues_ClearRemovesTheFilter()
         Dim lSheet As String = Insert("ZSALES_Q01", "Checkbox Group", "fill tabCtrlProperties Target Data Provider", "fill listDataProviders DP_1 on")
-        lSheet = Perform("click " & Shape(lSheet, "Laptop 14"), "click " & Shape(lSheet, "Keyboard"), "click " & Shape(lSheet, "Submit"), "print")
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "Laptop 14"), "click " & Shape(lSheet, "Keyboard"), "click " & Shape(lSheet, "Submit"), "print")
         Assert.Contains("4: P300 | Keyboard | 455 | 91", lSheet)
         Assert.Contains("5: Overall Result |  | 5005 | 136", lSheet)
         Assert.Contains("(CheckBox) at H4: Keyboard on", lSheet)
         Assert.Contains("(CheckBox) at H3: Monitor 27 off", lSheet)
-        lSheet = Perform("click " & Shape(lSheet, "Clear"), "print")
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "Clear"), "print")
         Assert.Contains("6: Overall Result |  | 6830 | 171", lSheet)
         Assert.Equal(0, DataProvider.Request.Dimensions("ZPRODUCT").Filters.Count)
     End Sub
@@ -113,7 +101,7 @@ Public Class ItemsTests
     <Fact>
     Public Sub RadioButtonGroup_FiltersTheChosenValue()
         Dim lSheet As String = Insert("ZSALES_Q01", "Radio Button Group", "fill tabCtrlProperties Target Data Provider", "fill listDataProviders DP_1 on")
-        lSheet = Perform("click " & Shape(lSheet, "Monitor 27"), "print")
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "Monitor 27"), "print")
         Assert.Contains("4: Overall Result |  | 1825 | 35", lSheet)
         Assert.Contains("(OptionButton) at H3: Monitor 27 on", lSheet)
     End Sub
@@ -123,7 +111,7 @@ Public Class ItemsTests
         Dim lSheet As String = Insert("ZSALES_Q01", "Button", "fill rbDataProvider on", "press btnNext", "fill rbFilter on", "press btnNext", "fill drdnDimension Product",
                                       "fill rbSetFilter on", "fill tbxFilterValue P200", "press btnFinish", "fill tbxButtonText Monitors")
         Assert.Contains("shape BUTTON_2 (Button) at H2: Monitors", lSheet)
-        Assert.Contains("4: Overall Result |  | 1825 | 35", Perform("click BUTTON_2", "print"))
+        Assert.Contains("4: Overall Result |  | 1825 | 35", AtExcel.Perform("click BUTTON_2", "print"))
     End Sub
 
     <Fact>
@@ -138,17 +126,18 @@ Public Class ItemsTests
     <Fact>
     Public Sub Messages_ListedInTheSheet_ScrollWithTheirIcons()
         Insert("ZSALES_Q01", "Messages", "fill tbxRange $H$2:$H$4", "fill tabCtrlProperties Clipping", "fill rbScrollY on")
-        Dim lWindow As Control = Control.FromHandle(New IntPtr(pExcel.Hwnd))
-        lWindow.Invoke(Sub()
-                           For i As Integer = 1 To 4
-                               DataProvider.Application.Messages.AddNetMessage("Message " & i, BExMessage.MessageType.Error, "", "", "", False, "", "", "", "")
-                           Next
-                       End Sub)
-        Dim lSheet As String = Perform("print")
+        pAt.Macro(Function()
+                      For i As Integer = 1 To 4
+                          DataProvider.Application.Messages.AddNetMessage("Message " & i, BExMessage.MessageType.Error, "", "", "", False, "", "", "", "")
+                      Next
+                      Return Nothing
+                  End Function)
+        Dim lSheet As String = AtExcel.Perform("print")
         Assert.Contains("|    Message 1", lSheet)
         Assert.Contains("|    Message 2", lSheet)
         Assert.DoesNotContain("Message 3", lSheet)
-        lSheet = Perform("click " & Shape(lSheet, "@H4"), "print")
+        Assert.Equal(1, Count(lSheet, "(Picture) at H2:"))
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "@H4"), "print")
         Assert.Contains("|    Message 3", lSheet)
         Assert.DoesNotContain("Message 1", lSheet)
     End Sub
@@ -158,7 +147,7 @@ Public Class ItemsTests
         Dim lSheet As String = Insert("ZSALES_Q10", "List of Conditions")
         Assert.Contains("| Top 3 countries by revenue | Active", lSheet)
         Assert.DoesNotContain("| CA |", lSheet)
-        lSheet = Perform("click " & Shape(lSheet, "@I2"), "print")
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "@I2"), "print")
         Assert.Contains("| Top 3 countries by revenue | Inactive", lSheet)
         Assert.Contains("3: CA | 895 | 537", lSheet)
         Assert.Equal(BExCondition.BExConditionState.Inactive, DataProvider.Request.Conditions("TOP3").Active)
@@ -168,7 +157,7 @@ Public Class ItemsTests
     Public Sub ListOfExceptions_IconSwitchesTheExceptionOff()
         Dim lSheet As String = Insert("ZSALES_Q10", "List of Exceptions")
         Assert.Contains("| Revenue alert | Active", lSheet)
-        lSheet = Perform("click " & Shape(lSheet, "@I2"), "print")
+        lSheet = AtExcel.Perform("click " & Shape(lSheet, "@I2"), "print")
         Assert.Contains("| Revenue alert | Inactive", lSheet)
         Assert.False(DataProvider.Request.Exceptions("REVENUE_ALERT").Active)
     End Sub

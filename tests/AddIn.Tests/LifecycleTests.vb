@@ -1,4 +1,3 @@
-Imports System.Threading.Tasks
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
@@ -9,31 +8,15 @@ Imports dramevel.bi.et.Communication
 Public Class LifecycleTests
     Implements IDisposable
 
-    Private ReadOnly pExcel As Excel.Application
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
-        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-    End Sub
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Perform("quit").Contains("'Save Workbook Before Close' waits") Then Perform("press No")
+        pAt.Dispose()
     End Sub
-
-    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
-    Private Shared Function Perform(ParamArray iActions() As String) As String
-        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
-        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
-        Return lRun.Result
-    End Function
-
-    Private Shared Function Connect() As String
-        Return Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
-    End Function
 
     ''' <summary>The menu or toolbar entry that runs the macro, by its tag.</summary>
     Private Function Entry(ByVal iTag As String) As Excel.CommandBarControl
-        Return pExcel.CommandBars.FindControl(Tag:=iTag, Recursive:=True)
+        Return pAt.Excel.CommandBars.FindControl(Tag:=iTag, Recursive:=True)
     End Function
 
     <Fact>
@@ -42,13 +25,13 @@ Public Class LifecycleTests
         Assert.True(lConnect.Visible)
         Assert.NotNull(lConnect.Picture)
         Assert.Equal("BExAnalyzer.xla!MenuConnectionConnect", lConnect.OnAction)
-        Assert.Equal(13, pExcel.CommandBars("BEx Design Toolbox").Controls.Count)
+        Assert.Equal(13, pAt.Excel.CommandBars("BEx Design Toolbox").Controls.Count)
         Assert.Equal("BExAnalyzer.xla!MenuOpen", Entry("BExOpen").OnAction)
     End Sub
 
     <Fact>
     Public Sub Connect_AnswersTheLogonDialog_LogsOnAsTheUser()
-        Dim lAnswer As String = Connect()
+        Dim lAnswer As String = pAt.Connect()
         Assert.Contains("dialog 'Logon BWD' waits", lAnswer)
         Assert.True(CommunicationFactory.Connected, lAnswer)
         Assert.Equal("DEMO", CommunicationFactory.SAPConnection.BWUser)
@@ -56,31 +39,31 @@ Public Class LifecycleTests
 
     <Fact>
     Public Sub SystemInformation_ShowsTheConnection_DisconnectLogsOff()
-        Connect()
-        Assert.Contains("dialog 'System Information' waits", Perform("menu BEx Analyzer/System Information"))
-        Assert.Contains("User: DEMO", Perform("form"))
-        Perform("press Disconnect")
+        pAt.Connect()
+        Assert.Contains("dialog 'System Information' waits", pAt.Perform("menu BEx Analyzer/System Information"))
+        Assert.Contains("User: DEMO", pAt.Perform("form"))
+        pAt.Perform("press Disconnect")
         Assert.False(CommunicationFactory.Connected)
         Assert.True(Entry("BExAnalyzer.xla!MenuConnectionConnect").Visible)
     End Sub
 
     <Fact>
     Public Sub Quit_UnloadsTheAddIn_AndLogsOff()
-        Connect()
-        Perform("quit")
+        pAt.Connect()
+        pAt.Perform("quit")
         Assert.False(CommunicationFactory.Connected)
-        Assert.Null(pExcel.CommandBars(1).Controls.Cast(Of Excel.CommandBarControl).FirstOrDefault(Function(c) c.Caption = "&BEx Analyzer"))
+        Assert.Null(pAt.Excel.CommandBars(1).Controls.Cast(Of Excel.CommandBarControl).FirstOrDefault(Function(c) c.Caption = "&BEx Analyzer"))
     End Sub
 
     <Fact>
     Public Sub MenuAndToolbars_FollowTheConnectionAndDesignMode()
         Dim lOpen As Excel.CommandBarControl = Entry("BExOpen")
-        Connect()
+        pAt.Connect()
         Assert.False(Entry("BExAnalyzer.xla!MenuConnectionConnect").Visible)
         Assert.True(Entry("BExAnalyzer.xla!MenuConnectionDisconnect").Visible)
-        Perform("button BEx Design Toolbox Design Mode")
+        pAt.Perform("button BEx Design Toolbox Design Mode")
         Assert.False(lOpen.Enabled)
-        Perform("button BEx Design Toolbox Exit Design Mode")
+        pAt.Perform("button BEx Design Toolbox Exit Design Mode")
         Assert.True(lOpen.Enabled)
     End Sub
 
@@ -88,18 +71,18 @@ Public Class LifecycleTests
     Public Sub GlobalSettings_OK_SavesTheSettings()
         Dim lOld As Integer = BExUserSettings.MaximumHistoryEntries
         Dim lNew As Integer = (lOld + 1) Mod 50
-        Assert.Contains("dialog 'Global Settings' waits", Perform("menu BEx Analyzer/Global Settings"))
-        Perform("fill nudMaxNumberOfObjects " & lNew, "press btnOkay")
+        Assert.Contains("dialog 'Global Settings' waits", pAt.Perform("menu BEx Analyzer/Global Settings"))
+        pAt.Perform("fill nudMaxNumberOfObjects " & lNew, "press btnOkay")
         Assert.Equal(lNew, BExUserSettings.MaximumHistoryEntries)
         BExUserSettings.MaximumHistoryEntries = lOld
     End Sub
 
     <Fact>
     Public Sub About_ShowsTheVersion()
-        Dim lAnswer As String = Perform("menu BEx Analyzer/" & Entry("BExAnalyzer.xla!MenuDisplayAboutInfo").Caption, "form")
+        Dim lAnswer As String = pAt.Perform("menu BEx Analyzer/" & Entry("BExAnalyzer.xla!MenuDisplayAboutInfo").Caption, "form")
         Assert.Contains("dialog 'About' waits", lAnswer)
         Assert.Contains("Version ", lAnswer)
-        Assert.Contains("no dialog is open", Perform("press OK", "form"))
+        Assert.Contains("no dialog is open", pAt.Perform("press OK", "form"))
     End Sub
 
 End Class

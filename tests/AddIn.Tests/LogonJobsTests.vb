@@ -7,89 +7,83 @@ Imports dramevel.bi.et.Communication
 Public Class LogonJobsTests
     Implements IDisposable
 
-    Private ReadOnly pUser As New ToolsTests.UserAtExcel()
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        pUser.Dispose()
+        pAt.Dispose()
     End Sub
 
-    ''' <summary>The add-in as a macro reaches it: the macro workbook's public BEx (its BExConnect).</summary>
+    ''' <summary>The add-in as a macro of the macro workbook reaches it: its public BEx (the BExConnect).</summary>
     Private Shared Function BEx() As Object
         Return BExAnalyzer.ThisWorkbook.BEx
-    End Function
-
-    Private Function Macro(ByVal iMacro As Func(Of Object)) As Object
-        Return ToolsTests.UserAtExcel.Finished(pUser.RunMacro(iMacro))
     End Function
 
     <Fact>
     Public Sub Macro_LogsOnWithATicketHandedInTwoParts()
         Dim lTicket As String = "TICKET-BWD-001-DEMO-2F9C41A7D05E8B36"
-        Assert.True(Macro(Function() BEx().ExcelInterface.LogOn("", "BWD", "localhost", 0, "EN", "001", "", "", lTicket.Substring(0, 20), "", False, lTicket.Substring(20))))
+        Assert.True(pAt.Macro(Function() BEx().ExcelInterface.LogOn("", "BWD", "localhost", 0, "EN", "001", "", "", lTicket.Substring(0, 20), "", False, lTicket.Substring(20))))
         Assert.Equal("DEMO", CommunicationFactory.SAPConnection.BWUser)
     End Sub
 
     <Fact>
     Public Sub LogonDialog_WrongPassword_ShowsTheErrorAndLetsTheUserTryAgain()
-        Dim lAnswer As String = pUser.Connect("DEMO", "wrong") & pUser.Perform("form")
+        Dim lAnswer As String = pAt.Connect("DEMO", "wrong") & AtExcel.Perform("form")
         Assert.Contains("Name or password is incorrect", lAnswer)
         Assert.False(CommunicationFactory.Connected)
-        pUser.Perform("press butOk")
-        Assert.Contains("dialog 'Logon BWD' waits", pUser.Perform("press OK"))
-        pUser.Perform("fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+        AtExcel.Perform("press butOk")
+        Assert.Contains("dialog 'Logon BWD' waits", AtExcel.Perform("press OK"))
+        AtExcel.Perform("fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
         Assert.True(CommunicationFactory.Connected)
     End Sub
 
     <Fact>
     Public Sub LogonDialog_InitialPassword_IsChangedBeforeTheLogon()
-        Assert.Contains("dialog 'Change Password' waits", pUser.Connect("NEWUSER", "initial"))
-        pUser.Perform("fill txtNewPassword secret7", "fill txtRepeatPassword secret7", "press butOK")
+        Assert.Contains("dialog 'Change Password' waits", pAt.Connect("NEWUSER", "initial"))
+        AtExcel.Perform("fill txtNewPassword secret7", "fill txtRepeatPassword secret7", "press butOK")
         Assert.Equal("NEWUSER", CommunicationFactory.SAPConnection.BWUser)
-        pUser.Perform("menu BEx Analyzer/System Information", "press Disconnect")
-        Assert.True(Macro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "NEWUSER", "secret7", "BWD", "localhost", 0, "001", "EN", "", "")))
+        AtExcel.Perform("menu BEx Analyzer/System Information", "press Disconnect")
+        Assert.True(pAt.Macro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "NEWUSER", "secret7", "BWD", "localhost", 0, "001", "EN", "", "")))
     End Sub
 
     <Fact>
     Public Sub Macro_ReadsTheConnectionAndTheAddInState()
-        pUser.Connect()
-        Dim lState As String = Macro(Function()
-                                         Dim lBEx As Object = BEx()
-                                         Dim lConnection As Object = lBEx.GetConnection()
-                                         Return String.Join("|", lConnection.BWUser, lConnection.BWSystem, lBEx.ExcelInterface.IsNCo3, lBEx.IsPrecalculating, lBEx.IsViaRRMX,
-                                                            New BExComUserSettings().LaunchLegacyVersion)
-                                     End Function)
+        pAt.Connect()
+        Dim lState As String = pAt.Macro(Function()
+                                             Dim lBEx As Object = BEx()
+                                             Dim lConnection As Object = lBEx.GetConnection()
+                                             Return String.Join("|", lConnection.BWUser, lConnection.BWSystem, lBEx.ExcelInterface.IsNCo3, lBEx.IsPrecalculating, lBEx.IsViaRRMX,
+                                                                New BExComUserSettings().LaunchLegacyVersion)
+                                         End Function)
         Assert.Equal("DEMO|BWD|True|False|False|False", lState)
     End Sub
 
     <Fact>
     Public Sub BackendNotReached_ShowsTheServerError_AndLogsOff()
-        Dim lLogOn As Threading.Tasks.Task(Of Object) = pUser.RunMacro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "DEMO", "welcome", "BWD", "bwhost.invalid", 0, "001", "EN", "", ""))
-        Dim lAnswer As String = pUser.Perform("form")
+        Dim lLogOn As Threading.Tasks.Task(Of Object) = pAt.RunMacro(Function() BEx().ExcelInterface.LogOnFromVBA(False, "DEMO", "welcome", "BWD", "bwhost.invalid", 0, "001", "EN", "", ""))
+        Dim lAnswer As String = AtExcel.Perform("form")
         Assert.Contains("dialog 'BW Server Error'", lAnswer)
         Assert.Contains("Disconnected from back-end system", lAnswer)
-        ' Each Excel started in this process has added the add-in's handler once: each shows the box.
-        Do
-            pUser.Perform("press OK")
-        Loop While pUser.Perform("form").Contains("dialog 'BW Server Error'")
-        Assert.Throws(Of AggregateException)(Function() ToolsTests.UserAtExcel.Finished(lLogOn))
+        Assert.Contains("no dialog is open", AtExcel.Perform("press OK", "form")) ' one box, however often the add-in was loaded before
+        Assert.Throws(Of AggregateException)(Function() lLogOn.Wait(60000))
         Assert.False(CommunicationFactory.Connected)
     End Sub
 
     <Fact>
     Public Sub CriticalError_InDebugMode_TheUserMayKeepExcelRunning()
-        pUser.Connect()
-        Dim lKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\SAP\BEx\Analyzer")
-        lKey.SetValue("DEBUG_FEATURE", "X")
+        pAt.Connect()
+        ToolsTests.AnalyzerKey().SetValue("DEBUG_FEATURE", "X")
         Try
-            Dim lAnswer As String = pUser.Perform("menu BEx Analyzer/Tools/BEx Report Designer...", "form")
+            Dim lAnswer As String = AtExcel.Perform("menu BEx Analyzer/Tools/BEx Report Designer...", "form")
             Assert.Contains("A critical program error has occurred.", lAnswer)
             Assert.Contains("Kill Process?", lAnswer)
-            Assert.Contains("no dialog is open", pUser.Perform("press No", "form"))
+            Assert.Contains("no dialog is open", AtExcel.Perform("press No", "form"))
         Finally
-            lKey.DeleteValue("DEBUG_FEATURE")
+            ToolsTests.AnalyzerKey().DeleteValue("DEBUG_FEATURE")
+            ' The failed step never ended (the add-in counts it open until Excel is killed): later tests in this process start with none open.
+            GetType(BExConnect).Assembly.GetType("dramevel.bi.et.analyzer.addin.BExUserInteraction").GetField("pUserInteraction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, 0)
         End Try
-        Assert.Contains("dialog 'System Information' waits", pUser.Perform("menu BEx Analyzer/System Information"))
-        pUser.Perform("press Close")
+        Assert.Contains("dialog 'System Information' waits", AtExcel.Perform("menu BEx Analyzer/System Information"))
+        AtExcel.Perform("press Close")
     End Sub
 
 End Class

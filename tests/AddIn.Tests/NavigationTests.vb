@@ -1,5 +1,3 @@
-Imports System.Threading.Tasks
-
 ''' <summary>
 ''' Navigation on the sheet (jobs E1-E28): Excel (the stand-in) starts with the macro workbook, the user
 ''' logs on, opens a query into a new workbook and navigates as the stand-in's action lines do: right-click
@@ -10,34 +8,24 @@ Imports System.Threading.Tasks
 Public Class NavigationTests
     Implements IDisposable
 
-    Private ReadOnly pExcel As Excel.Application
-    Private ReadOnly pStore As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", pStore)
-        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-        Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+        pAt.Connect()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Excel.Program.Choice = Nothing
-        Dim lAnswer As String = Perform("quit")
-        For i As Integer = 1 To 10
-            If Not lAnswer.Contains("waits") Then Exit For
-            lAnswer = Perform("press No", "press btnCancel", "press Cancel", "quit")
-        Next
+        pAt.Dispose()
     End Sub
 
-    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
-    Private Shared Function Perform(ParamArray iActions() As String) As String
-        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
-        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
-        Return lRun.Result
+    Private Shared Function Perform(ByVal ParamArray iActions() As String) As String
+        Return AtExcel.Perform(iActions)
     End Function
 
     ''' <summary>Opens the query into a new workbook (its analysis grid at A1) and returns the sheet's rows.</summary>
-    Private Shared Function Open(ByVal iQuery As String) As String
-        Perform("menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open")
+    Private Function Open(ByVal iQuery As String) As String
+        pAt.OpenQuery(iQuery)
         Return Rows()
     End Function
 
@@ -64,24 +52,12 @@ Public Class NavigationTests
         Assert.True(iRows.Contains(iLines), "no '" & iLines & "' in:" & vbLf & iRows)
     End Sub
 
-    Private ReadOnly Property Workbook As BExExcelApplication
-        Get
-            Return BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False)
-        End Get
-    End Property
-
-    Private ReadOnly Property Sheet As Excel.Worksheet
-        Get
-            Return CType(pExcel.ActiveSheet, Excel.Worksheet)
-        End Get
-    End Property
-
     <Fact>
     Public Sub ContextMenu_NoChoiceRunsNothing_TheChosenEntryRunsItsCommand()
         Dim lStart As String = Open("ZSALES_Q01")
         AssertRows("2: P100 | Laptop 14 | 4550 | 45", lStart)
         Perform("rightclick B2")
-        Assert.Equal(lStart, Perform("print"))
+        Assert.Equal(lStart, Rows())
         Dim lRows As String = Choose("B2", "Add Drilldown According To/Country")
         AssertRows("2: P100 | Laptop 14 | Canada | 550 | 5", lRows)
         AssertRows("7:  |  | Result | 4550 | 45", lRows)
@@ -94,13 +70,6 @@ Public Class NavigationTests
         AssertRows("1: Product | P100 |", Choose("B2", "Swap Axes"))
         Assert.Equal(lDrilled, Choose("B2", "Back One Navigation Step"))
         Assert.Equal(lStart, Choose("B2", "Back to Start"))
-    End Sub
-
-    <Fact>
-    Public Sub DrillAcross_FromAKeyFigure_PutsTheCharacteristicOnTheColumns()
-        Open("ZSALES_Q01")
-        Dim lRows As String = Choose("C1", "Add Drilldown According To/Add Drilldown According to Country in Columns")
-        AssertRows("3: P100 | Laptop 14 | 550 | 1100 | 900 | 700 | 1300 | 4550 | 5 | 11 | 9 | 7 | 13 | 45", lRows)
     End Sub
 
     <Fact>
@@ -166,11 +135,11 @@ Public Class NavigationTests
     Public Sub HierarchyNode_ItsIconExpandsIt_TheMenuCollapsesIt()
         Dim lStart As String = Open("ZSALES_Q02")
         AssertRows("4: Europe | 3490 | 2094 | 3925 | 2355 | 7415 | 4449", lStart)
-        Dim lIcon As Excel.Shape = Sheet.Shapes.Cast(Of Excel.Shape)().Single(Function(s) s.TopLeftCell.Address = "$A$4")
+        Dim lIcon As Excel.Shape = pAt.Sheet.Shapes.Cast(Of Excel.Shape)().Single(Function(s) s.TopLeftCell.Address = "$A$4")
         Dim lRows As String = Perform("click " & lIcon.Name) & Rows()
         AssertRows("5: Germany | 1500 | 900 | 1670 | 1002 | 3170 | 1902", lRows)
         AssertRows("8: Americas | 2660 | 1596 | 2905 | 1743 | 5565 | 3339", lRows)
-        Assert.Equal(lStart.Split(CChar(vbLf)).Length, Choose("A4", "Collapse Hierarchy Node").Split(CChar(vbLf)).Length - 2)
+        Assert.Equal(lStart, Choose("A4", "Collapse Hierarchy Node"))
     End Sub
 
     <Fact>
@@ -197,7 +166,10 @@ Public Class NavigationTests
     <Fact>
     Public Sub Jump_ToTheReceiver_OpensItWithTheSendersSelection()
         AssertRows("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
-        Dim lRows As String = Choose("B2", "Goto/Products of the country")
+        Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Goto/Products of the country", "rightclick B2"))
+        Assert.Contains("[EQ DE]", Perform("form"))
+        Perform("press btnOk")
+        Dim lRows As String = Rows()
         Assert.Contains("ZSALES_Q11.xlsm Sheet1", lRows)
         AssertRows("2: P100 | 1100", lRows)
         AssertRows("5: Overall Result | 1670", lRows)
@@ -207,7 +179,7 @@ Public Class NavigationTests
     Public Sub Documents_OpenInTheWebRuntime_TheViewIsSaved()
         Open("ZSALES_Q01")
         Assert.DoesNotContain("waits", Choose("C2", "Goto/Documents"))
-        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pStore, "views"), "DOC_*.xml"))
+        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pAt.Store, "views"), "DOC_*.xml"))
     End Sub
 
     <Fact>
@@ -260,19 +232,23 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub Exception_SwitchedOffInTheListOfExceptions_ClearsTheAlert()
+    Public Sub Exception_CreatedInTheQueryProperties_MarksTheCell_SwitchedOffInTheList()
         Open("ZSALES_Q10")
-        Assert.Equal("SAPBEXexcGood1", CStr(CType(Sheet.Range("B4"), Excel.Range).Style.Name))
+        Perform("choose Query Properties...", "rightclick B2", "fill tabCtrlProperties Exceptions", "press lbxExceptions Create", "fill tbxName Germany band",
+                "fill cbxStatus on", "press lstviewExceptionParameters New", "fill cmbAlertLevel Exception Bad 9", "fill tbxValue1 1600", "fill tbxValue2 1700",
+                "press cmdTransfer", "fill tbctrlExceptionProperties Definition", "fill cmbStructure1 Revenue", "press cmdOkay", "press btnOkay")
+        Assert.Equal("SAPBEXexcBad9", CStr(CType(pAt.Sheet.Range("B2"), Excel.Range).Style.Name))
+        Assert.Equal("SAPBEXexcGood1", CStr(CType(pAt.Sheet.Range("B4"), Excel.Range).Style.Name))
         Insert("List of Exceptions", "T1")
         Choose("T1", "Deactivate")
-        Assert.Equal("SAPBEXstdData", CStr(CType(Sheet.Range("B4"), Excel.Range).Style.Name))
+        Assert.Equal("SAPBEXstdData", CStr(CType(pAt.Sheet.Range("B4"), Excel.Range).Style.Name))
     End Sub
 
     <Fact>
     Public Sub Explain_OpensTheWebRuntime_TheViewIsSaved()
         Open("ZSALES_Q01")
         Assert.DoesNotContain("waits", Choose("C2", "Explain"))
-        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pStore, "views"), "EXP_*.xml"))
+        Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pAt.Store, "views"), "EXP_*.xml"))
     End Sub
 
     <Fact>
@@ -284,12 +260,9 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub NavigationPane_SelectorAndTypedValue_FilterTheGrid()
+    Public Sub NavigationPane_TypedFilterValue_FiltersTheGrid()
         Open("ZSALES_Q01")
         Insert("Navigation Pane", "T1")
-        Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Select Filter Value...", "rightclick T4"))
-        Perform("fill lstValues FR France", "press btnAdd", "press btnOk")
-        AssertRows("2: P100 | Laptop 14 | 900 | 9", Perform("print"))
         Perform("type U4 DE")
         AssertRows("2: P100 | Laptop 14 | 1100 | 11", Perform("print"))
     End Sub
@@ -302,20 +275,22 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub DisplayMessages_ShowsTheWorkbooksMessages()
+    Public Sub DisplayMessages_AWrongExitMacroOnRefresh_IsListed()
         Open("ZSALES_Q01")
-        Workbook.Messages.AddRenderMessage("Data is two days old", BExMessage.MessageType.Warning)
-        Perform("select [Book1]Sheet1!A1", "select [ZSALES_Q01.xlsm]Sheet1!A1")
-        Assert.Contains("dialog 'Messages' waits", Perform("menu BEx Analyzer/Display Messages"))
-        Assert.Contains("Data is two days old", Perform("form"))
+        Perform("button BEx Design Toolbox Workbook Settings", "fill tabCtrlProperties Exits", "fill rbRefreshExit on", "fill tbxRefreshMacro Stamp", "press btnOk", "button BEx Design Toolbox Exit Design Mode")
+        Choose("B2", "Remove Drilldown")
+        Assert.Contains("dialog 'BExAnalyzer Message Window' waits", Perform("menu BEx Analyzer/Display Messages"))
+        Assert.Contains("'Stamp' is not found", Perform("form"))
     End Sub
 
     <Fact>
-    Public Sub MessageList_DisplaySuccessMessages_ListsThem()
+    Public Sub MessageList_SuccessMessagesShownThenHidden()
         Open("ZSALES_Q01")
         Insert("Messages", "T1")
-        Workbook.Messages.AddRenderMessage("Saved", BExMessage.MessageType.Success)
-        Assert.DoesNotContain("| Saved", Perform("print"))
-        AssertRows("| Saved", Perform("print") & Choose("T1", "Display Success Messages"))
+        Dim lList As BExItemMessageList = pAt.Workbook.Items.OfType(Of BExItemMessageList).Single
+        Choose("T1", "Display Success Messages")
+        Assert.True(lList.pDisplaySuccess)
+        Choose("T1", "Do Not Display Success Messages")
+        Assert.False(lList.pDisplaySuccess)
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.Threading.Tasks
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
@@ -11,56 +10,44 @@ Imports dramevel.bi.et.Communication
 Public Class PlanningTests
     Implements IDisposable
 
-    Private ReadOnly pExcel As Excel.Application
-    Private ReadOnly pStore As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", pStore)
-        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-        Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
-        Perform("menu BEx Analyzer/Open Query...", "fill txtTechName ZSALES_PLAN", "press Open")
+        pAt.Connect()
+        pAt.OpenQuery("ZSALES_PLAN")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim lAnswer As String = Perform("quit")
-        If lAnswer.Contains("dialog 'BEx Analyzer' waits") Then lAnswer = Perform("press btnOkay")
-        If lAnswer.Contains("dialog 'Save Workbook Before Close' waits") Then Perform("press No")
+        pAt.Dispose()
     End Sub
 
-    ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
-    Private Shared Function Perform(ParamArray iActions() As String) As String
-        Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Excel.Program.Perform(a))))
-        Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
-        Return lRun.Result
-    End Function
-
     Private Function Cell(ByVal iAddress As String) As Object
-        Return CType(pExcel.ActiveSheet, Excel.Worksheet).Range(iAddress).Value
+        Return pAt.Sheet.Range(iAddress).Value
     End Function
 
     Private ReadOnly Property DataProvider As BExDataProvider
         Get
-            Return BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, False).DataProviders("DP_1")
+            Return pAt.Workbook.DataProviders("DP_1")
         End Get
     End Property
 
     ''' <summary>The plan rows the backend keeps for ZSALES (tab-separated, header first).</summary>
     Private Function PlanStore() As String()
-        Dim lFile As String = IO.Path.Combine(pStore, "plan", "ZSALES.txt")
+        Dim lFile As String = IO.Path.Combine(pAt.Store, "plan", "ZSALES.txt")
         Return If(IO.File.Exists(lFile), IO.File.ReadAllLines(lFile).Skip(1).ToArray, New String() {})
     End Function
 
     ''' <summary>Inserts a button at E2 whose command the wizard makes (planning command, then iSteps), and leaves design mode.</summary>
     Private Function InsertPlanningButton(ParamArray iSteps() As String) As String
-        Perform("select E2", "button BEx Design Toolbox Insert Button", "fill rbPlanning on", "press btnNext")
-        Perform(iSteps)
-        Perform("press btnFinish", "press btnOkay", "button BEx Design Toolbox Exit Design Mode")
-        Return Text.RegularExpressions.Regex.Match(Perform("print"), "shape (\S+) \(Button\)").Groups(1).Value
+        pAt.Perform("select E2", "button BEx Design Toolbox Insert Button", "fill rbPlanning on", "press btnNext")
+        pAt.Perform(iSteps)
+        pAt.Perform("press btnFinish", "press btnOkay", "button BEx Design Toolbox Exit Design Mode")
+        Return Text.RegularExpressions.Regex.Match(pAt.Perform("print"), "shape (\S+) \(Button\)").Groups(1).Value
     End Function
 
     <Fact>
     Public Sub EnterValue_InAnInputReadyCell_IsKept_AWrongValueIsUndone()
-        Perform("type C2 5000", "type C3 abc")
+        pAt.Perform("type C2 5000", "type C3 abc")
         Assert.Equal(5000.0, CDbl(Cell("C2")))
         Assert.Equal(275.0, CDbl(Cell("C3")))
         Assert.True(DataProvider.ChangeLog.PendingChange)
@@ -68,7 +55,7 @@ Public Class PlanningTests
 
     <Fact>
     Public Sub TransferValues_MakeTheTypedValuePlanData_AndTheResultsFollow()
-        Perform("type C2 5000", "choose Transfer Values", "rightclick C2")
+        pAt.Perform("type C2 5000", "choose Transfer Values", "rightclick C2")
         Assert.Equal(5345.0, CDbl(Cell("C5")))
         Assert.Equal(11280.0, CDbl(Cell("C22")))
         Assert.False(DataProvider.ChangeLog.PendingChange)
@@ -78,22 +65,22 @@ Public Class PlanningTests
 
     <Fact>
     Public Sub SaveValues_WriteThePlanDataToTheBackend_WhichHandsItBack()
-        Perform("type C2 5000", "choose Save Values", "rightclick C2")
+        pAt.Perform("type C2 5000", "choose Save Values", "rightclick C2")
         Assert.Equal({"2024" & vbTab & "CA" & vbTab & "P100" & vbTab & "EUR" & vbTab & "4450" & vbTab & "0" & vbTab & "0"}, PlanStore)
         Assert.False(DataProvider.Application.BufferContainsData)
-        Perform("menu BEx Analyzer/Open Query...", "fill txtTechName ZSALES_PLAN", "press Open")
+        pAt.OpenQuery("ZSALES_PLAN")
         Assert.Equal(5000.0, CDbl(Cell("C2")))
         Assert.Equal(11280.0, CDbl(Cell("C22")))
     End Sub
 
     <Fact>
     Public Sub ResetValues_DropTheExcelEdits_AndTheTransferredValues()
-        Perform("type C3 300", "choose Reset Excel Values", "rightclick C3")
+        pAt.Perform("type C3 300", "choose Reset Excel Values", "rightclick C3")
         Assert.Equal(275.0, CDbl(Cell("C3")))
         Assert.False(DataProvider.ChangeLog.PendingChange)
-        Perform("type C3 400", "choose Transfer Values", "rightclick C3")
+        pAt.Perform("type C3 400", "choose Transfer Values", "rightclick C3")
         Assert.Equal(1020.0, CDbl(Cell("C5")))
-        Perform("choose Reset Values", "rightclick C3")
+        pAt.Perform("choose Reset Values", "rightclick C3")
         Assert.Equal(275.0, CDbl(Cell("C3")))
         Assert.Equal(895.0, CDbl(Cell("C5")))
         Assert.False(DataProvider.Application.BufferContainsData)
@@ -101,14 +88,14 @@ Public Class PlanningTests
 
     <Fact>
     Public Sub NewLine_FromTheValueHelp_IsPlannedAndSaved()
-        Perform("button BEx Design Toolbox Design Mode", "choose Properties...", "rightclick A2", "fill tabCtrlProperties Clipping", "fill rbScrollY on",
+        pAt.Perform("button BEx Design Toolbox Design Mode", "choose Properties...", "rightclick A2", "fill tabCtrlProperties Clipping", "fill rbScrollY on",
                 "fill tabCtrlProperties General", "fill tbxRange $A$1:$C$30", "press btnOkay", "button BEx Design Toolbox Exit Design Mode")
         Assert.False(DataProvider.ChangeLog.PendingChange)
-        Assert.Contains("dialog 'Select Values: Country' waits", Perform("doubleclick A23"))
-        Perform("fill lstValues DE Germany", "press btnAdd", "press btnOk")
-        Perform("doubleclick B23", "fill lstValues P200 Monitor 27", "press btnAdd", "press btnOk")
+        Assert.Contains("dialog 'Select Values: Country' waits", pAt.Perform("doubleclick A23"))
+        pAt.Perform("fill lstValues DE Germany", "press btnAdd", "press btnOk")
+        pAt.Perform("doubleclick B23", "fill lstValues P200 Monitor 27", "press btnAdd", "press btnOk")
         Assert.Equal("DE P200", Cell("A23") & " " & Cell("B23"))
-        Perform("type C23 100", "type C2 600", "choose Save Values", "rightclick C2")
+        pAt.Perform("type C23 100", "type C2 600", "choose Save Values", "rightclick C2")
         Assert.Equal({"2024" & vbTab & "CA" & vbTab & "P100" & vbTab & "EUR" & vbTab & "50" & vbTab & "0" & vbTab & "0",
                       "2024" & vbTab & "DE" & vbTab & "P200" & vbTab & "EUR" & vbTab & "100" & vbTab & "0" & vbTab & "0"}, PlanStore)
         Assert.Equal(550.0, CDbl(Cell("C7")))
@@ -117,20 +104,20 @@ Public Class PlanningTests
 
     <Fact>
     Public Sub UnsavedPlanValues_AreAskedFor_BeforeTheWorkbookClosesOrTheQueryDesignerStarts()
-        Perform("type C2 5000")
-        Assert.Contains("Unsaved Plan Values Will Get Lost", Perform("close", "form"))
-        Perform("press btnCancel")
-        Assert.Equal("ZSALES_PLAN.xlsm", pExcel.ActiveWorkbook.Name)
+        pAt.Perform("type C2 5000")
+        Assert.Contains("Unsaved Plan Values Will Get Lost", pAt.Perform("close", "form"))
+        pAt.Perform("press btnCancel")
+        Assert.Equal("ZSALES_PLAN.xlsm", pAt.Excel.ActiveWorkbook.Name)
         Assert.Equal(5000.0, CDbl(Cell("C2")))
-        Assert.Contains("Start of Query Designer Not Possible", Perform("menu BEx Analyzer/Tools/Create New Query...", "form"))
-        Perform("press OK")
+        Assert.Contains("Start of Query Designer Not Possible", pAt.Perform("menu BEx Analyzer/Tools/Create New Query...", "form"))
+        pAt.Perform("press OK")
     End Sub
 
     <Fact>
     Public Sub PlanningFunctionButton_FromTheWizard_RevaluesThePlanByItsVariable()
         Dim lButton As String = InsertPlanningButton("fill rbFunction on", "press btnNext", "press btnAssignPlanningFunction", "fill txtTechName ZPF_REVALUE",
                                                      "press btnOk", "fill dgrVariables 0 2 20")
-        Perform("click " & lButton)
+        pAt.Perform("click " & lButton)
         Assert.Equal(8196.0, CDbl(Cell("C22")))
         Assert.Equal(660.0, CDbl(Cell("C2")))
     End Sub
@@ -139,22 +126,22 @@ Public Class PlanningTests
     Public Sub PlanningSequenceButton_FromTheWizard_RunsItsFunctions()
         Dim lButton As String = InsertPlanningButton("fill rbSequence on", "press btnNext", "press btnAssignPlanningSequence", "fill txtTechName ZPS_PLAN",
                                                      "press btnOk", "fill dgrVariables 0 2 50")
-        Perform("click " & lButton)
+        pAt.Perform("click " & lButton)
         Assert.Equal(10245.0, CDbl(Cell("C22")))
     End Sub
 
     <Fact>
     Public Sub SaveButton_FromTheWizard_SavesTheTypedValues()
         Dim lButton As String = InsertPlanningButton("fill rbSave on")
-        Perform("type C2 5000", "click " & lButton)
+        pAt.Perform("type C2 5000", "click " & lButton)
         Assert.Single(PlanStore)
         Assert.Equal(11280.0, CDbl(Cell("C22")))
     End Sub
 
     <Fact>
     Public Sub PlanningModeler_FromTheToolsMenu_OpensNoDialog()
-        Assert.Contains("clicked 'Planning Modeler...'", Perform("menu BEx Analyzer/Tools/Planning Modeler..."))
-        Assert.Contains("no dialog is open", Perform("form"))
+        Assert.Contains("clicked 'Planning Modeler...'", pAt.Perform("menu BEx Analyzer/Tools/Planning Modeler..."))
+        Assert.Contains("no dialog is open", pAt.Perform("form"))
         Assert.True(CommunicationFactory.Connected)
     End Sub
 

@@ -1,135 +1,50 @@
-Imports System.Threading.Tasks
-Imports System.Windows.Forms
-
 ''' <summary>
-''' Refresh, variables and data access (jobs C1-C10): Excel (the stand-in) starts with the macro
+''' Refresh, variables and data access (jobs C1-C10; the 3.x drill state of D3/D4): Excel (the stand-in) starts with the macro
 ''' workbook, the user logs on and opens a query (ZSALES_Q10: Country on the rows, Revenue and Cost,
 ''' the mandatory variable ZV_YEAR with the default 2024) and works the add-in's menus; a macro (a
 ''' workbook's, or of a program that drives Excel) calls the add-in on Excel's thread, as VBA does.
 ''' </summary>
 Public Class RefreshTests
 
-    ''' <summary>
-    ''' Excel with the add-in, logged on as DEMO to the backend (iSwitches: switches of its property
-    ''' bag that an administrator set), the query open in a new workbook.
-    ''' </summary>
-    Public Class QueryAtExcel
-        Implements IDisposable
+    ''' <summary>Excel with the add-in (iSwitches: switches an administrator set), logged on as DEMO, the query open in a new workbook.</summary>
+    Friend Shared Function WithQuery(ByVal iQuery As String, ByVal ParamArray iSwitches() As String) As AtExcel
+        Dim lUser As New AtExcel(iSwitches)
+        lUser.Connect()
+        lUser.OpenQuery(iQuery)
+        Return lUser
+    End Function
 
-        Public ReadOnly Excel As Excel.Application
-        Public ReadOnly Store As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
+    ''' <summary>Gives the variable ZV_YEAR the value iYear, as a macro does with a row of a variable table (VNAM, VARTYP, VPARSEL, SIGN, OPT, LOW, ...).</summary>
+    Private Shared Sub SetYear(ByVal iUser As AtExcel, ByVal iYear As String)
+        Dim lRow As Object(,) = CType(Array.CreateInstance(GetType(Object), {1, 21}, {1, 1}), Object(,))
+        For i As Integer = 1 To 21
+            lRow(1, i) = ""
+        Next
+        lRow(1, 1) = "ZV_YEAR" : lRow(1, 4) = "I" : lRow(1, 5) = "EQ" : lRow(1, 6) = iYear
+        iUser.Macro(Function() iUser.BEx().SetVariables(lRow, iUser.Excel.ActiveWorkbook.Name))
+    End Sub
 
-        Public Sub New(ByVal iQuery As String, ByVal ParamArray iSwitches() As String)
-            Environment.SetEnvironmentVariable("BWSERVER_STORE", Store)
-            IO.Directory.CreateDirectory(Store)
-            IO.File.WriteAllLines(IO.Path.Combine(Store, "systeminfo.txt"), iSwitches.Select(Function(s) String.Join(vbTab, "00", "PROPERTY", s, "X")))
-            Excel = Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-            Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk",
-                    "menu BEx Analyzer/Open Query...", "fill txtTechName " & iQuery, "press Open")
-        End Sub
-
-        ''' <summary>Quits Excel, letting unsaved workbooks and plan values go.</summary>
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Dim lAnswer As String = Perform("quit")
-            For i As Integer = 1 To 5
-                If Not lAnswer.Contains(" waits") Then Exit For
-                lAnswer = Perform(If(lAnswer.Contains("'Save Workbook Before Close'"), "press No", "press btnOkay"))
-            Next
-        End Sub
-
-        ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
-        Public Function Perform(ByVal ParamArray iActions() As String) As String
-            Dim lRun As Task(Of String) = Task.Run(Function() String.Concat(iActions.Select(Function(a) Global.Excel.Program.Perform(a))))
-            Assert.True(lRun.Wait(60000), "no answer within a minute to: " & String.Join(" / ", iActions))
-            Return lRun.Result
-        End Function
-
-        ''' <summary>The cells of the active sheet, row by row.</summary>
-        Public Function Print() As String
-            Return String.Join(vbLf, Perform("print").Split(ChrW(10)).Where(Function(l) Not l.StartsWith("shape ")))
-        End Function
-
-        ''' <summary>Runs a macro on Excel's thread and returns its result; it is to end within a minute.</summary>
-        Public Function Macro(ByVal iMacro As Func(Of Object)) As Object
-            Dim lDone As New TaskCompletionSource(Of Object)
-            Control.FromHandle(New IntPtr(Excel.Hwnd)).BeginInvoke(New Action(Sub()
-                                                                                  Try
-                                                                                      lDone.SetResult(iMacro())
-                                                                                  Catch ex As Exception
-                                                                                      lDone.SetException(ex)
-                                                                                  End Try
-                                                                              End Sub))
-            Assert.True(lDone.Task.Wait(60000), "the macro has not returned within a minute")
-            Return lDone.Task.Result
-        End Function
-
-        ''' <summary>What a workbook's macro reaches through BExAnalyzer.xla!GetBEx: the add-in's COM object (BExConnect).</summary>
-        Public Function BEx() As Object
-            Return Excel.Run("BExAnalyzer.xla!GetBEx").Connect
-        End Function
-
-        ''' <summary>The lines the add-in writes to its trace while iAction runs.</summary>
-        Public Shared Function Traced(ByVal iAction As Action) As String
-            Using lText As New IO.StringWriter, lListener As New TextWriterTraceListener(lText)
-                Trace.Listeners.Add(lListener)
-                Try
-                    iAction()
-                Finally
-                    Trace.Listeners.Remove(lListener)
-                End Try
-                lListener.Flush()
-                Return lText.ToString
-            End Using
-        End Function
-
-        Public ReadOnly Property WorkbookName As String
-            Get
-                Return Excel.ActiveWorkbook.Name
-            End Get
-        End Property
-
-        Public ReadOnly Property Workbook As BExExcelApplication
-            Get
-                Return BExExcelApplication.BExApplication(WorkbookName, False)
-            End Get
-        End Property
-
-        Public Function Range(ByVal iAddress As String) As Object
-            Return CType(Excel.ActiveSheet, Excel.Worksheet).Range(iAddress)
-        End Function
-
-        ''' <summary>Gives the variable ZV_YEAR the value iYear, as a macro does with a row of a variable table (VNAM, VARTYP, VPARSEL, SIGN, OPT, LOW, ...).</summary>
-        Public Sub SetYear(ByVal iYear As String)
-            Dim lRow As Object(,) = CType(Array.CreateInstance(GetType(Object), {1, 21}, {1, 1}), Object(,))
-            For i As Integer = 1 To 21
-                lRow(1, i) = ""
-            Next
-            lRow(1, 1) = "ZV_YEAR" : lRow(1, 4) = "I" : lRow(1, 5) = "EQ" : lRow(1, 6) = iYear
-            Macro(Function() BEx().SetVariables(lRow, WorkbookName))
-        End Sub
-
-        ''' <summary>Plan data another user saved: 100 more revenue for DE, product P100, in 2024.</summary>
-        Public Sub AddPlanRow()
-            IO.Directory.CreateDirectory(IO.Path.Combine(Store, "plan"))
-            IO.File.WriteAllLines(IO.Path.Combine(Store, "plan", "ZSALES.txt"), {String.Join(vbTab, "ZYEAR", "ZCOUNTRY", "ZPRODUCT", "ZCURRENCY", "ZREVENUE", "ZCOST", "ZQUANTITY"),
-                                                                                String.Join(vbTab, "2024", "DE", "P100", "EUR", "100", "0", "0")})
-        End Sub
-    End Class
+    ''' <summary>Plan data another user saved: 100 more revenue for DE, product P100, in 2024.</summary>
+    Private Shared Sub AddPlanRow(ByVal iUser As AtExcel)
+        IO.Directory.CreateDirectory(IO.Path.Combine(iUser.Store, "plan"))
+        IO.File.WriteAllLines(IO.Path.Combine(iUser.Store, "plan", "ZSALES.txt"), {String.Join(vbTab, "ZYEAR", "ZCOUNTRY", "ZPRODUCT", "ZCURRENCY", "ZREVENUE", "ZCOST", "ZQUANTITY"),
+                                                                                    String.Join(vbTab, "2024", "DE", "P100", "EUR", "100", "0", "0")})
+    End Sub
 
     <Fact>
     Public Sub Refresh_AWorkbookOpenedAgain_ReadsTheDataWithItsVariables()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q11") ' its variable is optional: no one enters it, its values are still handed over
             Dim lFile As String = IO.Path.Combine(lUser.Store, "sales.xlsm")
             lUser.Perform("save " & lFile, "close")
-            lUser.AddPlanRow()
+            AddPlanRow(lUser)
             lUser.Perform("open " & lFile, "menu BEx Analyzer/Refresh")
-            Assert.Contains("2: DE | 1770 | 1002", lUser.Print())
+            Assert.Contains("2: P100 | 8750", lUser.Print())
         End Using
     End Sub
 
     <Fact>
     Public Sub PauseAutomaticRefresh_ThenActivate_DrawsTheQueryAgain()
-        Using lUser As New QueryAtExcel("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU")
             lUser.Perform("choose Pause Automatic Refresh", "menu BEx Analyzer/Pause Automatic Refresh")
             Assert.False(lUser.Workbook.Synchronize)
             lUser.Perform("type B2 999", "choose Activate Automatic Refresh", "menu BEx Analyzer/Refresh")
@@ -140,21 +55,27 @@ Public Class RefreshTests
 
     <Fact>
     Public Sub FullRefresh_ReadsTheDataOfTheActiveQueryAgain()
-        Using lUser As New QueryAtExcel("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU")
-            lUser.AddPlanRow()
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU")
+            AddPlanRow(lUser)
             lUser.Perform("select B2", "choose Full Refresh Of Active Queries", "menu BEx Analyzer/Pause Automatic Refresh")
             Assert.Contains("2: DE | 1770 | 1002", lUser.Print())
         End Using
     End Sub
 
+    ''' <summary>Q10's grid at A1 and Q01's at F1 (DP_2) with single data provider refresh, saved and opened again: neither has its data yet.</summary>
+    Private Shared Function WithTwoQueriesOpenedAgain() As AtExcel
+        Dim lUser As AtExcel = WithQuery("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU", "ANA_SINGLEDPREFR")
+        Dim lFile As String = IO.Path.Combine(lUser.Store, "two.xlsm")
+        AtExcel.Perform("select F1", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
+                        "fill txtTechName ZSALES_Q01", "press btnOk", "press btnOkay", "press btnOkay", "button BEx Design Toolbox Workbook Settings",
+                        "fill cbxSupportSingleDPRefresh on", "press btnOk", "button BEx Design Toolbox Exit Design Mode", "save " & lFile, "close", "open " & lFile)
+        Return lUser
+    End Function
+
     <Fact>
     Public Sub RefreshThisQuery_RefreshesOnlyTheDataProviderOfTheActiveCell()
-        Using lUser As New QueryAtExcel("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU", "ANA_SINGLEDPREFR")
-            Dim lFile As String = IO.Path.Combine(lUser.Store, "two.xlsm")
-            lUser.Perform("select F1", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
-                          "fill txtTechName ZSALES_Q01", "press btnOk", "press btnOkay", "press btnOkay", "button BEx Design Toolbox Workbook Settings",
-                          "fill cbxSupportSingleDPRefresh on", "press btnOk", "button BEx Design Toolbox Exit Design Mode", "save " & lFile, "close")
-            lUser.Perform("open " & lFile, "type B2 999", "type G2 999", "select A2", "choose Refresh This Query", "menu BEx Analyzer/Refresh")
+        Using lUser As AtExcel = WithTwoQueriesOpenedAgain()
+            lUser.Perform("type B2 999", "type G2 999", "select A2", "choose Refresh This Query", "menu BEx Analyzer/Refresh")
             Assert.Contains("2: DE | 1670 | 1002 |  |  | P100 | 999 | 4550 | 45", lUser.Print())
             Assert.True(lUser.Workbook.DataProviders("DP_1").Online)
             Assert.False(lUser.Workbook.DataProviders("DP_2").Online)
@@ -162,18 +83,25 @@ Public Class RefreshTests
     End Sub
 
     <Fact>
-    Public Sub ChangeVariableValues_SubmitsTheEnteredValuesAndDrawsTheirData()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
-            lUser.SetYear("2023")
-            Assert.Contains("2: DE | 1670 | 1002", lUser.Print())
-            lUser.Perform("menu BEx Analyzer/Change Variable Values")
+    Public Sub ChangeVariableValues_TakesTheValuesEnteredInTheVariableScreen()
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
+            Assert.Contains("dialog 'Select Values: Calendar Year' waits", lUser.Perform("menu BEx Analyzer/Change Variable Values"))
+            lUser.Perform("fill lstSelections EQ 2024", "press btnRemove", "fill txtLow 2023", "press btnOk")
             Assert.Contains("2: DE | 1500 | 900", lUser.Print())
         End Using
     End Sub
 
     <Fact>
+    Public Sub IconOfAQueryWithoutData_RefreshesIt_AndTheWorkbookIsDrawnWithItsVariables()
+        Using lUser As AtExcel = WithTwoQueriesOpenedAgain()
+            lUser.Perform("click " & lUser.Sheet.Shapes.Cast(Of Object).Last(Function(s) s.TopLeftCell.Address = "$H$1").Name)
+            Assert.Contains("2: DE | 1670 | 1002 |  |  | P100 | Laptop 14 | 4550 | 45", lUser.Print())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Precalculation_RefreshesTheWorkbookWithTheVariablesAndSavesIt()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             Dim lFile As String = IO.Path.Combine(lUser.Store, "precalc.xlsm")
             lUser.Perform("save " & lFile, "close", "menu BEx Analyzer/System Information", "press Disconnect")
             Dim lVariables As New DataTable
@@ -198,8 +126,8 @@ Public Class RefreshTests
 
     <Fact>
     Public Sub SetVariables_FromAMacro_GiveTheQueryItsValues()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
-            lUser.SetYear("2023")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
+            SetYear(lUser, "2023")
             Assert.True(lUser.Workbook.VariableContainer.Submitted)
             Assert.Equal(1500.0, CDbl(lUser.Workbook.DataProviders("DP_1").Result.Grid.GetData({"DE", "REVENUE"})))
         End Using
@@ -207,17 +135,17 @@ Public Class RefreshTests
 
     <Fact>
     Public Sub WorksheetFunctions_ReadTheQuerysCells_AndWritePlanValues()
-        Using lUser As New QueryAtExcel("ZSALES_PLAN")
+        Using lUser As AtExcel = WithQuery("ZSALES_PLAN")
             lUser.Perform("type H1 =BExGetCellData(""REVENUE"","""",""DP_1"")", "type H2 =BExGetData(""DP_1"",""DE"",""P100"")",
                           "type H3 =BExSetData(999,""DP_1"",""DE"",""P100"")", "type H4 =BExGetData(""DP_9"",""DE"")")
-            Assert.Equal({"Revenue", "1100", "999", "#NV"}, {"H1", "H2", "H3", "H4"}.Select(Function(c) CStr(lUser.Range(c).Value)))
+            Assert.Equal({"Revenue", "1100", "999", "#NV"}, {"H1", "H2", "H3", "H4"}.Select(Function(c) CStr(lUser.Sheet.Range(c).Value)))
             Assert.True(lUser.Workbook.DataProviders("DP_1").ChangeLog.PendingChange)
         End Using
     End Sub
 
     <Fact>
     Public Sub ConvertToFormula_FillsTheGridThroughTheWorksheetFunctions()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             Dim lSheet As String = lUser.Print()
             lUser.Perform("choose Convert to Formula", "rightclick B2")
             Assert.Equal("X", BExExcelItem.CopyTo(lUser.Workbook.Items("GRID_1").Serialize).Item("FORMULA"))
@@ -227,26 +155,48 @@ Public Class RefreshTests
 
     <Fact>
     Public Sub ExitMacro_OfTheWorkbook_RunsAfterTheRefresh()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             lUser.Excel.ActiveWorkbook.VBProject.VBComponents.Add(1).CodeModule.AddFromString(String.Join(vbLf,
                 "Sub SAPBEXonRefresh(queryID As String, resultArea As Range)", "  Dim BEx1 As Object", "  Set BEx1 = Application.Run(""BExAnalyzer.xla!GetBEx"")",
                 "  Set BExConnect = BEx1.Connect()", "  Call BExConnect.WriteToTrace(""SAPBEXonRefresh ran"")", "End Sub"))
             SetExitMacro(lUser, "SAPBEXonRefresh")
-            Assert.Contains("XLA: " & vbTab & " SAPBEXonRefresh ran", QueryAtExcel.Traced(Sub() lUser.Perform("menu BEx Analyzer/Pause Automatic Refresh")))
+            Assert.Contains("XLA: " & vbTab & " SAPBEXonRefresh ran", AtExcel.Traced(Sub() lUser.Perform("menu BEx Analyzer/Pause Automatic Refresh")))
         End Using
     End Sub
 
     <Fact>
     Public Sub ExitMacro_NotInTheWorkbook_IsReported()
-        Using lUser As New QueryAtExcel("ZSALES_Q10")
+        Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             SetExitMacro(lUser, "NoSuchMacro")
             lUser.Perform("menu BEx Analyzer/Pause Automatic Refresh")
             Assert.Contains(lUser.Workbook.Messages.Cast(Of BExMessage), Function(m) m.Text.Contains("Specified Macro 'NoSuchMacro' is not found in the workbook"))
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DrillStateAndRange_OfA3xNavigationArea_AreReadAndSetByAMacro()
+        Using lUser As New AtExcel()
+            lUser.Connect()
+            ' A 3.x workbook (as WorkbookTests' upgrade has it) with the navigation area of Product at G2: its upgrade names the pane after it.
+            Dim lFile As String = IO.Path.Combine(lUser.Store, "old.xls")
+            IO.File.WriteAllText(lFile, "<workbook format='56' activeSheet='Sheet1'><name name='SAPBEXqueries!SAPBEXq0001' value='=Sheet1!$B$2:$E$6'/>" &
+                "<name name='SAPBEXqueries!SAPBEXq0001fZPRODUCT' value='=Sheet1!$G$2'/><sheet name='SAPBEXqueries' visible='2'><cell r='4' c='3' value='ZSALES_Q01_0001'/>" &
+                "<cell r='4' c='4' value='ZSALES'/><cell r='4' c='6' value='SAPBEXq0001'/><cell r='4' c='16' value='0001'/></sheet><sheet name='SAPBEXfilters' visible='2'/><sheet name='Sheet1'/></workbook>")
+            AtExcel.Perform("open " & lFile, "press OK", "press cmdOk", "button BEx Analysis Toolbox Refresh")
+            Dim lState As Integer = -1
+            Dim lWorkbook As String = lUser.Excel.ActiveWorkbook.Name
+            Assert.Equal(0, lUser.Macro(Function() lUser.BEx.SAPBEXgetDrillState(lWorkbook, lState, lUser.Sheet.Range("G2"))))
+            Assert.Equal(0, lState)
+            Assert.Equal(0, lUser.Macro(Function() lUser.BEx.SAPBEXsetDrillState(lWorkbook, 2, lUser.Sheet.Range("G2"))))
+            Assert.Contains("3: 6830 | 171", lUser.Print())
+            lUser.Macro(Function() lUser.BEx.SAPBEXgetDrillState(lWorkbook, lState, lUser.Sheet.Range("G2")))
+            Assert.Equal(2, lState)
+            Assert.Equal("$G$2:$H$2", lUser.Macro(Function() lUser.BEx.SAPBEXgetResultRangeByID(lWorkbook, "SAPBEXq0001", "ZPRODUCT").Address))
+        End Using
+    End Sub
+
     ''' <summary>The workbook's exit macro on refresh, set in the Exits tab of the workbook settings.</summary>
-    Private Shared Sub SetExitMacro(ByVal iUser As QueryAtExcel, ByVal iMacro As String)
+    Private Shared Sub SetExitMacro(ByVal iUser As AtExcel, ByVal iMacro As String)
         iUser.Perform("button BEx Design Toolbox Workbook Settings", "fill tabCtrlProperties Exits", "fill rbRefreshExit on", "fill tbxRefreshMacro " & iMacro, "press btnOk")
     End Sub
 

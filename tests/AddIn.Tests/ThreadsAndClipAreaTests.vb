@@ -1,104 +1,76 @@
-Imports System.Windows.Forms
-Imports dramevel.bi.et.Communication
-
 ' Excel (the stand-in) runs once per process and the logon is process-wide: one test at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The add-in's steps (BExThreads) and its grid's clip area, in Excel with the macro workbook that
-''' starts the add-in, on the backend stand-in's query ZSALES_Q01 (Product | Revenue | Quantity:
-''' P100, P200, P300, Overall Result; see tests/Api.Tests). The add-in's code runs on Excel's thread.
+''' The add-in's steps (BExThreads inside a user interaction: wait cursor, status bar) and its grid's
+''' clip area, in Excel with the macro workbook that starts the add-in: the user logs on and opens the
+''' backend stand-in's query ZSALES_Q01 (Product | Revenue | Quantity: P100, P200, P300, Overall
+''' Result) into a new workbook, its analysis grid GRID_1 at A1.
 ''' </summary>
 Public Class ThreadsAndClipAreaTests
     Implements IDisposable
 
-    Private ReadOnly pExcel As Excel.Application
-    Private ReadOnly pWindow As Control
+    Private ReadOnly pAt As New AtExcel()
 
     Public Sub New()
-        Environment.SetEnvironmentVariable("BWSERVER_STORE", IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N")))
-        pExcel = Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
-        Assert.True(CommunicationFactory.LogOnFromVBA(False, "DEMO", "welcome", "BWD", "localhost", 0, "001", "EN", "", ""))
-        pWindow = Control.FromHandle(New IntPtr(pExcel.Hwnd))
+        pAt.Connect()
+        pAt.OpenQuery("ZSALES_Q01")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Excel.Program.Perform("quit").Contains("'Save Workbook Before Close' waits") Then Excel.Program.Perform("press No")
-        CommunicationFactory.LogOff()
+        pAt.Dispose()
     End Sub
-
-    Private Sub OnExcel(ByVal iAction As Action)
-        pWindow.Invoke(iAction)
-    End Sub
-
-    ''' <summary>DP_1 on ZSALES_Q01 and a grid on it at iRange of the active sheet, placed by SET_ITEM as the design toolbox does.</summary>
-    Private Function OpenGrid(ByVal iRange As String, ByVal iClipModeY As String) As BExExcelApplication
-        Dim lApplication As BExExcelApplication = Nothing
-        OnExcel(Sub()
-                    lApplication = BExExcelApplication.BExApplication(pExcel.ActiveWorkbook.Name, True)
-                    lApplication.Properties.ApplicationMode = BExApplicationProperties.BExApplicationMode.Analysis
-                    Dim lDataProvider As New BExParameter
-                    lDataProvider.Add("CMD", "SET_DATA_PROVIDER")
-                    lDataProvider.Add("DATA_PROVIDER", "DP_1")
-                    lDataProvider.Add("QUERY", "ZSALES_Q01")
-                    lApplication.Process(lDataProvider)
-                    Dim lGrid As New BExParameter
-                    Dim lAttributes As String() = {"CMD", "SET_ITEM", "RENDER_ASSEMBLY", "BExAddin", "RENDER_CLASS", GetType(BExItemGrid).FullName,
-                        "ITEM_NAME", "GRID_1", "DATA_PROVIDER", "DP_1", "WORKBOOK", pExcel.ActiveWorkbook.Name, "SHEET", pExcel.ActiveSheet.Name,
-                        "RANGE", iRange, "FORMAT", "X", "NAVIGATION", "X", "CLIPMODEX", "FULLSIZE", "CLIPMODEY", iClipModeY}
-                    For i As Integer = 0 To lAttributes.Length - 1 Step 2
-                        lGrid.Add(lAttributes(i), 0, lAttributes(i + 1))
-                    Next
-                    BExThreads.Process(lGrid, True, True, "", True)
-                End Sub)
-        Return lApplication
-    End Function
 
     Private Function Cell(ByVal iAddress As String) As String
-        Return CStr(pExcel.ActiveSheet.Range(iAddress).Value)
+        Return CStr(pAt.Sheet.Range(iAddress).Value)
     End Function
 
     ''' <summary>The name of the grid's scroll icon with that command, Nothing when none is drawn.</summary>
-    Private Function ScrollIcon(ByVal iApplication As BExExcelApplication, ByVal iCommand As String) As String
-        For Each lShape As Object In pExcel.ActiveSheet.Shapes
-            Dim lIcon As BExShape = BExShape.Item(CStr(lShape.Name), iApplication)
+    Private Function ScrollIcon(ByVal iCommand As String) As String
+        For Each lShape As Object In pAt.Sheet.Shapes
+            Dim lIcon As BExShape = BExShape.Item(CStr(lShape.Name), pAt.Workbook)
             If lIcon IsNot Nothing AndAlso lIcon.Command = iCommand Then Return CStr(lShape.Name)
         Next
         Return Nothing
     End Function
 
     <Fact>
-    Public Sub ExpandExecuter_ThroughProcess_DrillsDownAndDrawsTheNewResult()
-        Dim lApplication As BExExcelApplication = OpenGrid("A1", "FULLSIZE")
-        Assert.Equal("Product", Cell("A1"))
-        Assert.Equal("Revenue", Cell("C1"))
-        Dim lCountry As BExDimension = lApplication.DataProviders("DP_1").Request.Dimensions("ZCOUNTRY")
-
-        OnExcel(Sub()
-                    Dim lExecuter As New BExThreads.ProcessExpandExecuter(lCountry, BExDimension.BExAxis.ROW)
-                    BExThreads.Process(AddressOf lExecuter.Execute, lApplication)
-                End Sub)
-
-        Assert.Equal(BExDimension.BExAxis.ROW, lCountry.Axis)
+    Public Sub DrillDownStep_DrawsTheNewResult_ThenGivesBackCursorAndStatusBar()
+        pAt.Perform("choose Add Drilldown According To/Country", "rightclick B2")
         Assert.Equal("Country", Cell("C1"))
         Assert.Equal("Canada", Cell("C2"))
         Assert.Equal("Revenue", Cell("D1"))
+        Assert.Equal(-4143, pAt.Excel.Cursor) ' Excel's default pointer
+        Assert.Equal(False, pAt.Excel.StatusBar)
     End Sub
 
     <Fact>
     Public Sub ScrollKeepLead_ShowsTheRowsThatFit_AndScrollsBelowTheHeader()
-        Dim lApplication As BExExcelApplication = OpenGrid("A1:D3", "SCROLLKEEPLEAD")
+        pAt.Perform("button BEx Design Toolbox Design Mode", "choose Properties...", "rightclick A2", "fill tabCtrlProperties Clipping", "fill rbScrollKeepLeadY on",
+                    "fill tabCtrlProperties General", "fill tbxRange $A$1:$D$3", "press btnOkay", "button BEx Design Toolbox Exit Design Mode")
         ' Row 1 keeps the header, row 2 shows one result row, row 3 holds the scroll icons.
         Assert.Equal("Product", Cell("A1"))
         Assert.Equal("P100", Cell("A2"))
-        Assert.Equal("", Cell("A3"))
-        Assert.Null(ScrollIcon(lApplication, "ScrollUp"))
+        Assert.True(String.IsNullOrEmpty(Cell("A3")))
+        Assert.Null(ScrollIcon("ScrollUp"))
 
-        Assert.DoesNotContain("error", Excel.Program.Perform("click " & ScrollIcon(lApplication, "ScrollDown")))
+        Assert.DoesNotContain("error", pAt.Perform("click " & ScrollIcon("ScrollDown")))
 
         Assert.Equal("Product", Cell("A1"))
         Assert.Equal("P200", Cell("A2"))
-        Assert.NotNull(ScrollIcon(lApplication, "ScrollUp"))
+        Assert.NotNull(ScrollIcon("ScrollUp"))
+    End Sub
+
+    <Fact>
+    Public Sub NewNavigationPane_ScrollingInItsRange_KeepsTheRangeTheUserGave()
+        pAt.Perform("button BEx Design Toolbox Design Mode", "select H2", "button BEx Design Toolbox Insert Navigation Pane", "fill drdnDataProviderName DP_1",
+                    "fill tabCtrlProperties Clipping", "fill rbScrollY on", "fill tabCtrlProperties General", "fill tbxRange $H$2:$I$4", "press OK",
+                    "button BEx Design Toolbox Exit Design Mode")
+        ' Rows 2 and 3 show the first two of the four characteristics, row 4 holds the scroll icons.
+        Assert.Equal("Key Figures", Cell("H3"))
+        pAt.Perform("click " & ScrollIcon("ScrollDown"))
+        Assert.Equal("Key Figures", Cell("H2"))
+        Assert.Equal("Calendar Year", Cell("H3"))
     End Sub
 
 End Class

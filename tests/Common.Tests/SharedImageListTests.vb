@@ -4,7 +4,7 @@ Public Class SharedImageListTests
 
     <Fact>
     Public Sub EveryPictureLoadsUnderItsOwnFileName()
-        Dim lImages As BExImage() = CType([Enum].GetValues(GetType(BExImage)), BExImage())
+        Dim lImages As BExImage() = CType([Enum].GetValues(GetType(BExImage)), BExImage()).Distinct.ToArray ' a picture may stand under two names
         ' Design items tell their shapes apart by these file names.
         Assert.Equal(lImages.Length, lImages.Select(Function(i) FileName(i)).Distinct.Count)
         Using lPicture As Drawing.Image = Drawing.Image.FromStream(ImageStream(BExImage.IcnItemGrid))
