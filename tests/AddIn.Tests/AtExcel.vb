@@ -22,7 +22,9 @@ Public Class AtExcel
         For Each lFlag As String In {"pIsprecalculating", "pViaRRMX"}
             GetType(BExConnect).GetField(lFlag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
         Next
-        Excel = Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll"))
+        Dim lStart As Task(Of Excel.Application) = Task.Run(Function() Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll")))
+        Assert.True(lStart.Wait(60000), "Excel has not started within a minute")
+        Excel = lStart.Result
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
