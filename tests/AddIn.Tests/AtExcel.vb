@@ -18,10 +18,11 @@ Public Class AtExcel
         Environment.SetEnvironmentVariable("BWSERVER_STORE", Store)
         IO.Directory.CreateDirectory(Store)
         If iSwitches.Length > 0 Then IO.File.WriteAllLines(IO.Path.Combine(Store, "systeminfo.txt"), iSwitches.Select(Function(s) String.Join(vbTab, "00", "PROPERTY", s, "X")))
-        ' Each Excel is a process of its own, where the add-in's shared flags start unset; one test host holds them for every test.
+        ' Each Excel is a process of its own, where the add-in's shared flags and its list of workbooks start empty; one test host holds them for every test.
         For Each lFlag As String In {"pIsprecalculating", "pViaRRMX"}
             GetType(BExConnect).GetField(lFlag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
         Next
+        CType(GetType(BExExcelApplication).GetField("psDic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IDictionary).Clear()
         Dim lStart As Task(Of Excel.Application) = Task.Run(Function() Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll")))
         Assert.True(lStart.Wait(60000), "Excel has not started within a minute")
         Excel = lStart.Result

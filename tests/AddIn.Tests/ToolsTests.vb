@@ -48,7 +48,7 @@ Public Class ToolsTests
     <Fact>
     Public Sub CreateNewQuery_TheQueryDesignerIsNotInstalled_SaysSo()
         Dim lAnswer As String = pAt.Connect() & AtExcel.Perform("menu BEx Analyzer/Tools/Create New Query...", "form")
-        Assert.Contains("Query Designer is not installed", lAnswer)
+        Assert.True(lAnswer.Contains("Query Designer is not installed"), lAnswer)
         Assert.Contains("no dialog is open", AtExcel.Perform("press OK", "form"))
         Assert.True(CommunicationFactory.Connected)
     End Sub
@@ -59,7 +59,8 @@ Public Class ToolsTests
         pAt.OpenQuery("ZSALES_Q01")
         AtExcel.Perform("select B2")
         Dim lGrid As String = pAt.Print()
-        Assert.Contains("Query Designer is not installed", AtExcel.Perform("menu BEx Analyzer/Tools/Edit Query 'ZSALES_Q01'...", "form"))
+        Dim lAnswer As String = AtExcel.Perform("menu BEx Analyzer/Tools/Edit Query 'ZSALES_Q01'...", "form")
+        Assert.True(lAnswer.Contains("Query Designer is not installed"), lAnswer)
         AtExcel.Perform("press OK")
         Assert.Equal(lGrid, pAt.Print())
     End Sub
