@@ -18,11 +18,10 @@ Public Class AtExcel
         Environment.SetEnvironmentVariable("BWSERVER_STORE", Store)
         IO.Directory.CreateDirectory(Store)
         If iSwitches.Length > 0 Then IO.File.WriteAllLines(IO.Path.Combine(Store, "systeminfo.txt"), iSwitches.Select(Function(s) String.Join(vbTab, "00", "PROPERTY", s, "X")))
-        ' Each Excel is a process of its own, where the add-in's shared flags and its list of workbooks start empty; one test host holds them for every test.
+        ' Each Excel is a process of its own, where the add-in's shared flags start unset; one test host holds them for every test.
         For Each lFlag As String In {"pIsprecalculating", "pViaRRMX"}
             GetType(BExConnect).GetField(lFlag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
         Next
-        CType(GetType(BExExcelApplication).GetField("psDic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IDictionary).Clear()
         Dim lStart As Task(Of Excel.Application) = Task.Run(Function() Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll")))
         Assert.True(lStart.Wait(60000), "Excel has not started within a minute")
         Excel = lStart.Result
@@ -35,6 +34,8 @@ Public Class AtExcel
             If Not lAnswer.Contains(" waits") OrElse lAnswer.Contains("critical program error") Then Exit For
             Perform(If(lAnswer.Contains("'No'"), "press No", If(lAnswer.Contains("'Cancel'"), "press Cancel", If(lAnswer.Contains("'btnOkay'"), "press btnOkay", "press OK"))))
         Next
+        ' The add-in's list of workbooks ends with Excel's process; this test host goes on.
+        CType(GetType(BExExcelApplication).GetField("psDic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IDictionary).Clear()
     End Sub
 
     ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
