@@ -1,4 +1,4 @@
-// Interop types of the logon control that the first commit uses and does not hold: the control's class
+// Stand-in part: interop types of the logon control that the first commit uses and does not hold: the control's class
 // interface (NewConnection) and the connection's class interface.
 namespace SAPLogonCtrl
 {
