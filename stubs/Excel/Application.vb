@@ -47,6 +47,7 @@ Public Class Application
         Dialogs = New Dialogs(Me)
         Window = New MainWindow(Me)
         DeskHwnd = User32.StandInWindow(0, User32.StandInWindow(Hwnd, 0, "XLMAIN", Caption), "XLDESK", "")
+        User32.StandInMenuListener(User32.MenuListener)
         ' Its macro projects are open to programs (the trust setting "access to the VBA project object model"), kept where Excel keeps it.
         Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Office\" & Version & "\Excel\Security", "AccessVBOM", 1)
     End Sub

@@ -3,13 +3,13 @@
 ''' function of a macro workbook, =Name(arg, ...) with text in quotes, numbers, TRUE/FALSE or
 ''' cell references as arguments. The function runs with the cell as Application.Caller and
 ''' its result becomes the cell's value (#NAME? when there is no such function, #VALUE! when it
-''' fails). Other formulas keep no value. Nothing is computed while calculation is manual.
+''' fails). Other formulas keep no value. A formula is computed when it is entered; while
+''' calculation is manual, recalculation waits.
 ''' </summary>
 Friend NotInheritable Class Calculator
 
     Friend Shared Sub Calculate(ByVal iSheet As Worksheet, ByVal iKey As Long, ByVal iCell As Cell)
         Dim lApplication As Application = iSheet.Application
-        If lApplication.Calculation = -4135 Then Return
         iCell.Value = Nothing
         Dim m As Match = Regex.Match(iCell.Formula, "^=\s*([A-Za-z_][\w.]*)\s*\((.*)\)\s*$", RegexOptions.Singleline)
         If Not m.Success Then Return

@@ -17,11 +17,17 @@ Public Module Program
         Console.Write(TakeOutput())
         Do While pUiThread.IsAlive
             Dim lLine As String = Console.ReadLine()
-            If lLine IsNot Nothing AndAlso lLine.Trim() = "" Then Continue Do
-            Console.Write(Perform(If(lLine, "quit")))
             If lLine Is Nothing Then Exit Do
+            If lLine.Trim() = "" Then Continue Do
+            Console.Write(Perform(lLine))
             Console.Out.Flush()
         Loop
+        ' The end of input: the user leaves Excel, also when a dialog waits.
+        If pUiThread.IsAlive Then
+            EndExcel()
+            Log("Excel has quit")
+            Console.Write(TakeOutput())
+        End If
         Return 0
     End Function
 
@@ -88,8 +94,10 @@ Public Module Program
         For i As Integer = 1 To 20
             If Not pUiThread.IsAlive Then Return
             Dim lLast As Boolean = i > 10
-            If Not Current.Window.IsHandleCreated Then Return
-            Current.Window.BeginInvoke(New Action(Sub()
+            ' A dialog can still wait after Excel's window has closed (quit from within it).
+            Dim lTarget As Control = If(Current.Window.IsHandleCreated, Current.Window, UserActions.ModalForm())
+            If lTarget Is Nothing OrElse Not lTarget.IsHandleCreated Then Return
+            lTarget.BeginInvoke(New Action(Sub()
                                                       Dim lForm As Form = UserActions.ModalForm()
                                                       If lLast Then
                                                           For Each lForm In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToArray() : lForm.Close() : Next

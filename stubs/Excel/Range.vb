@@ -423,8 +423,9 @@ Public Class Range
         For Each p In StoredCells() : p.Value.Comment = Nothing : Next
     End Sub
 
-    ''' <summary>Recalculates the formulas of the range.</summary>
+    ''' <summary>Recalculates the formulas of the range, unless calculation is manual.</summary>
     Public Sub Dirty()
+        If Application.Calculation = -4135 Then Return
         For Each p In StoredCells()
             If p.Value.Formula IsNot Nothing Then Calculator.Calculate(pSheet, p.Key, p.Value)
         Next

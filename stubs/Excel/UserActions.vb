@@ -23,6 +23,10 @@ Friend NotInheritable Class UserActions
         Dim lVerb As String = If(lSpace < 0, iLine, iLine.Substring(0, lSpace)).ToLowerInvariant()
         Dim lRest As String = If(lSpace < 0, "", iLine.Substring(lSpace + 1).Trim())
         Dim lBook As Workbook = iExcel.ActiveWorkbook
+        If lBook Is Nothing AndAlso {"print", "save", "close"}.Contains(lVerb) Then
+            Program.Log("no workbook is open")
+            Return
+        End If
         Select Case lVerb
             Case "help" : Program.Log(cHelp)
             Case "menu" : ClickMenu(iExcel, lRest)
@@ -227,11 +231,16 @@ Friend NotInheritable Class UserActions
         Next
     End Function
 
+    ''' <summary>A field's name as form shows it; a field without a name (an input box's) goes by its kind.</summary>
+    Private Shared Function FieldName(ByVal iControl As Control) As String
+        Return If(iControl.Name = "", iControl.GetType().Name, iControl.Name)
+    End Function
+
     ''' <summary>A control of the open dialog, by name, text or accessible name (the &amp; does not matter); a visible one first.</summary>
     Private Shared Function FindControl(ByVal iText As String, ByRef eRest As String) As Control
         Dim lForm As Form = ActiveForm()
         If lForm Is Nothing Then Return Nothing
-        Dim lKeys As Func(Of Control, IEnumerable(Of String)) = Function(c) {If(c.Name = "", c.GetType().Name, c.Name), c.Text.Replace("&", ""), c.AccessibleName} ' a field without a name (an input box's): its kind
+        Dim lKeys As Func(Of Control, IEnumerable(Of String)) = Function(c) {FieldName(c), c.Text.Replace("&", ""), c.AccessibleName}
         Dim lBest As Control = Nothing, lBestKey As String = ""
         For Each c In AllControls(lForm).OrderBy(Function(x) If(x.Visible, 0, 1))
             For Each k In lKeys(c)
@@ -260,7 +269,7 @@ Friend NotInheritable Class UserActions
             If TypeOf c Is TabControl Then lState = " [" & String.Join(", ", CType(c, TabControl).TabPages.Cast(Of TabPage)().Select(Function(t) t.Text)) & "]"
             If TypeOf c Is DataGrid Then lState = " [" & String.Join(", ", GridRows(CType(c, DataGrid))) & "]"
             If TypeOf c Is ListBox Then lState = " [" & String.Join(", ", CType(c, ListBox).Items.Cast(Of Object)().Select(AddressOf CType(c, ListBox).GetItemText)) & "]"
-            Program.Log("  " & c.GetType().Name & " " & c.Name & " '" & c.Text & "'" & lState & If(c.Enabled, "", " (disabled)"))
+            Program.Log("  " & c.GetType().Name & " " & FieldName(c) & " '" & c.Text & "'" & lState & If(c.Enabled, "", " (disabled)"))
         Next
     End Sub
 
@@ -304,7 +313,7 @@ Friend NotInheritable Class UserActions
         Else
             lControl.Text = lValue
         End If
-        Program.Log("filled " & lControl.Name & " with '" & lValue & "'")
+        Program.Log("filled " & FieldName(lControl) & " with '" & lValue & "'")
     End Sub
 
     Private Shared Sub Press(ByVal iText As String)
@@ -324,7 +333,7 @@ Friend NotInheritable Class UserActions
             Program.Log("no button '" & iText & "' (form lists them)")
             Return
         End If
-        Program.Log("pressed " & lButton.Name & " '" & lButton.Text & "'")
+        Program.Log("pressed " & FieldName(lButton) & " '" & lButton.Text & "'")
         If TypeOf lButton Is Button Then CType(lButton, Button).PerformClick() Else lButton.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lButton, {EventArgs.Empty})
     End Sub
 #End Region

@@ -203,20 +203,38 @@ static int chosen_id(int hmenu, const char *choice)
     return 0;
 }
 
-/* The add-in asks for TPM_RETURNCMD: the id of the entry chosen, 0 when the menu is dismissed.
-   The choice holds for this menu only. */
-#include <stdio.h>
-static void dump(int hmenu, int depth)
+/* The host's listener for the menus shown: it gets each popup menu as one line. */
+static void (*menu_listener)(const char *line);
+
+void StandInMenuListener(void (*listener)(const char *line))
+{
+    menu_listener = listener;
+}
+
+/* The entries as the screen shows them, "|" between them, a submenu's in brackets after its caption. */
+static void describe(FILE *f, int hmenu)
 {
     struct menu *m = menu_of(hmenu);
     for (int i = 0; m && i < m->count; i++) {
-        fprintf(stderr, "%*s%s [%d]\n", depth * 2, "", m->items[i].text, m->items[i].id);
-        if (m->items[i].flags & MF_POPUP) dump(m->items[i].id, depth + 1);
+        fprintf(f, "%s%s", i ? " | " : "", m->items[i].text);
+        if (!(m->items[i].flags & MF_POPUP)) continue;
+        fputs(" [", f);
+        describe(f, m->items[i].id);
+        fputs("]", f);
     }
 }
+
+/* The add-in asks for TPM_RETURNCMD: the id of the entry chosen, 0 when the menu is dismissed.
+   The choice holds for this menu only. */
 int TrackPopupMenu(int hmenu, int flags, int x, int y, int reserved, int hwnd, int rect)
 {
-    if (getenv("USER32_DEBUG")) dump(hmenu, 0);
+    char *line = NULL;
+    size_t size = 0;
+    FILE *f = open_memstream(&line, &size);
+    describe(f, hmenu);
+    fclose(f);
+    if (menu_listener) menu_listener(line); else fprintf(stderr, "menu: %s\n", line);
+    free(line);
     const char *choice = getenv("EXCEL_MENU_CHOICE");
     int id = choice ? chosen_id(hmenu, choice) : 0;
     unsetenv("EXCEL_MENU_CHOICE");

@@ -47,7 +47,7 @@ Public Class AtExcel
 
     ''' <summary>Logs on through the menu and the logon dialog.</summary>
     Public Function Connect(Optional ByVal iUser As String = "DEMO", Optional ByVal iPassword As String = "welcome") As String
-        Return Perform("menu BEx Analyzer/Connect", "press OK", "fill txtUser " & iUser, "fill txtPassword " & iPassword, "press butOk")
+        Return Perform("menu BEx Analyzer/Connect", "press OK", "fill txtClient 001", "fill txtUser " & iUser, "fill txtPassword " & iPassword, "press butOk")
     End Function
 
     ''' <summary>Opens the query in a new workbook (its open dialog by technical name).</summary>

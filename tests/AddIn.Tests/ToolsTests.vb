@@ -25,6 +25,7 @@ Public Class ToolsTests
     ''' script that writes the address it gets into its folder. Returns that folder.
     ''' </summary>
     Private Shared Function RegisterBrowser() As String
+        pInstalledBrowser = Registry.GetValue("HKEY_CLASSES_ROOT\HTTP\shell\open\command", "", Nothing)
         Dim lFolder As String = IO.Path.Combine(IO.Path.GetTempPath, "browser" & Guid.NewGuid.ToString("N"))
         Dim lBrowser As String = IO.Path.Combine(lFolder, "browser.exe")
         IO.Directory.CreateDirectory(lFolder)
@@ -34,9 +35,12 @@ Public Class ToolsTests
         Return lFolder
     End Function
 
-    ''' <summary>The address the registered browser got; the browser entry is removed.</summary>
+    ''' <summary>The browser that the install step registered, if any.</summary>
+    Private Shared pInstalledBrowser As Object
+
+    ''' <summary>The address the registered browser got; the installed browser comes back.</summary>
     Private Shared Function BrowsedUrl(ByVal iFolder As String) As String
-        Registry.ClassesRoot.DeleteSubKeyTree("HTTP")
+        If pInstalledBrowser Is Nothing Then Registry.ClassesRoot.DeleteSubKeyTree("HTTP") Else Registry.ClassesRoot.CreateSubKey("HTTP\shell\open\command").SetValue("", pInstalledBrowser)
         Dim lFile As String = IO.Path.Combine(iFolder, "url")
         For i As Integer = 1 To 100
             If IO.File.Exists(lFile) AndAlso IO.File.ReadAllText(lFile) <> "" Then Return IO.File.ReadAllText(lFile).Trim()
@@ -160,7 +164,7 @@ Public Class ToolsTests
     Public Sub StatusBar_SaysTheAddInIsProcessing_UntilTheStepEnds()
         Assert.Contains("dialog 'Systems' waits", AtExcel.Perform("menu BEx Analyzer/Connect"))
         Assert.Equal("Processing...", pAt.Excel.StatusBar)
-        AtExcel.Perform("press OK", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
+        AtExcel.Perform("press OK", "fill txtClient 001", "fill txtUser DEMO", "fill txtPassword welcome", "press butOk")
         Assert.Equal(False, pAt.Excel.StatusBar)
     End Sub
 

@@ -23,6 +23,7 @@ Friend Class DialogAnswerer
                    If iForm.Name = "SystemList" Then
                        Click(iForm, "OK")
                    ElseIf iForm.GetType.Name = "LogonCredentialDlg" Then
+                       iForm.Controls.Find("txtClient", True)(0).Text = "001"
                        iForm.Controls.Find("txtUser", True)(0).Text = iUser
                        iForm.Controls.Find("txtPassword", True)(0).Text = iPassword
                        CType(iForm.Controls.Find("butOk", True)(0), Button).PerformClick()
