@@ -26,7 +26,8 @@ Public Class ToolsTests
     ''' </summary>
     Private Shared Function RegisterBrowser() As String
         pInstalledBrowser = Registry.GetValue("HKEY_CLASSES_ROOT\HTTP\shell\open\command", "", Nothing)
-        Dim lFolder As String = IO.Path.Combine(IO.Path.GetTempPath, "browser" & Guid.NewGuid.ToString("N"))
+        ' The add-in reads the browser's path back in lower case (Windows' paths know no case).
+        Dim lFolder As String = IO.Path.Combine(IO.Path.GetTempPath.ToLowerInvariant, "browser" & Guid.NewGuid.ToString("N"))
         Dim lBrowser As String = IO.Path.Combine(lFolder, "browser.exe")
         IO.Directory.CreateDirectory(lFolder)
         IO.File.WriteAllText(lBrowser, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & lFolder & "/url""" & vbLf)
