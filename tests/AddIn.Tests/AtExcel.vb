@@ -18,10 +18,6 @@ Public Class AtExcel
         Environment.SetEnvironmentVariable("BWSERVER_STORE", Store)
         IO.Directory.CreateDirectory(Store)
         If iSwitches.Length > 0 Then IO.File.WriteAllLines(IO.Path.Combine(Store, "systeminfo.txt"), iSwitches.Select(Function(s) String.Join(vbTab, "00", "PROPERTY", s, "X")))
-        ' Each Excel is a process of its own, where the add-in's shared flags start unset; one test host holds them for every test.
-        For Each lFlag As String In {"pIsprecalculating", "pViaRRMX"}
-            GetType(BExConnect).GetField(lFlag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
-        Next
         Dim lStart As Task(Of Excel.Application) = Task.Run(Function() Global.Excel.Program.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BExAnalyzer.xla.dll")))
         Assert.True(lStart.Wait(60000), "Excel has not started within a minute")
         Excel = lStart.Result
@@ -36,6 +32,11 @@ Public Class AtExcel
         Next
         ' The add-in's list of workbooks ends with Excel's process; this test host goes on.
         CType(GetType(BExExcelApplication).GetField("psDic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IDictionary).Clear()
+        ' So do its shared flags (unset in a new process); they are reset once Excel has quit, as touching the add-in's type before
+        ' Excel runs would initialize it without Excel's TEMP folder.
+        For Each lFlag As String In {"pIsprecalculating", "pViaRRMX"}
+            GetType(BExConnect).GetField(lFlag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, False)
+        Next
     End Sub
 
     ''' <summary>Performs the user's actions; a step that gets no answer within a minute fails the test.</summary>
