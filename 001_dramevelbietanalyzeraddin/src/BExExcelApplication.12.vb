@@ -182,7 +182,7 @@ Partial Public Class BExExcelApplication
             Next
         End If
 
-        Me.Properties.ApplicationMode = BExApplicationProperties.BExApplicationMode.DesignMode
+        Me.Properties.ApplicationMode = BExApplicationProperties.BExApplicationMode.AnalysisMode
 
         rParameter.Add("APPLICATION", "SAVE_NEW_WORKBOOK")
         rParameter.Add("WORKBOOK_ID", cWorkbookId)

@@ -104,12 +104,13 @@ Public Class WorkbookTests
     End Sub
 
     <Fact>
-    Public Sub SaveWorkbookAs_StoresItOnTheServer_InTheFavorites()
+    Public Sub SaveWorkbookAs_StoresItOnTheServer_InTheFavorites_AndGoesOnInAnalysisMode()
         OpenQuery("ZSALES_Q01")
         Dim lId As String = SaveAs()
         Assert.StartsWith(lId & vbTab & "My sales" & vbTab & "DEMO", Store("workbooks.txt"))
         Assert.Contains("FAVORITES" & vbTab & "DEMO" & vbTab & "WORKBOOK" & vbTab & lId, Store("refs.txt"))
         Assert.True(pAt.Excel.ActiveWorkbook.Saved)
+        Assert.Contains("1: Country | Revenue | Quantity", Perform("choose Swap Product With/Country", "rightclick B2", "print"))
     End Sub
 
     <Fact>
