@@ -54,6 +54,15 @@ namespace BwServer
             return All().FirstOrDefault(w => w.Id == id);
         }
 
+        // The workbook as the caller gets it from OPEN: with the caller's personalized copy, that copy's file size.
+        private static Workbook Find(NetRequest request)
+        {
+            Workbook workbook = Find(request["WORKBOOK_ID"]);
+            if (workbook != null && File.Exists(FilePath(workbook.Id, request.Destination.User)))
+                workbook.Size = new FileInfo(FilePath(workbook.Id, request.Destination.User)).Length.ToString(CultureInfo.InvariantCulture);
+            return workbook;
+        }
+
         private static string FilePath(string id, string user = null)
         {
             return Path.Combine(Folder, id + (user == null ? "" : "." + user) + ".wb");
@@ -130,7 +139,7 @@ namespace BwServer
         [NetCommand("GET_WORKBOOK_PROPERTIES", "")]
         private static string Properties(NetRequest request)
         {
-            Workbook workbook = Find(request["WORKBOOK_ID"]);
+            Workbook workbook = Find(request);
             if (workbook == null) return "";
             return new XElement("WORKBOOK_PROPERTIES", new XElement("WORKBOOKS", new XElement("WORKBOOK", new XAttribute("ID", workbook.Id),
                 new XElement("EXTENSION", workbook.Extension), new XElement("FILESIZE", workbook.Size), new XElement("DESCRIPTION", workbook.Title),
@@ -143,7 +152,7 @@ namespace BwServer
         [NetCommand("SERVICES", "GET_WORKBOOK_DESCRIPTION")]
         private static string Property(NetRequest request)
         {
-            Workbook workbook = Find(request["WORKBOOK_ID"]);
+            Workbook workbook = Find(request);
             if (workbook == null) return "";
             return request["APPLICATION"] == "GET_WORKBOOK_FILE_EXT" ? workbook.Extension : request["APPLICATION"] == "GET_WORKBOOK_FILE_SIZE" ? workbook.Size : workbook.Title;
         }

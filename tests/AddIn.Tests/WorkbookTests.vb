@@ -179,14 +179,15 @@ Public Class WorkbookTests
     End Sub
 
     <Fact>
-    Public Sub PersonalizeWorkbook_StoresTheUsersOwnCopy_RemoveDeletesIt()
+    Public Sub PersonalizeWorkbook_StoresTheUsersOwnCopy_WhichOpensAgain_RemoveDeletesIt()
         OpenQuery("ZSALES_Q01")
         Dim lId As String = SaveAs()
         Perform("type F1 mine")
         WithRegistry("BONUS_FEATURE", "X", Sub()
-                                                Perform("choose Personalize Workbook", "button BEx Analysis Toolbox Save")
+                                                Perform("choose Personalize Workbook", "button BEx Analysis Toolbox Save", "close")
                                                 Assert.Contains("mine", Store(IO.Path.Combine("workbooks", lId & ".DEMO.wb")))
                                                 Assert.DoesNotContain("mine", Store(IO.Path.Combine("workbooks", lId & ".wb")))
+                                                Assert.Contains("1: Product |  | Revenue | Quantity |  | mine", OpenWorkbook(lId))
                                                 Perform("choose Remove Personalized Workbook", "button BEx Analysis Toolbox Save")
                                             End Sub)
         Assert.False(IO.File.Exists(IO.Path.Combine(pAt.Store, "workbooks", lId & ".DEMO.wb")))
