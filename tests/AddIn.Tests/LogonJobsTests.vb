@@ -73,14 +73,14 @@ Public Class LogonJobsTests
         pAt.Connect()
         ToolsTests.AnalyzerKey().SetValue("DEBUG_FEATURE", "X")
         Try
-            Dim lAnswer As String = AtExcel.Perform("menu BEx Analyzer/Tools/BEx Report Designer...", "form")
+            ' The macro workbook hands on Excel's close event without a workbook: the add-in fails.
+            pAt.RunMacro(Function() BEx().ExcelInterface.WorkbookBeforeClose(Nothing, False))
+            Dim lAnswer As String = AtExcel.Perform("form")
             Assert.Contains("A critical program error has occurred.", lAnswer)
             Assert.Contains("Kill Process?", lAnswer)
             Assert.Contains("no dialog is open", AtExcel.Perform("press No", "form"))
         Finally
             ToolsTests.AnalyzerKey().DeleteValue("DEBUG_FEATURE")
-            ' The failed step never ended (the add-in counts it open until Excel is killed): later tests in this process start with none open.
-            GetType(BExConnect).Assembly.GetType("dramevel.bi.et.analyzer.addin.BExUserInteraction").GetField("pUserInteraction", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, 0)
         End Try
         Assert.Contains("dialog 'System Information' waits", AtExcel.Perform("menu BEx Analyzer/System Information"))
         AtExcel.Perform("press Close")

@@ -70,6 +70,17 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub ReportDesigner_IsHandedTheSavedViewOfTheActiveQuery()
+        pAt.Connect()
+        pAt.OpenQuery("ZSALES_Q01")
+        Dim lAnswer As String = ""
+        Dim lTrace As String = AtExcel.Traced(Sub() lAnswer = AtExcel.Perform("select B2", "menu BEx Analyzer/Tools/BEx Report Designer...", "form"))
+        Dim lView As String = IO.Path.GetFileNameWithoutExtension(Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(pAt.Store, "views"), "PDF_*.xml")))
+        Assert.Contains("no dialog is open", lAnswer)
+        Assert.Contains("Report designer: query view " & lView, lTrace)
+    End Sub
+
+    <Fact>
     Public Sub WebAnalysis_HandsTheSavedViewToTheBrowser()
         pAt.Connect()
         pAt.OpenQuery("ZSALES_Q01")
