@@ -15,8 +15,6 @@ Public Class AtExcel
     Public ReadOnly Store As String = IO.Path.Combine(IO.Path.GetTempPath, "bwserver-test-" & Guid.NewGuid.ToString("N"))
 
     Public Sub New(ByVal ParamArray iSwitches() As String)
-        ' Windows hands every process its TEMP folder, also this test host: the add-in's folders are made under it when its type is first touched below.
-        If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", IO.Path.GetTempPath().TrimEnd(IO.Path.DirectorySeparatorChar))
         Environment.SetEnvironmentVariable("BWSERVER_STORE", Store)
         IO.Directory.CreateDirectory(Store)
         If iSwitches.Length > 0 Then IO.File.WriteAllLines(IO.Path.Combine(Store, "systeminfo.txt"), iSwitches.Select(Function(s) String.Join(vbTab, "00", "PROPERTY", s, "X")))
