@@ -348,7 +348,7 @@ Public NotInheritable Class BExThreads
     Private Shared Sub DrillAcrossSheets(ByVal iDimension As BExDimension, ByVal iItem As BExExcelItem)
         Dim lApplication As BExExcelApplication = iItem.Application
         For Each lRow As DataRow In iDimension.GetMemberList(iDimension.TextType, iDimension.Presentation, BExDimension.BExDimensionReadMode.Posted, 0).Rows
-            Dim lValue As String = CType(lRow(0), BExDimension.CharacteristicValue).CharacteristicValueInternal
+            Dim lValue As String = lRow(0).CharacteristicValueInternal
             iItem.Worksheet.Activate()
             BExMenu.ProcessCMD(BExMenu.CMD.CopySheet)
             Dim lSheetName As String = lApplication.Workbook.ActiveSheet.Name

@@ -51,6 +51,13 @@ Public Class BExMember
         End Get
     End Property
 
+    ''' <summary>The member's key as the filter items read it from a row of GetMemberList.</summary>
+    Public ReadOnly Property CharacteristicValueInternal As String
+        Get
+            Return pElementUID
+        End Get
+    End Property
+
     Public ReadOnly Property Text As String
         Get
             Return pText

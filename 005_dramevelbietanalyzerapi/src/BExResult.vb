@@ -111,7 +111,7 @@ Public Class BExResult
         Dim lDimension As BExDimension = iDimensions(iLevel)
         If lDimension.IsStructure Then
             For Each lMember As BExMember In lDimension.Members
-                If lMember.Visiblity <> BExMember.BExVisibility.SHOWN Then Continue For
+                If lMember.Visiblity <> BExMember.BExVisibility.SHOWN OrElse Not lDimension.Filters.Passes(lMember.ElementUID) Then Continue For
                 iKeys(iLevel) = lMember.ElementUID
                 AddTuples(iDimensions, iLevel + 1, iFacts, iKeys, iLevels, iStates, iResultOf, iResultsFirst, cTuples)
             Next
@@ -210,7 +210,7 @@ Public Class BExResult
         Next
     End Sub
 
-    ''' <summary>The structure's member a data cell belongs to: from the row or column tuple, or the first shown member when the structure is free.</summary>
+    ''' <summary>The structure's member a data cell belongs to: from the row or column tuple, or the first shown member that passes its filter when the structure is free.</summary>
     Private Function MemberOf(ByVal iStructure As BExDimension, ByVal iRow As BExTuple, ByVal iColumn As BExTuple) As BExMember
         If iStructure Is Nothing Then Return Nothing
         Dim lIndex As Integer = RowDimensions.IndexOf(iStructure)
@@ -218,7 +218,7 @@ Public Class BExResult
         lIndex = ColumnDimensions.IndexOf(iStructure)
         If lIndex >= 0 Then Return iStructure.Members.Item(iColumn.Keys(lIndex))
         For Each lMember As BExMember In iStructure.Members
-            If lMember.Visiblity = BExMember.BExVisibility.SHOWN Then Return lMember
+            If lMember.Visiblity = BExMember.BExVisibility.SHOWN AndAlso iStructure.Filters.Passes(lMember.ElementUID) Then Return lMember
         Next
         Return Nothing
     End Function

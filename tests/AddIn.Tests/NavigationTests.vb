@@ -164,6 +164,15 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub DrillKeyFiguresAcrossSheets_MakesASheetForEachKeyFigure()
+        Open("ZSALES_Q02")
+        Insert("Navigation Pane", "K1")
+        Choose("K3", "Drill Key Figures Across Sheets")
+        AssertRows("3: World | 6150 | 6830 | 12980 |", Rows("Sheet1 (2)"))
+        AssertRows("3: World | 3690 | 4098 | 7788 |", Rows("Sheet1 (3)"))
+    End Sub
+
+    <Fact>
     Public Sub Jump_ToTheReceiver_OpensItWithTheSendersSelection()
         AssertRows("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
         Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Goto/Products of the country", "rightclick B2"))
