@@ -21,6 +21,7 @@ Public Class BExSymbol
         NAV_ATTR_SORT_KEY = 7
         NAV_ATTR_SORT_DESCR = 8
         KEY_FIGURE_SORT = 9
+        VALUE = 9
         NAV_ATTRIBUTE_DOC = 10
         filter = 11
         ascending = 12
@@ -28,7 +29,6 @@ Public Class BExSymbol
         up = 14
         down = 15
         both = 16
-        VALUE = 17
     End Enum
 
     Private pType As SymbolType

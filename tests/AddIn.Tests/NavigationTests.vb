@@ -173,6 +173,17 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub KeyFigureProperties_SortTheRowsByItsValues_FromADataCellAndAHeader()
+        Open("ZSALES_Q01")
+        Assert.DoesNotContain("(disabled)", Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Sorting", "form"))
+        Perform("fill rdbAscending on", "press btnOkay")
+        AssertRows("2: P300 | Keyboard | 455 | 91" & vbLf & "3: P200 | Monitor 27 | 1825 | 35" & vbLf & "4: P100 | Laptop 14 | 4550 | 45", Rows())
+        Assert.DoesNotContain("(disabled)", Perform("choose Properties...", "rightclick D1", "fill tabCtrlProperties Sorting", "form"))
+        Perform("fill rdbDescending on", "press btnOkay")
+        AssertRows("2: P300 | Keyboard | 455 | 91" & vbLf & "3: P100 | Laptop 14 | 4550 | 45" & vbLf & "4: P200 | Monitor 27 | 1825 | 35", Rows())
+    End Sub
+
+    <Fact>
     Public Sub Jump_ToTheReceiver_OpensItWithTheSendersSelection()
         AssertRows("2: DE | 1670 | 1002", Open("ZSALES_Q10"))
         Assert.Contains("dialog 'Select Values: Country' waits", Perform("choose Goto/Products of the country", "rightclick B2"))
