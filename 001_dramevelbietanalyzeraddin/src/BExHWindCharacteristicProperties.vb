@@ -837,7 +837,8 @@ Public Class BExHWindCharacteristicProperties
         '' Select actually set properties
         '' Workaround by setting a value set, closed to empty string to -1
         drdnPresentation.SelectedValue = -1
-        drdnPresentation.SelectedValue = iPresentation
+        ' An enum column keeps its values as Integer under Mono, so each value is looked up as one.
+        drdnPresentation.SelectedValue = CInt(iPresentation)
     End Sub
 
     Private Sub SetResultAccess(ByVal iResultAccess As BExDimension.BExResultSetAcessMode)
@@ -867,7 +868,7 @@ Public Class BExHWindCharacteristicProperties
         cDataRow(cColumnText) = BExAddInTexts.ResultAccessMode(BExDimension.BExResultSetAcessMode.addRows)
         cDataTable.Rows.Add(cDataRow)
 
-        drdnResultAccess.SelectedValue = pDimension.ResultSetAcessMode
+        drdnResultAccess.SelectedValue = CInt(pDimension.ResultSetAcessMode)
     End Sub
 
     Private Sub SetSortDirection(ByVal iSortDirection As BExDimension.BExSortDirection)
@@ -889,7 +890,7 @@ Public Class BExHWindCharacteristicProperties
         cDataRow(cColumnText) = BExAddInTexts.Descending
         cDataTable.Rows.Add(cDataRow)
 
-        drdnSortDirection.SelectedValue = iSortDirection
+        drdnSortDirection.SelectedValue = CInt(iSortDirection)
     End Sub
 
     ''' <summary>
@@ -907,7 +908,7 @@ Public Class BExHWindCharacteristicProperties
         drdnSortObject.DataSource = cDataTable
 
         ' The first entry is the characteristic itself, keyed by its InfoObject.
-        ' ApplyPropertiesTabGeneral sends that key as an empty sort object.
+        ' ApplyPropertiesTabGeneral sends that key as an empty sort object, and an empty one selects it.
         Dim cDataRow As DataRow = cDataTable.NewRow
         cDataRow(cColumnKey) = iDimension.InfoObject
         cDataRow(cColumnText) = DimensionText(iDimension)
@@ -923,7 +924,7 @@ Public Class BExHWindCharacteristicProperties
             cDataTable.Rows.Add(cDataRow)
         Next
 
-        drdnSortObject.SelectedValue = iSortObject
+        drdnSortObject.SelectedValue = If(iSortObject = "", iDimension.InfoObject, iSortObject)
     End Sub
 
     Private Sub SetSortType(ByVal iDimension As BExDimension, ByVal iSortObject As String)
@@ -948,7 +949,7 @@ Public Class BExHWindCharacteristicProperties
 
         ' Each rebuild resets the selection to the dimension's stored sort type, so a choice made
         ' in the drop-down is replaced.
-        drdnSortType.SelectedValue = iDimension.SortType
+        drdnSortType.SelectedValue = CInt(iDimension.SortType)
     End Sub
 
     Private Sub SetSuppressResultRow(ByVal iSuppressResultRow As BExDimension.BExSuppressResult)
@@ -974,7 +975,7 @@ Public Class BExHWindCharacteristicProperties
         cDataRow(cColumnText) = BExAddInTexts.Conditional
         cDataTable.Rows.Add(cDataRow)
 
-        drdnSuppressResultRow.SelectedValue = iSuppressResultRow
+        drdnSuppressResultRow.SelectedValue = CInt(iSuppressResultRow)
     End Sub
 
     ''' <summary>
@@ -991,6 +992,8 @@ Public Class BExHWindCharacteristicProperties
 
         If Not drdnSortObject.DataSource Is Nothing Then
             cDataTable = DirectCast(drdnSortObject.DataSource, DataTable)
+            ' AcceptChanges resets the bound list under Mono, so the selection is kept and set again.
+            Dim cSortObjectIndex As Integer = drdnSortObject.SelectedIndex
 
             For Each cDataRow As DataRow In cDataTable.Rows
                 ' The isAttribute column set in SetSortObject decides whether the key is an
@@ -1002,6 +1005,7 @@ Public Class BExHWindCharacteristicProperties
                 End If
             Next
             cDataTable.AcceptChanges()
+            drdnSortObject.SelectedIndex = cSortObjectIndex
         End If
 
         If Not lbxDisplayedAttributes.DataSource Is Nothing Then
@@ -1063,7 +1067,7 @@ Public Class BExHWindCharacteristicProperties
             cDataTable.Rows.Add(cDataRow)
         Next
 
-        drdnTextType.SelectedValue = iTextType
+        drdnTextType.SelectedValue = CInt(iTextType)
     End Sub
 
     ''' <summary>

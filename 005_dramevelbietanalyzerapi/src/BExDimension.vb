@@ -39,6 +39,7 @@ Public Class BExDimension
         KeyPlusText = 2
         bdpKeyAndText = 2
         bexdimensionKeyText = 2
+        keyToText = 2
         TEXT_KEY = 3
         TextKey = 3
         TextAndKey = 3
@@ -46,6 +47,7 @@ Public Class BExDimension
         TextPlusKey = 3
         bdpTextAndKey = 3
         bexdimensionTextKey = 3
+        textToKey = 3
         technicalname = 4
         technicalnameText = 5
         textTechnicalname = 6
@@ -53,11 +55,9 @@ Public Class BExDimension
         keyTechnicalname = 8
         keyTextTechnicalname = 9
         keyTechnicalnameText = 10
-        keyToText = 11
         keyToTextTechnicalname = 12
         keyToTextTextTechnicalname = 13
         keyToTextTechnicalnameText = 14
-        textToKey = 15
         bexdimensionDescriptionText = 16
         bexdimensionKeyDescriptionText = 17
         bexdimensionTextDescription = 18
@@ -68,6 +68,7 @@ Public Class BExDimension
         TextType_NotSet = -1
         [DEFAULT] = 0
         Default_Text = 0
+        technicalname = 0
         [SHORT] = 1
         ShortText = 1
         Short_Text = 1
@@ -78,7 +79,6 @@ Public Class BExDimension
         [LONG] = 3
         LongText = 3
         Long_Text = 3
-        technicalname = 4
         text = 5
         textTechnicalname = 6
         technicalnameText = 7
@@ -464,7 +464,7 @@ Public Class BExDimension
 
     Public ReadOnly Property PossibleTextTypes As List(Of BExDimensionTextType)
         Get
-            Return New List(Of BExDimensionTextType) From {BExDimensionTextType.SHORT, BExDimensionTextType.MIDDLE, BExDimensionTextType.LONG}
+            Return New List(Of BExDimensionTextType) From {BExDimensionTextType.DEFAULT, BExDimensionTextType.SHORT, BExDimensionTextType.MIDDLE, BExDimensionTextType.LONG}
         End Get
     End Property
 

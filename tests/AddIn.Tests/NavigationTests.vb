@@ -199,6 +199,19 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub CharacteristicProperties_ShowTheCurrentSettings_OkKeepsThem_ADirectionAloneSorts()
+        Dim lStart As String = Open("ZSALES_Q01")
+        Dim lForm As String = Perform("choose Properties...", "rightclick A1", "form")
+        For Each lField As String In {"drdnPresentation 'Key and Text'", "drdnTextType 'Default Text'", "drdnSortType 'Key'", "drdnSortObject 'Product'", "drdnSortDirection 'Ascending'"}
+            Assert.Contains(lField, lForm)
+        Next
+        Perform("press btnOkay")
+        Assert.Equal(lStart, Rows())
+        Perform("choose Properties...", "rightclick A1", "fill drdnSortDirection descending", "press btnOkay")
+        AssertRows("2: P300 | Keyboard | 455 | 91", Rows())
+    End Sub
+
+    <Fact>
     Public Sub KeyFigureProperties_ScalingFactor_DividesTheValues()
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Properties for Quantity' waits", Perform("choose Properties...", "rightclick D2"))
