@@ -687,7 +687,7 @@ Partial Friend NotInheritable Class BExAddInTexts
     End Property
     ''' <summary>
     ''' Text of a condition, exception or restriction operator, followed by the value when one is
-    ''' given. Operators without a text of their own show their name.
+    ''' given.
     ''' </summary>
     Friend Shared ReadOnly Property OperatorText(ByVal iOperator As Object, Optional ByVal iValue As String = "") As String
         Get
@@ -698,8 +698,21 @@ Partial Friend NotInheritable Class BExAddInTexts
                 Case "cCOGT" : lText = ">"
                 Case "cCOLE" : lText = "<="
                 Case "cCOGE" : lText = ">="
-                Case "BetweenIncluding" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "073", "Between (Including Limits)")
+                Case "cCONE" : lText = "<>"
+                Case "BetweenIncluding", "Range" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "073", "Between (Including Limits)")
                 Case "BetweenExcluding" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "074", "Between (Excluding Limits)")
+                Case "Group" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "077", "Not Between")
+                Case "cCOabweich" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "078", "Deviation from Average (%)")
+                Case "cCOSEDelt" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "079", "Deviation from Average (% of Standard Deviation)")
+                Case "cCOPerOref" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "080", "Above Average (%)")
+                Case "cCOPerVref" : lText = BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "081", "Below Average (%)")
+                Case "TopN" : lText = Top
+                Case "BottomN" : lText = Bottom
+                Case "AllHierarchyNodesAndMasterData" : lText = Everything
+                Case "AllHierarchyNodes" : lText = EverythingExceptTotals
+                Case "TotalsOnly" : lText = Totalsonly
+                Case "FixedValue" : lText = FixedValue
+                Case "Level" : lText = Level
             End Select
             If iValue <> "" Then lText &= " " & iValue
             Return lText

@@ -236,6 +236,15 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub CreateCondition_NamesEachOperatorByItsText()
+        Open("ZSALES_Q01")
+        Dim lMenu As String = Perform("rightclick C3")
+        Assert.Contains("| Revenue Deviation from Average (%) 10 | Revenue Deviation from Average (% of Standard Deviation) 10 | Revenue Above Average (%) 10 | Revenue Below Average (%) 10 |", lMenu)
+        Dim lForm As String = Perform("choose Create Condition/Using Dialog Box", "rightclick C3", "form", "press cmdCancel")
+        Assert.Contains("[=, <>, <, <=, >, >=, Between (Including Limits), Not Between,", lForm)
+    End Sub
+
+    <Fact>
     Public Sub ToggleCondition_SwitchesTheQuerysTopThreeOff()
         AssertRows("4: US | 2010 | 1206" & vbLf & "5: Overall Result", Open("ZSALES_Q10"))
         Dim lRows As String = Choose("B2", "Toggle Condition State/Top 3 countries by revenue (Active)")
