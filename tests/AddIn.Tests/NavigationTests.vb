@@ -219,6 +219,19 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub CharacteristicProperties_ShowTheCurrentSettings_OkKeepsThem_ADirectionAloneSorts()
+        Dim lStart As String = Open("ZSALES_Q01")
+        Dim lForm As String = Perform("choose Properties...", "rightclick A1", "form")
+        For Each lField As String In {"drdnPresentation 'Key and Text'", "drdnTextType 'Default Text'", "drdnSortType 'Key'", "drdnSortObject 'Product'", "drdnSortDirection 'Ascending'"}
+            Assert.Contains(lField, lForm)
+        Next
+        Perform("press btnOkay")
+        Assert.Equal(lStart, Rows())
+        Perform("choose Properties...", "rightclick A1", "fill drdnSortDirection descending", "press btnOkay")
+        AssertRows("2: P300 | Keyboard | 455 | 91", Rows())
+    End Sub
+
+    <Fact>
     Public Sub KeyFigureProperties_ScalingFactor_DividesTheValues()
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Properties for Quantity' waits", Perform("choose Properties...", "rightclick D2"))
@@ -240,6 +253,15 @@ Public Class NavigationTests
         Open("ZSALES_Q01")
         Dim lRows As String = Choose("C3", "Create Condition/Revenue > " & 1825.0.ToString("N2", BExApiSession.OriginalCultureInfo))
         AssertRows("2: P100 | Laptop 14 | 4550 | 45" & vbLf & "3: Overall Result |  | 6830 | 171", lRows)
+    End Sub
+
+    <Fact>
+    Public Sub CreateCondition_NamesEachOperatorByItsText()
+        Open("ZSALES_Q01")
+        Dim lMenu As String = Perform("rightclick C3")
+        Assert.Contains("| Revenue Deviation from Average (%) 10 | Revenue Deviation from Average (% of Standard Deviation) 10 | Revenue Above Average (%) 10 | Revenue Below Average (%) 10 |", lMenu)
+        Dim lForm As String = Perform("choose Create Condition/Using Dialog Box", "rightclick C3", "form", "press cmdCancel")
+        Assert.Contains("[=, <>, <, <=, >, >=, Between (Including Limits), Not Between,", lForm)
     End Sub
 
     <Fact>
