@@ -144,12 +144,14 @@ Public Class RefreshTests
     End Sub
 
     <Fact>
-    Public Sub ConvertToFormula_FillsTheGridThroughTheWorksheetFunctions()
+    Public Sub ConvertToFormula_FillsTheGridThroughTheWorksheetFunctions_AlsoAfterAVariableChange()
         Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             Dim lSheet As String = lUser.Print()
             lUser.Perform("choose Convert to Formula", "rightclick B2")
             Assert.Equal("X", BExExcelItem.CopyTo(lUser.Workbook.Items("GRID_1").Serialize).Item("FORMULA"))
             Assert.Equal(lSheet, lUser.Print())
+            lUser.Perform("menu BEx Analyzer/Change Variable Values", "fill lstSelections EQ 2024", "press btnRemove", "fill txtLow 2023", "press btnOk")
+            Assert.Contains("2: DE | 1500 | 900", lUser.Print())
         End Using
     End Sub
 
