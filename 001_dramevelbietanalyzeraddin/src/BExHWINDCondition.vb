@@ -618,7 +618,8 @@ Public Class BExHWINDCondition
         If Not iFactor.Member2 Is Nothing Then
             cmbStructure2.SelectedValue = iFactor.Member2.ElementUID
         End If
-        cmbOperator.SelectedValue = iFactor.Operator
+        ' An enum column keeps its values as Integer under Mono, so the operator is looked up as one.
+        cmbOperator.SelectedValue = CInt(iFactor.Operator)
         Dim lNumOfDecimals As Integer = FactorDecimals(iFactor)
         DoubleStringToDoubleExternal(iFactor.Low, lNumOfDecimals, tbxValue1.Text)
         If iFactor.Operator = BExFactor.BExFactorOperator.Group Or iFactor.Operator = BExFactor.BExFactorOperator.Range Then

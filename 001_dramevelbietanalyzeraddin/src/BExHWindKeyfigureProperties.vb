@@ -328,8 +328,9 @@ Friend NotInheritable Class BExHWindKeyfigureProperties
         drdnCalculateSingleValues.ValueMember = cColumnName
         drdnCalculateSingleValues.DisplayMember = cColumnText
         ' SelectedValue works only after ValueMember is set, so these assignments must stay
-        ' after the binding lines.
-        drdnCalculateSingleValues.SelectedValue = pCell.PerCentLevel
+        ' after the binding lines. An enum column keeps its values as Integer under Mono, so each
+        ' value is looked up as one.
+        drdnCalculateSingleValues.SelectedValue = CInt(pCell.PerCentLevel)
         cbxAlsoApplyToResults.Checked = pCell.ApplyToResults
         cbxCumulated.Checked = pCell.Cumulate
 
@@ -415,7 +416,7 @@ Friend NotInheritable Class BExHWindKeyfigureProperties
         drdnCalculateResults.DataSource = wtblCombox
         drdnCalculateResults.ValueMember = cColumnName
         drdnCalculateResults.DisplayMember = cColumnText
-        drdnCalculateResults.SelectedValue = pCell.LocalAggregation
+        drdnCalculateResults.SelectedValue = CInt(pCell.LocalAggregation)
 
         wtblCombox = New DataTable
 
@@ -441,7 +442,7 @@ Friend NotInheritable Class BExHWindKeyfigureProperties
         drdnCalculationAxis.ValueMember = cColumnName
         drdnCalculationAxis.DisplayMember = cColumnText
 
-        drdnCalculationAxis.SelectedValue = pCell.DirectionForCalculation
+        drdnCalculationAxis.SelectedValue = CInt(pCell.DirectionForCalculation)
     End Sub
 
     ''' <summary>

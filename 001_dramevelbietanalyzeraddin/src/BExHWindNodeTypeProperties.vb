@@ -153,8 +153,9 @@ Friend NotInheritable Class BExHWindNodeTypeProperties
         Me.drdnPresentation.DisplayMember = Me.cColumnText
 
         ' Without text support only the Key entry exists, so a stored text presentation finds no
-        ' matching entry here.
-        Me.drdnPresentation.SelectedValue = CType(iDataRow.Item("Presentation"), BExAttribute.BExPresentation)
+        ' matching entry here. An enum column keeps its values as Integer under Mono, so the value is
+        ' looked up as one.
+        Me.drdnPresentation.SelectedValue = CInt(iDataRow.Item("Presentation"))
     End Sub
 
     'Textarten dem DataRow des Nodes zuordnen

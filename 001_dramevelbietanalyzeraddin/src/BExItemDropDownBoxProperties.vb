@@ -397,12 +397,11 @@ Public Class BExItemDropDownBoxProperties
         lRow.Item("Text") = BExAddInTexts.TextAndKey
         lPresentationTable.Rows.Add(lRow)
 
-        ' The list is rebuilt on every call, and then the stored value is selected. If
-        ' SelectedValue is Nothing, CInt gives 0 for the comparison. The rows are added in the
-        ' order Key, Text, KeyText, TextKey.
-        If Not CInt(Me.drdnPresentation.SelectedValue) = iPresentation Then
-            Me.drdnPresentation.SelectedValue = iPresentation
-        End If
+        ' The list is rebuilt on every call, and then the stored value is selected; under Mono the
+        ' new rows leave the list without a selection, so it is set each time. The rows are added
+        ' in the order Key, Text, KeyText, TextKey. An enum column keeps its values as Integer under
+        ' Mono, so each value is looked up as one.
+        Me.drdnPresentation.SelectedValue = CInt(iPresentation)
     End Sub
 
     Private Sub SetReadMode(Optional ByVal iReadMode As BExDimension.BExDimensionReadMode = BExDimension.BExDimensionReadMode.Dimension)
@@ -426,9 +425,7 @@ Public Class BExItemDropDownBoxProperties
 
         ' The rows are added in the order Posted, Master, Dimension. The default argument selects
         ' Dimension.
-        If CInt(Me.drdnReadMode.SelectedValue) <> iReadMode Then
-            Me.drdnReadMode.SelectedValue = iReadMode
-        End If
+        Me.drdnReadMode.SelectedValue = CInt(iReadMode)
     End Sub
 
     Private Sub SetSelectedTabstrip()
@@ -509,9 +506,7 @@ Public Class BExItemDropDownBoxProperties
 
         ' The rows are added in the order Default, Long, Middle, Short. The default argument
         ' selects Default.
-        If CInt(Me.drdnTextType.SelectedValue) <> iTextType Then
-            Me.drdnTextType.SelectedValue = iTextType
-        End If
+        Me.drdnTextType.SelectedValue = CInt(iTextType)
     End Sub
 
     Private Sub SetToolTips()

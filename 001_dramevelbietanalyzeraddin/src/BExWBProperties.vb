@@ -644,7 +644,8 @@ Partial Public Class BExWBProperties
         drdnTransferMode.DisplayMember = cColumnText
         drdnTransferMode.ValueMember = cColumnName
         ' The match is made against the Name column, which holds the transfer mode value.
-        drdnTransferMode.SelectedValue = pApplication.Properties.TransferMode
+        ' An enum column keeps its values as Integer under Mono, so the value is looked up as one.
+        drdnTransferMode.SelectedValue = CInt(pApplication.Properties.TransferMode)
 
         cbxProtectWorkbook.Checked = pApplication.Properties.ProtectWB
         If cbxProtectWorkbook.Checked Then

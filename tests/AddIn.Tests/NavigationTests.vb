@@ -232,6 +232,31 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub EnumLists_ShowTheCurrentSetting_OkWithoutAChangeKeepsIt()
+        Open("ZSALES_Q01")
+        Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Calculations", "fill drdnCalculateSingleValues Rank Number", "press btnOkay")
+        Dim lRanked As String = Rows()
+        Dim lForm As String = Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Calculations", "form", "press btnOkay")
+        Assert.Contains("drdnCalculateSingleValues 'Rank Number'", lForm)
+        Assert.Contains("drdnCalculateResults '(Nothing Defined)'", lForm)
+        Assert.Contains("drdnCalculationAxis 'Use Default Direction'", lForm)
+        Assert.Equal(lRanked, Rows())
+        Perform("choose Create Condition/Using Dialog Box", "rightclick C3", "press lstviewConditionParameters New", "fill cmbStructure1 Revenue", "fill cmbOperator >",
+                "fill tbxValue1 1000", "press cmdTransfer")
+        Assert.Contains("cmbOperator '>'", Perform("press lstviewConditionParameters Edit", "form", "press cmdCancel"))
+        Perform("button BEx Design Toolbox Workbook Settings", "fill drdnTransferMode Ask Whether to Transfer Before Navigation", "press btnOk")
+        Perform("button BEx Design Toolbox Workbook Settings", "press btnOk")
+        Assert.Equal(BExApplication.BExTransferMode.Ask, pAt.Workbook.Properties.TransferMode)
+        Perform("button BEx Design Toolbox Design Mode", "select H1", "button BEx Design Toolbox Insert Dropdown Box", "fill drdnDataProviderName DP_1",
+                "fill tabCtrlProperties Selection", "fill drdnPresentation Key", "press OK")
+        Assert.Contains("drdnPresentation 'Key'", Perform("choose Properties...", "rightclick H1", "fill tabCtrlProperties Selection", "form", "press OK", "button BEx Design Toolbox Exit Design Mode"))
+        Open("ZSALES_Q02")
+        Assert.Contains("drdnPresentation 'Text'", Perform("choose Properties...", "rightclick A3", "fill tabCtrlProperties Hierarchy", "fill lbxNodeTypes Hierarchy node",
+                                                       "press lbxNodeTypes Properties", "form", "press btnOkay"))
+        Assert.Contains("no dialog is open", Perform("press btnOkay", "form"))
+    End Sub
+
+    <Fact>
     Public Sub KeyFigureProperties_ScalingFactor_DividesTheValues()
         Open("ZSALES_Q01")
         Assert.Contains("dialog 'Properties for Quantity' waits", Perform("choose Properties...", "rightclick D2"))
