@@ -50,6 +50,7 @@ Partial Class BExHWindAttrProperties
         '
         'btnOkay
         '
+        Me.btnOkay.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOkay.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnOkay.Location = New System.Drawing.Point(56, 168)
         Me.btnOkay.Name = "btnOkay"

@@ -253,6 +253,7 @@ Public Class NavigationTests
         Open("ZSALES_Q02")
         Assert.Contains("drdnPresentation 'Text'", Perform("choose Properties...", "rightclick A3", "fill tabCtrlProperties Hierarchy", "fill lbxNodeTypes Hierarchy node",
                                                        "press lbxNodeTypes Properties", "form", "press btnOkay"))
+        Perform("fill tabCtrlProperties Attributes", "fill lbxAttributePool Capital", "press lbxAttributePool Properties", "press btnOkay")
         Assert.Contains("no dialog is open", Perform("press btnOkay", "form"))
     End Sub
 
