@@ -293,10 +293,9 @@ Imports dramevel.bi.et.common
         lvDataRow("Text") = BExAddInTexts.DimensionTable
         lvDataTable.Rows.Add(lvDataRow)
 
-        ' With Option Strict Off, a SelectedValue of Nothing converts to 0 here.
-        If CType(drdnReadMode.SelectedValue, Integer) <> iReadMode Then
-            drdnReadMode.SelectedValue = iReadMode
-        End If
+        ' Under Mono the new rows leave the list without a selection, so the value is set each
+        ' time. An enum column keeps its values as Integer under Mono, so it is looked up as one.
+        drdnReadMode.SelectedValue = CInt(iReadMode)
     End Sub
 
     Private Sub SetSelectedTabstrip()

@@ -380,11 +380,9 @@ Public Class BExItemFilterProperties
         lDataRow("Text") = BExAddInTexts.TextAndKey
         ldt.Rows.Add(lDataRow)
 
-        ' The value is only assigned when it differs, so the current selection is not reset
-        ' needlessly.
-        If CType(Me.drdnPresentation.SelectedValue, Integer) <> CInt(iPresentation) Then
-            Me.drdnPresentation.SelectedValue = iPresentation
-        End If
+        ' Under Mono the new rows leave the list without a selection, so the value is set each
+        ' time. An enum column keeps its values as Integer under Mono, so it is looked up as one.
+        Me.drdnPresentation.SelectedValue = CInt(iPresentation)
 
 
     End Sub

@@ -379,10 +379,9 @@ Imports dramevel.bi.et.common
         lRow("Text") = BExAddInTexts.DimensionTable
         lTable.Rows.Add(lRow)
 
-        ' SelectedValue is assigned only when it differs from the requested mode.
-        If Not CType(drdnReadMode.SelectedValue, BExDimension.BExDimensionReadMode) = iReadMode Then
-            drdnReadMode.SelectedValue = iReadMode
-        End If
+        ' Under Mono the new rows leave the list without a selection, so the value is set each
+        ' time. An enum column keeps its values as Integer under Mono, so it is looked up as one.
+        drdnReadMode.SelectedValue = CInt(iReadMode)
 
 
     End Sub

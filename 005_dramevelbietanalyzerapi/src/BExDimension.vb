@@ -88,13 +88,13 @@ Public Class BExDimension
         [Default] = 0
         D = 0
         Dimension = 0
-        Posted = 0
         Masterdata = 1
         MasterdataTable = 1
         Master = 1
         M = 1
         Result = 2
         Q = 2
+        Posted = 2
     End Enum
 
     Public Enum BExActiveSelection

@@ -83,6 +83,17 @@ Public Class DesignTests
     End Sub
 
     <Fact>
+    Public Sub ItemProperties_EnumLists_ShowTheStoredSetting()
+        InsertGrid("B2", "ZSALES_Q01")
+        For Each lItem() As String In {({"H2", "Checkbox Group", "drdnReadMode", "Posted Values"}), ({"K2", "Radio Button Group", "drdnReadMode", "Master Data"}),
+                                       ({"N2", "List of Filters", "drdnPresentation", "Key"})}
+            pAt.Perform("select " & lItem(0), "button BEx Design Toolbox Insert " & lItem(1), "fill drdnDataProviderName DP_1", "fill tabCtrlProperties Dimensions",
+                        "fill " & lItem(2) & " " & lItem(3), "press OK")
+            Assert.Contains(lItem(2) & " '" & lItem(3) & "'", pAt.Perform("choose Properties...", "rightclick " & lItem(0), "fill tabCtrlProperties Dimensions", "form", "press OK"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Delete_FromTheDesignContextMenu_RemovesTheItemAndItsShape()
         pAt.Perform("select B2", "button BEx Design Toolbox Insert Text", "press OK")
         pAt.Perform("choose Delete Design Item", "rightclick B2")
