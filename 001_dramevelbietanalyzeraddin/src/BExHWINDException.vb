@@ -983,8 +983,10 @@ Public Class BExHWINDException
     Private Sub SetExcTerm(ByRef iExcTerm As BExExceptionTerm)
         ' Set the operator before the values. Setting it raises OperatorSelectionChange, which
         ' clears tbxValue2 for single-value operators and would wipe a value written earlier.
+        ' An enum column keeps its values as Integer under Mono, so each operator (also in
+        ' SetCharRestriction) is looked up as one.
         cmbAlertLevel.SelectedValue = iExcTerm.AlertLevel
-        cmbOperator.SelectedValue = iExcTerm.Operator
+        cmbOperator.SelectedValue = CInt(iExcTerm.Operator)
         Dim pDecimals As Integer = FactorDecimals()
         ' tbxValue1.Text is passed ByRef, so VB writes the result back into the property after the
         ' call. If the stored Low cannot be parsed, the text written back is the same as before.
@@ -1012,7 +1014,7 @@ Public Class BExHWINDException
 
     Private Sub SetCharRestriction(ByRef iCharRestriction As BExCharacteristicRestriction)
         cmbChararacteristic.SelectedValue = iCharRestriction.Iobjnm
-        cmbOperatorCellRest.SelectedValue = iCharRestriction.Operator
+        cmbOperatorCellRest.SelectedValue = CInt(iCharRestriction.Operator)
         ' The value text is set last, because setting the operator raises
         ' cmbOperatorCellRest_SelectedIndexChanged, which clears the box for operators other than
         ' FixedValue and Level.

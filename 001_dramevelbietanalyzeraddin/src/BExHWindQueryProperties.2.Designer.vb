@@ -175,7 +175,9 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             drdnPresentationResultPositionRows.DisplayMember = cColumnText
             drdnPresentationResultPositionRows.DataSource = lDataTable
 
-            drdnPresentationResultPositionRows.SelectedValue = .ResultPositionRows
+            ' An enum column keeps its values as Integer under Mono, so each value in these lists is
+            ' looked up as one.
+            drdnPresentationResultPositionRows.SelectedValue = CInt(.ResultPositionRows)
 
 
             'DisplayResultPositionColumns
@@ -198,7 +200,7 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             drdnPresentationResultPositionColumns.DisplayMember = cColumnText
             drdnPresentationResultPositionColumns.DataSource = lDataTable
 
-            drdnPresentationResultPositionColumns.SelectedValue = .ResultPositionColumns
+            drdnPresentationResultPositionColumns.SelectedValue = CInt(.ResultPositionColumns)
 
 
             'DisplayOfSigns
@@ -231,7 +233,7 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             drdnPresentationDisplayOfSigns.DisplayMember = cColumnText
             drdnPresentationDisplayOfSigns.DataSource = lDataTable
 
-            drdnPresentationDisplayOfSigns.SelectedValue = .SignPresentation
+            drdnPresentationDisplayOfSigns.SelectedValue = CInt(.SignPresentation)
 
 
             'DisplayOfZeros
@@ -264,7 +266,7 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             drdnPresentationDisplayOfZeros.DisplayMember = cColumnText
             drdnPresentationDisplayOfZeros.DataSource = lDataTable
 
-            drdnPresentationDisplayOfZeros.SelectedValue = .ZeroPresentation
+            drdnPresentationDisplayOfZeros.SelectedValue = CInt(.ZeroPresentation)
 
             If .ZeroPresentation <> dramevel.bi.et.analyzer.api.BExProperties.BExZeroPresentation.DisplayAs Then tbxPresentationShowZeroAs.Enabled = False
             tbxPresentationShowZeroAs.Text = .ZeroText
@@ -333,7 +335,7 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             drdnZeroSuppression.DisplayMember = cColumnText
             drdnZeroSuppression.DataSource = lDataTable
 
-            drdnZeroSuppression.SelectedValue = .Properties.ZeroSuppression
+            drdnZeroSuppression.SelectedValue = CInt(.Properties.ZeroSuppression)
 
 
             'Rows

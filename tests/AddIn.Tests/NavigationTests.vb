@@ -244,6 +244,20 @@ Public Class NavigationTests
         Perform("choose Create Condition/Using Dialog Box", "rightclick C3", "press lstviewConditionParameters New", "fill cmbStructure1 Revenue", "fill cmbOperator >",
                 "fill tbxValue1 1000", "press cmdTransfer")
         Assert.Contains("cmbOperator '>'", Perform("press lstviewConditionParameters Edit", "form", "press cmdCancel"))
+        Dim lException As String = Perform("choose Query Properties...", "rightclick C2", "fill tabCtrlProperties Exceptions", "press lbxExceptions Create",
+                "press lstviewExceptionParameters New", "fill cmbAlertLevel Exception Bad 9", "fill cmbOperator Between (Excluding Limits)", "fill tbxValue1 1", "fill tbxValue2 2",
+                "press cmdTransfer", "press lstviewExceptionParameters Edit", "form", "fill tbctrlExceptionProperties Cell Restriction", "press lstviewExceptionParametersCellRest New",
+                "fill cmbChararacteristic Country", "fill cmbOperatorCellRest Fixed Value", "fill tbxValueCellRest DE", "press cmdTransferCellRest",
+                "press lstviewExceptionParametersCellRest Edit", "form", "press cmdCancel", "press btnCancel")
+        Assert.Contains("cmbOperator 'Between (Excluding Limits)'", lException)
+        Assert.Contains("cmbOperatorCellRest 'Fixed Value'", lException)
+        Perform("choose Query Properties...", "rightclick C2", "fill tabCtrlProperties Presentation Options", "fill drdnPresentationResultPositionColumns Top",
+                "fill drdnPresentationDisplayOfZeros Do not Display", "fill tabCtrlProperties Zero Suppression", "fill drdnZeroSuppression Active", "press btnOkay")
+        Dim lQuery As String = Perform("choose Query Properties...", "rightclick C2", "fill tabCtrlProperties Presentation Options", "form",
+                                       "fill tabCtrlProperties Zero Suppression", "form", "press btnOkay")
+        For Each lSetting As String In {"Rows 'Right'", "Columns 'Top'", "Signs 'Default'", "Zeros 'Do not Display'", "drdnZeroSuppression 'Active'"}
+            Assert.Contains(lSetting, lQuery)
+        Next
         Perform("button BEx Design Toolbox Workbook Settings", "fill drdnTransferMode Ask Whether to Transfer Before Navigation", "press btnOk")
         Perform("button BEx Design Toolbox Workbook Settings", "press btnOk")
         Assert.Equal(BExApplication.BExTransferMode.Ask, pAt.Workbook.Properties.TransferMode)
