@@ -58,9 +58,16 @@ namespace BwServer
         private static Workbook Find(NetRequest request)
         {
             Workbook workbook = Find(request["WORKBOOK_ID"]);
-            if (workbook != null && File.Exists(FilePath(workbook.Id, request.Destination.User)))
-                workbook.Size = new FileInfo(FilePath(workbook.Id, request.Destination.User)).Length.ToString(CultureInfo.InvariantCulture);
+            string personal = PersonalCopy(workbook, request);
+            if (personal != null) workbook.Size = new FileInfo(personal).Length.ToString(CultureInfo.InvariantCulture);
             return workbook;
+        }
+
+        // The caller's personalized copy of the workbook; null when it has none.
+        private static string PersonalCopy(Workbook workbook, NetRequest request)
+        {
+            string path = workbook == null ? null : FilePath(workbook.Id, request.Destination.User);
+            return File.Exists(path) ? path : null;
         }
 
         private static string FilePath(string id, string user = null)
@@ -131,7 +138,7 @@ namespace BwServer
         private static string Open(NetRequest request)
         {
             Workbook workbook = Find(request["WORKBOOK_ID"]);
-            string path = workbook == null ? null : File.Exists(FilePath(workbook.Id, request.Destination.User)) ? FilePath(workbook.Id, request.Destination.User) : FilePath(workbook.Id);
+            string path = workbook == null ? null : PersonalCopy(workbook, request) ?? FilePath(workbook.Id);
             request.Binary = path != null && File.Exists(path) ? File.ReadAllBytes(path) : new byte[0];
             return workbook == null ? "" : workbook.Revision.ToString(CultureInfo.InvariantCulture);
         }
