@@ -79,9 +79,9 @@ Public Class BExDimension
         [LONG] = 3
         LongText = 3
         Long_Text = 3
-        text = 5
-        textTechnicalname = 6
-        technicalnameText = 7
+        text = 1
+        textTechnicalname = 2
+        technicalnameText = 3
     End Enum
 
     Public Enum BExDimensionReadMode
@@ -445,8 +445,18 @@ Public Class BExDimension
         End Get
     End Property
 
+    ''' <summary>
+    ''' A presentation that folds a text type in (5-7 Text, 8-10 Key, 12-14 Key and Text, each with
+    ''' Short, Medium, Long text) sets that presentation and text type; any other the default text type.
+    ''' </summary>
     Public Sub SetPresentation(ByVal iPresentation As BExDimensionPresentation)
-        pPresentation = iPresentation
+        Dim lValue As Integer = iPresentation
+        Select Case lValue
+            Case 5 To 7 : pPresentation = BExDimensionPresentation.TEXT : pTextType = CType(lValue - 4, BExDimensionTextType)
+            Case 8 To 10 : pPresentation = BExDimensionPresentation.KEY : pTextType = CType(lValue - 7, BExDimensionTextType)
+            Case 12 To 14 : pPresentation = BExDimensionPresentation.KEY_TEXT : pTextType = CType(lValue - 11, BExDimensionTextType)
+            Case Else : pPresentation = iPresentation : pTextType = BExDimensionTextType.DEFAULT
+        End Select
         pRequest.Invalidate()
     End Sub
 

@@ -6,6 +6,7 @@ Public Class BExNodeType
     Private pText As String
     Private pPresentation As BExDimension.BExDimensionPresentation = BExDimension.BExDimensionPresentation.TEXT
     Private pTextType As BExDimension.BExDimensionTextType = BExDimension.BExDimensionTextType.DEFAULT
+    Private pHasOwnPresentation As Boolean
 
     Friend Sub New(ByVal iDimension As BExDimension, ByVal iName As String, ByVal iText As String)
         pDimension = iDimension
@@ -61,9 +62,17 @@ Public Class BExNodeType
         End Get
     End Property
 
+    ''' <summary>Set once SetPresentation is called: from then on the nodes of this type show as it says, no longer as the characteristic does.</summary>
+    Friend ReadOnly Property HasOwnPresentation As Boolean
+        Get
+            Return pHasOwnPresentation
+        End Get
+    End Property
+
     Public Sub SetPresentation(ByVal iPresentation As BExDimension.BExDimensionPresentation, ByVal iTextType As BExDimension.BExDimensionTextType)
         pPresentation = iPresentation
         pTextType = iTextType
+        pHasOwnPresentation = True
         pDimension.Request.Invalidate()
     End Sub
 

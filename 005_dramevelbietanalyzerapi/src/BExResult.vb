@@ -414,6 +414,8 @@ Public Class BExResult
         Public Part As String
         Public Attribute As BExAttribute
         Public First As Boolean
+        Public Index As Integer
+        Public Count As Integer
         Public Presentation As BExGrid.BExPresentation
     End Class
 
@@ -424,7 +426,7 @@ Public Class BExResult
             Dim lParts As List(Of String) = If(lDimension.IsStructure, New List(Of String) From {"T"}, BExDimension.Parts(lDimension.Presentation))
             Dim lPresentation As BExGrid.BExPresentation = If(lParts.Count > 1, BExGrid.BExPresentation.Both, If(lParts(0) = "K", BExGrid.BExPresentation.KEY, BExGrid.BExPresentation.TEXT))
             For lPart As Integer = 0 To lParts.Count - 1
-                lLines.Add(New LeadLine With {.DimensionIndex = lIndex, .Part = lParts(lPart), .First = (lPart = 0), .Presentation = lPresentation})
+                lLines.Add(New LeadLine With {.DimensionIndex = lIndex, .Part = lParts(lPart), .First = (lPart = 0), .Index = lPart, .Count = lParts.Count, .Presentation = lPresentation})
             Next
             If iWithAttributes AndAlso Not lDimension.IsStructure Then
                 For Each lAttribute As BExAttribute In lDimension.Attributes.Where(Function(a) a.Visible).OrderBy(Function(a) a.Position)
@@ -518,6 +520,20 @@ Public Class BExResult
         pFormats.Add("SAPBEXchaText", "", "T", iX, iY)
     End Sub
 
+    ''' <summary>
+    ''' A hierarchy node's lead cell when its node type has a presentation of its own: the node type's
+    ''' parts fill the characteristic's lead lines in order, the last line takes the rest.
+    ''' </summary>
+    Private Shared Function NodeTypeText(ByVal iDimension As BExDimension, ByVal iKey As String, ByVal iLine As LeadLine, ByVal iText As String) As String
+        Dim lNode As BExHierarchy.Node = iDimension.CurrentHierarchy.Find(iKey)
+        Dim lNodeType As BExNodeType = If(lNode Is Nothing, Nothing, iDimension.NodeTypes.Item(lNode.Iobjnm))
+        If lNodeType Is Nothing OrElse Not lNodeType.HasOwnPresentation Then Return iText
+        Dim lText As String = If(lNode.Iobjnm = BExHierarchy.cTextNode, lNode.Text, iDimension.CharacteristicMembers.Text(iKey, lNodeType.TextType))
+        Dim lParts As List(Of String) = BExDimension.Parts(lNodeType.Presentation).Select(Function(p) If(p = "K", iKey, lText)).ToList
+        If iLine.Index >= lParts.Count Then Return ""
+        Return If(iLine.Index < iLine.Count - 1, lParts(iLine.Index), String.Join(" ", lParts.Skip(iLine.Index)))
+    End Function
+
     ''' <summary>A lead cell of a row or column tuple for one lead line.</summary>
     Private Sub SetHeader(ByVal iX As Integer, ByVal iY As Integer, ByVal iLine As LeadLine, ByVal iDimensions As List(Of BExDimension), ByVal iTuple As BExTuple, ByVal iPrevious As BExTuple, ByVal iAxis As BExDimension.BExAxis)
         Dim lIndex As Integer = iLine.DimensionIndex
@@ -541,6 +557,7 @@ Public Class BExResult
             Case "A" : lText = lDimension.CharacteristicMembers.AttributeValue(lKey, iLine.Attribute.AttributeName)
             Case Else : lText = lDimension.ValueText(lKey)
         End Select
+        If iLine.Part <> "A" AndAlso iTuple.Levels(lIndex) > 0 Then lText = NodeTypeText(lDimension, lKey, iLine, lText)
         pGrid.Values(iX, iY) = If(lRepeated, "", lText)
         Dim lStyle As String = If(iLine.Part = "A", "SAPBEXstdItemX", "SAPBEXstdItem")
         If lDimension.IsStructure Then

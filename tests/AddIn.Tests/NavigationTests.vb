@@ -232,6 +232,29 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub CharacteristicProperties_TextType_ShowsThatText_TheDialogReopensWithIt()
+        Open("ZSALES_Q01")
+        Perform("choose Properties...", "rightclick A1", "fill drdnPresentation Text", "fill drdnTextType Long Text", "press btnOkay")
+        AssertRows("2: Laptop 14 inch | 4550 | 45", Rows())
+        Dim lForm As String = Perform("choose Properties...", "rightclick A1", "form", "fill drdnPresentation Key and Text", "fill drdnTextType Short Text", "press btnOkay")
+        Assert.Contains("drdnPresentation 'Text'", lForm)
+        Assert.Contains("drdnTextType 'Long Text'", lForm)
+        AssertRows("2: P100 | Laptop | 4550 | 45", Rows())
+    End Sub
+
+    <Fact>
+    Public Sub NodeTypeProperties_ShowTheNodesOfThatType_AsTheNodeTypeSays()
+        Open("ZSALES_Q02")
+        Perform("choose Expand to Level/Level 3", "rightclick A3")
+        Perform("choose Properties...", "rightclick A5", "fill tabCtrlProperties Hierarchy", "fill lbxNodeTypes Hierarchy node", "press lbxNodeTypes Properties",
+                "fill drdnPresentation Key", "press btnOkay", "fill lbxNodeTypes Country", "press lbxNodeTypes Properties", "fill drdnPresentation Key and Text",
+                "fill drdnText Long Text", "press btnOkay", "press btnOkay")
+        Dim lRows As String = Rows()
+        AssertRows("4: EUROPE | 3490 |", lRows)
+        AssertRows("5: DE Federal Republic of Germany | 1500 |", lRows)
+    End Sub
+
+    <Fact>
     Public Sub EnumLists_ShowTheCurrentSetting_OkWithoutAChangeKeepsIt()
         Open("ZSALES_Q01")
         Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Calculations", "fill drdnCalculateSingleValues Rank Number", "press btnOkay")

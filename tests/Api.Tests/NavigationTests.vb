@@ -171,6 +171,17 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub NodeTypes_TheirPresentationFillsTheCharacteristicsLeadColumns()
+        Dim lDataProvider As BExDataProvider = Open("ZSALES_Q02")
+        Dim lCountry As BExDimension = lDataProvider.Request.Dimensions("ZCOUNTRY")
+        lCountry.SetPresentation(BExDimension.BExDimensionPresentation.KEY_TEXT)
+        lCountry.SetDrillState("EUROPE", "E")
+        lCountry.NodeTypes.Item("0HIER_NODE").SetPresentation(BExDimension.BExDimensionPresentation.TEXT_KEY, BExDimension.BExDimensionTextType.DEFAULT)
+        lCountry.NodeTypes.Item("ZCOUNTRY").SetPresentation(BExDimension.BExDimensionPresentation.KEY, BExDimension.BExDimensionTextType.DEFAULT)
+        Assert.Equal({"World|WORLD", "Europe|EUROPE", "DE|", "FR|"}, Rows(lDataProvider).Skip(2).Take(4).Select(Function(r) String.Join("|", r.Split("|"c).Take(2))))
+    End Sub
+
+    <Fact>
     Public Sub ResultsRows_SuppressedPerCharacteristic()
         Dim lDataProvider As BExDataProvider = Open("ZSALES_Q03")
         Assert.Equal(1 + 2 * 6 + 1, lDataProvider.Result.Grid.Rows)
