@@ -464,6 +464,8 @@ Public Class BExItemDropDownBoxProperties
         'First: dimensions
         If (drdnDimension.DataSource IsNot Nothing) Then
             Dim lTable As DataTable = DirectCast(drdnDimension.DataSource, DataTable)
+            ' AcceptChanges resets the bound list under Mono, so the selection is kept and set again.
+            Dim lDimensionIndex As Integer = drdnDimension.SelectedIndex
 
             If ((lTable IsNot Nothing) AndAlso (lTable.Rows IsNot Nothing)) Then
                 For Each lRow As DataRow In lTable.Rows
@@ -474,6 +476,7 @@ Public Class BExItemDropDownBoxProperties
                 Next
             End If
             lTable.AcceptChanges()
+            drdnDimension.SelectedIndex = lDimensionIndex
         End If
 
 

@@ -86,6 +86,13 @@ Public Class ItemsTests
     End Sub
 
     <Fact>
+    Public Sub DropdownBox_ReopenedProperties_ShowTheChosenDimension()
+        Insert("ZSALES_Q01", "Dropdown Box", "fill tabCtrlProperties Selection", "fill drdnDimension Calendar Year")
+        Assert.Contains("drdnDimension 'Calendar Year'", AtExcel.Perform("button BEx Design Toolbox Design Mode", "choose Properties...", "rightclick H2",
+                                                                        "fill tabCtrlProperties Selection", "form", "press OK"))
+    End Sub
+
+    <Fact>
     Public Sub CheckboxGroup_SubmitFiltersTheCheckedValues_ClearRemovesTheFilter()
         Dim lSheet As String = Insert("ZSALES_Q01", "Checkbox Group", "fill tabCtrlProperties Target Data Provider", "fill listDataProviders DP_1 on")
         lSheet = AtExcel.Perform("click " & Shape(lSheet, "Laptop 14"), "click " & Shape(lSheet, "Keyboard"), "click " & Shape(lSheet, "Submit"), "print")
