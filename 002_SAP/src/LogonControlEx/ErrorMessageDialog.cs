@@ -88,10 +88,14 @@ namespace SAP.LogonControlEx
             butDetails.Visible = true;
 
             // Text that is still 80 characters or longer after splitting (one long line) is never
-            // put in the label; it stays visible only if it was moved to details.
+            // put in the label; it is moved to the start of the details instead.
             if (m_strText.Length < 80)
             {
                 lblErrorText.Text = m_strText.Replace("\n", "\r\n");
+            }
+            else
+            {
+                m_strTextDetails = m_strText + "\n" + m_strTextDetails;
             }
 
             butOk.Focus();
