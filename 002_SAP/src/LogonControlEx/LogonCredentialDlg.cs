@@ -596,7 +596,14 @@ namespace SAP.LogonControlEx
             nAutoLogon = logonWrapObj.AutoLogon;
             // AutoLogon must stay at or below 2,147,483 seconds. Above that, the int product
             // overflows and the Timer constructor rejects the interval.
+            if (aTimer != null)
+            {
+                aTimer.Stop();
+                aTimer.Elapsed -= OnTimedEvent;
+                aTimer.Dispose();
+            }
             aTimer = new System.Timers.Timer(logonWrapObj.AutoLogon * 1000);
+            aTimer.AutoReset = false;
             aTimer.Elapsed += OnTimedEvent;
             aTimer.Enabled = true;
             lblAutoLogon.Visible = true;
