@@ -351,7 +351,7 @@ namespace SAP.LogonControlEx
                     // A trace level of 0 or below adds no TRACE key.
                     if (iTraceLevel > 0)
                     {
-                        rfcConfigParam.Add("TRACE", iTraceLevel.ToString());
+                        AddConfigParams("TRACE", iTraceLevel.ToString(), ref rfcConfigParam);
                     }
                     TraceLog.Instance.WriteLog("Logon: RfcConfigParams" + strMessageServer);
                     TraceLog.Instance.WriteLog("Logon: RfcConfigParams" + strInst);
