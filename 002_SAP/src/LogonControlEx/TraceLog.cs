@@ -52,7 +52,8 @@ namespace SAP.LogonControlEx
                 return true;
             }
 
-            if (Convert.ToInt32(Environment.GetEnvironmentVariable(strWDTLOGTRACE)) > 0) // set for tracing
+            int nTraceLevel;
+            if (int.TryParse(Environment.GetEnvironmentVariable(strWDTLOGTRACE), out nTraceLevel) && nTraceLevel > 0) // set for tracing
             {
                 strLogDirPath = Environment.GetEnvironmentVariable(strWDTLOGDIR);
                 // A missing or nonexistent trace directory falls back to TMP, and that directory
