@@ -537,13 +537,13 @@ namespace SAP.LogonControlEx
         {
             bool isEnabled = true;
             // RFC_TRACE is read from the process environment. A numeric value of 1 or more leaves
-            // the Password button as it is and returns false. The value must be numeric: for
-            // example "on" makes Convert.ToInt32 throw FormatException out of this method and out
-            // of the TextChanged handlers that call it.
+            // the Password button as it is and returns false; a value that is not a number counts
+            // as no trace.
             string rfcTrace = Environment.GetEnvironmentVariable("RFC_TRACE");
             if (rfcTrace != null && (rfcTrace.Length) > 0)
             {
-                if (Convert.ToInt32(rfcTrace) >= 1)
+                int nTraceLevel;
+                if (int.TryParse(rfcTrace, out nTraceLevel) && nTraceLevel >= 1)
                 {
                     isEnabled = false;
                 }
