@@ -54,16 +54,27 @@ namespace LogonControlEx.Tests
         public void InteractiveLogonWithTheSystemListAndTypedCredentials()
         {
             var p = new RfcConfigParameters();
-            using (var dialogs = new Dialogs(f =>
+            // trace variables that are not numbers trace nothing
+            Environment.SetEnvironmentVariable("WDTLOG_TRACE", "on");
+            Environment.SetEnvironmentVariable("RFC_TRACE", "on");
+            try
             {
-                if (f.Name == "SystemList") f.AcceptButton.PerformClick();
-                if (f.Name == "LogonCredentialDlg") Logon(f, "DEMO", "welcome");
-            }))
+                using (var dialogs = new Dialogs(f =>
+                {
+                    if (f.Name == "SystemList") f.AcceptButton.PerformClick();
+                    if (f.Name == "LogonCredentialDlg") Logon(f, "DEMO", "welcome");
+                }))
+                {
+                    RfcDestination destination = new LogonControlExImpl().Logon(0, ref p, false);
+                    Assert.Equal("DEMO", destination.User);
+                    Assert.Equal("BWD", destination.SystemID);
+                    Assert.Equal(2, dialogs.Seen.Count);
+                }
+            }
+            finally
             {
-                RfcDestination destination = new LogonControlExImpl().Logon(0, ref p, false);
-                Assert.Equal("DEMO", destination.User);
-                Assert.Equal("BWD", destination.SystemID);
-                Assert.Equal(2, dialogs.Seen.Count);
+                Environment.SetEnvironmentVariable("WDTLOG_TRACE", null);
+                Environment.SetEnvironmentVariable("RFC_TRACE", null);
             }
         }
 

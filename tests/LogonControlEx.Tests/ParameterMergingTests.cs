@@ -40,6 +40,10 @@ namespace LogonControlEx.Tests
             Assert.Equal("true", p["ABAP_DEBUG"]);
             Assert.Equal("2", p["TRACE"]);
             Assert.False(p.ContainsKey("MSHOST"));
+            using (new Dialogs(f => f.Close()))
+            {
+                Assert.NotNull(new NCO3_Wrapper().Logon("001", "DEMO", "welcome", "JA", ref pad, ref p, false)); // the same parameters again
+            }
         }
 
         [Theory]
