@@ -153,7 +153,7 @@ namespace SAP.LogonControlEx
                             if (bExists)
                             {
                                 String strCmpvalue;
-                                strCmpvalue = (String)rfcConfigParam[PASSWD];
+                                strCmpvalue = rfcConfigParam[PASSWD];
                                 if (String.Compare(strPassword, strCmpvalue, false) != 0)
                                 {
                                     rfcConfigParam[PASSWD] = strPassword;
@@ -371,17 +371,17 @@ namespace SAP.LogonControlEx
             {
                 // Each handler shows the exception and returns null. No exception reaches the
                 // caller.
-                ErrorMessageDialog.DisplayError((Exception)rfcCommException);
+                ErrorMessageDialog.DisplayError(rfcCommException);
                 return null;
             }
             catch (SAP.Middleware.Connector.RfcLogonException rfcLogException)
             {
-                ErrorMessageDialog.DisplayError((Exception)rfcLogException);
+                ErrorMessageDialog.DisplayError(rfcLogException);
                 return null;
             }
             catch (SAP.Middleware.Connector.RfcAbapBaseException rfcBaseException)
             {
-                ErrorMessageDialog.DisplayError((Exception)rfcBaseException);
+                ErrorMessageDialog.DisplayError(rfcBaseException);
                 return null;
             }
             catch (Exception exception)
