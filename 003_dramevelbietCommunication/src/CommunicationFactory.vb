@@ -1201,7 +1201,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RSR_XLS_RFC() As IRSR_XLS_RFC
         Get
-            If psRSR_XLS_RFC Is Nothing OrElse Not CBool(psRSR_XLS_RFC.SAPConnection Is psConnection) Then
+            If psRSR_XLS_RFC Is Nothing OrElse psRSR_XLS_RFC.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RRY1")
@@ -1235,7 +1235,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RSBOLAP_BICS_CONSUMER() As IRSBOLAP_BICS_CONSUMER
         Get
-            If psRSBOLAP_BICS_CONSUMER Is Nothing OrElse Not CBool(psRSBOLAP_BICS_CONSUMER.SAPConnection Is psConnection) Then
+            If psRSBOLAP_BICS_CONSUMER Is Nothing OrElse psRSBOLAP_BICS_CONSUMER.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RSBOLAP_BICS_CONSUMER")
@@ -1269,7 +1269,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RSBOLAP_BICS() As IRSBOLAP_BICS
         Get
-            If psRSBOLAP_BICS Is Nothing OrElse Not CBool(psRSBOLAP_BICS.SAPConnection Is psConnection) Then
+            If psRSBOLAP_BICS Is Nothing OrElse psRSBOLAP_BICS.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RSBOLAP_BICS_CONSUMER")
@@ -1302,7 +1302,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RS_BEX_REPORT_RFC() As IRS_BEX_REPORT_RFC
         Get
-            If psRS_BEX_REPORT_RFC Is Nothing OrElse Not CBool(psRS_BEX_REPORT_RFC.SAPConnection Is psConnection) Then
+            If psRS_BEX_REPORT_RFC Is Nothing OrElse psRS_BEX_REPORT_RFC.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RS_BEX_REPORT")
@@ -1336,7 +1336,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RS_MIME_BROWSER() As IRS_MIME_BROWSER_RFC
         Get
-            If psRS_MIME_BROWSER_RFC Is Nothing OrElse Not CBool(psRS_MIME_BROWSER_RFC.SAPConnection Is psConnection) Then
+            If psRS_MIME_BROWSER_RFC Is Nothing OrElse psRS_MIME_BROWSER_RFC.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RS_MIME_BROWSER")
@@ -1371,7 +1371,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RZX0() As IRZX0
         Get
-            If psRZX0 Is Nothing OrElse Not CBool(psRZX0.SAPConnection Is psConnection) Then
+            If psRZX0 Is Nothing OrElse psRZX0.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         ' A File proxy is not bound to psConnection. While its connection
@@ -1416,7 +1416,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RSOBJS_RFC_INTERFACE() As IRSOBJS_RFC_INTERFACE
         Get
-            If psRSOBJS_RFC_INTERFACE Is Nothing OrElse Not CBool(psRSOBJS_RFC_INTERFACE.SAPConnection Is psConnection) Then
+            If psRSOBJS_RFC_INTERFACE Is Nothing OrElse psRSOBJS_RFC_INTERFACE.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.RFC, BExCommunicationMethod.NCo3
                         If psRSOBJS_RFC_INTERFACE Is Nothing Then
@@ -1437,7 +1437,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Public Shared ReadOnly Property RRXWS() As IRRXWS
         Get
-            If psRRXWS Is Nothing OrElse Not CBool(psRRXWS.SAPConnection Is psConnection) Then
+            If psRRXWS Is Nothing OrElse psRRXWS.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RRXWS")
@@ -1470,7 +1470,7 @@ Public Class CommunicationFactory
 
     Public Shared ReadOnly Property RZX2() As IRZX2
         Get
-            If psRZX2 Is Nothing OrElse Not CBool(psRZX2.SAPConnection Is psConnection) Then
+            If psRZX2 Is Nothing OrElse psRZX2.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RZX2")
@@ -1502,7 +1502,7 @@ Public Class CommunicationFactory
 
     Public Shared ReadOnly Property RSWAD() As IRSWAD
         Get
-            If psRSWAD Is Nothing OrElse Not CBool(psRSWAD.SAPConnection Is psConnection) Then
+            If psRSWAD Is Nothing OrElse psRSWAD.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RSWAD")
@@ -1533,7 +1533,7 @@ Public Class CommunicationFactory
 
     Public Shared ReadOnly Property RSAH() As IRSAH
         Get
-            If psRSAH Is Nothing OrElse Not CBool(psRSAH.SAPConnection Is psConnection) Then
+            If psRSAH Is Nothing OrElse psRSAH.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RZX2")
@@ -1562,7 +1562,7 @@ Public Class CommunicationFactory
 
     Public Shared ReadOnly Property RSFEC() As IRSFEC
         Get
-            If psRSFECrfc Is Nothing OrElse Not CBool(psRSFECrfc.SAPConnection Is psConnection) Then
+            If psRSFECrfc Is Nothing OrElse psRSFECrfc.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
                     Case BExCommunicationMethod.File
                         Throw New ExceptionMethodNotSupported("File", "RSFECrfc")
@@ -1595,7 +1595,7 @@ Public Class CommunicationFactory
     ''' </summary>
     Friend Shared ReadOnly Property SUNI() As ISUNI
         Get
-            If psSUNI Is Nothing OrElse Not CBool(psSUNI.SAPConnection Is psConnection) Then
+            If psSUNI Is Nothing OrElse psSUNI.SAPConnection IsNot psConnection Then
                 Select Case psCommunicationMethod
 
                     Case BExCommunicationMethod.File
