@@ -87,7 +87,7 @@ Public Class BExTableServices
         Dim lTables As New Hashtable
         Dim lTableName As String = ""
         Dim lHTMLName As String = ""
-        For Each lDE As DictionaryEntry In CType(iCollection, System.Collections.ICollection) ' as Hashtable
+        For Each lDE As DictionaryEntry In iCollection ' as Hashtable
             lTables.Add(lDE.GetType.Name, lDE)
         Next
         ' An empty collection returns an empty string, not Nothing.
@@ -660,8 +660,7 @@ Public Class BExTableServices
     End Function
 
     Private Shared Function CheckCaller(ByVal iClass As System.Type, Optional ByVal iCheckSubclasses As Boolean = False, Optional ByVal iMethodName As String = "") As Boolean
-        Dim lReturn As Boolean = True
-        Return lReturn
+        Return True
     End Function
 
     Public Shared Sub SortBy(ByVal itTable As RZX0.RSZ_X_SELECTTable, ByVal iFieldName As String, ByVal iDirection As String)
