@@ -1,5 +1,5 @@
 ''' <summary>
-''' Building workbooks in design mode (jobs G1-G4, G7-G11, G13, G14): Excel (the stand-in)
+''' Building workbooks in design mode: Excel (the stand-in)
 ''' starts with the macro workbook, the user logs on, inserts items from the Design Toolbox and
 ''' answers their dialogs as the stand-in's action lines do; the sheet, the add-in's workbook
 ''' and the backend store are checked.

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The design items at run time (jobs H2-H11): Excel (the stand-in) starts with the macro workbook,
+''' The design items at run time: Excel (the stand-in) starts with the macro workbook,
 ''' the user logs on, inserts an analysis grid at B2 with DP_1 and an item at H2 on DP_1 from the
 ''' Design Toolbox, leaves design mode and clicks the item's controls and icons as the stand-in's
 ''' action lines do; the sheet (its `print`) and the engine are checked. Queries: ZSALES_Q01 (Product

@@ -1,7 +1,7 @@
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
-''' The add-in's life in Excel (jobs A1, A2, A3, A5, A11, I6, I9): Excel (the stand-in) starts with
+''' The add-in's life in Excel: Excel (the stand-in) starts with
 ''' the macro workbook, which loads the add-in; the user works the menu and its dialogs as the
 ''' action lines of the stand-in do; Excel quits at the end of each test.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
-''' Logon jobs (A4, A6, A7, A9, A10): the logon dialog, an initial password, a macro that logs on
+''' Logon jobs: the logon dialog, an initial password, a macro that logs on
 ''' and reads the connection, and the add-in's handlers for crashes and lost connections.
 ''' </summary>
 Public Class LogonJobsTests

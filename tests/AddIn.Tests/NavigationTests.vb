@@ -1,5 +1,5 @@
 ''' <summary>
-''' Navigation on the sheet (jobs E1-E28): Excel (the stand-in) starts with the macro workbook, the user
+''' Navigation on the sheet: Excel (the stand-in) starts with the macro workbook, the user
 ''' logs on, opens a query into a new workbook and navigates as the stand-in's action lines do: right-click
 ''' a cell and choose a context-menu entry, answer the dialogs, click, double-click, drag, type. The sheet
 ''' is checked against sums worked out by hand from stubs/bwserver/data/olap (ZSALES.facts.txt; the

@@ -1,7 +1,7 @@
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
-''' Planning on the input-ready query ZSALES_PLAN (jobs F1-F10): Excel (the stand-in) starts with the
+''' Planning on the input-ready query ZSALES_PLAN: Excel (the stand-in) starts with the
 ''' macro workbook, the user logs on, opens the query into a new workbook and types, transfers, saves
 ''' and resets plan values, adds new lines and defines planning buttons as the stand-in's action lines
 ''' do; the sheet, the data provider and the backend's plan store are checked. Revenue 2024 in the

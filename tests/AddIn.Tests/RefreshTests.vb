@@ -1,5 +1,5 @@
 ''' <summary>
-''' Refresh, variables and data access (jobs C1-C10; the 3.x drill state of D3/D4): Excel (the stand-in) starts with the macro
+''' Refresh, variables and data access (and the 3.x drill state): Excel (the stand-in) starts with the macro
 ''' workbook, the user logs on and opens a query (ZSALES_Q10: Country on the rows, Revenue and Cost,
 ''' the mandatory variable ZV_YEAR with the default 2024) and works the add-in's menus; a macro (a
 ''' workbook's, or of a program that drives Excel) calls the add-in on Excel's thread, as VBA does.

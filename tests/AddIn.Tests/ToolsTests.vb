@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports dramevel.bi.et.Communication
 
 ''' <summary>
-''' The tools, settings and support jobs (I1, I2, I4, I5, I7, I8, I10-I12, I14): the user works the
+''' The tools, settings and support jobs: the user works the
 ''' add-in's menu in Excel (the stand-in) and its dialogs as the action lines of the stand-in do.
 ''' </summary>
 Public Class ToolsTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The add-in's API for workbook macros (jobs D1-D8): a macro reaches the add-in's COM object
+''' The add-in's API for workbook macros: a macro reaches the add-in's COM object
 ''' through BExAnalyzer.xla!GetBEx and calls its public methods late-bound on Excel's thread, on the
 ''' query ZSALES_Q10 (its grid at A1:C5) with a navigation pane at E1 (Country, whose filter cell is F1).
 ''' </summary>

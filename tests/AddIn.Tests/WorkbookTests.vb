@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Opening, saving and closing workbooks (jobs B1-B14, B16, B17) and the analysis grid (H1): Excel
+''' Opening, saving and closing workbooks and the analysis grid: Excel
 ''' (the stand-in) starts with the macro workbook, the user logs on and works the menu, the toolbar
 ''' and the dialogs as the stand-in's action lines do; the sheet, the add-in's workbook and the
 ''' backend store are checked. The query ZSALES_Q01 (Sales by Product) shows Product | | Revenue |
