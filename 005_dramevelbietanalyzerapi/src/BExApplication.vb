@@ -166,7 +166,7 @@ Public Class BExApplication
 
     ''' <summary>A modal dialog (the selector, the query designer) starts: its time is measured apart.</summary>
     Public Shared Sub SendProcessDialogStartEvent(ByVal iDialog As Object)
-        psDialogName = CStr(iDialog.ToString)
+        psDialogName = iDialog.ToString
         psDialogStart = Now
     End Sub
 

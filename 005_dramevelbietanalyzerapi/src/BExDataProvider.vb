@@ -249,8 +249,8 @@ Public Class BExDataProvider
     ''' <summary>Replaces the assignment by the object chosen in the open dialog (query, view or InfoProvider).</summary>
     Public Sub ResetDataprovider(ByVal iQueryDescription As BExOpenSaveServices.OSObjectInformation, ByVal iCellLimit As Integer, ByVal iBits As String)
         pQueryDescription = iQueryDescription
-        Dim lName As String = CStr(iQueryDescription.ObjTechName)
-        Select Case CType(iQueryDescription.ObjType, dramevel.bi.et.common.BExObjects.BExObjectType)
+        Dim lName As String = iQueryDescription.ObjTechName
+        Select Case iQueryDescription.ObjType
             Case dramevel.bi.et.common.BExObjects.BExObjectType.QueryView
                 AssignView(lName)
             Case dramevel.bi.et.common.BExObjects.BExObjectType.InfoProvider, dramevel.bi.et.common.BExObjects.BExObjectType.BExOBJTYPE_INFOCUBE
