@@ -28,7 +28,7 @@ Public Class Names
         Dim lRefersTo As String
         If TypeOf RefersTo Is Range Then
             Dim lRange As Range = CType(RefersTo, Range)
-            lRefersTo = "='" & lRange.Worksheet.Name.Replace("'", "''") & "'!" & CStr(lRange.Address)
+            lRefersTo = "='" & lRange.Worksheet.Name.Replace("'", "''") & "'!" & lRange.Address
         ElseIf CStr(RefersTo).StartsWith("=") Then
             lRefersTo = CStr(RefersTo)
         Else

@@ -136,7 +136,7 @@ Public Class Worksheet
                 Dim lName As Name = pWorkbook.Names.Find(lPart.Trim())
                 If lName Is Nothing Then lName = pWorkbook.Names.Find(pName & "!" & lPart.Trim())
                 If lName Is Nothing Then Throw ExcelError.Com("Method 'Range' of object '_Worksheet' failed: " & lText)
-                lAreas.AddRange(CType(lName.RefersToRange, Range).AreaList)
+                lAreas.AddRange(lName.RefersToRange.AreaList)
             End If
         Next
         Return New Range(Me, lAreas)

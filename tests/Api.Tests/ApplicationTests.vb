@@ -141,7 +141,7 @@ Public Class ApplicationTests
         Dim lLines() As String = IO.File.ReadAllLines(lFile)
         Assert.StartsWith("<?xml", lLines(0))
         Assert.StartsWith("<PAGE", lLines(1))
-        Assert.Equal(40000, CType(BExApplication.DeSerializeApplication(String.Join("", lLines)).Items(0).Properties.Last.Value, String).Length)
+        Assert.Equal(40000, BExApplication.DeSerializeApplication(String.Join("", lLines)).Items(0).Properties.Last.Value.Length)
     End Sub
 
     <Fact>
