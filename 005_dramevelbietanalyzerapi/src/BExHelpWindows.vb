@@ -10,10 +10,10 @@ Imports dramevel.bi.et.selector.api
 Public Class BExHelpWindows
 
     ''' <summary>Saves the workbook under the key (empty: a new one) and text, for a role; True when it is saved.</summary>
-    Public Delegate Function SaveWorkbookCallback2(ByVal cWorkbookId As String, ByVal cWorkbookText As String, ByVal cRole As String) As Boolean
+    Public Delegate Function SaveWorkbookCallback(ByVal cWorkbookId As String, ByVal cWorkbookText As String, ByVal cRole As String) As Boolean
 
     ''' <summary>Saves the view under the name and text (iOverwrite: it exists and is replaced); True when it is saved.</summary>
-    Public Delegate Function SaveViewCallback2(ByVal iViewName As String, ByVal iText As String, ByVal iOverwrite As Boolean) As Boolean
+    Public Delegate Function SaveViewCallback(ByVal iViewName As String, ByVal iText As String, ByVal iOverwrite As Boolean) As Boolean
 
     Private Shared Function Open(ByVal iTypes As String, ByVal iTitle As String, Optional ByVal iView As OSFolderView = OSFolderView.eHistory) As OSOpenResult
         If Not CommunicationFactory.Connected Then Return Nothing
@@ -43,12 +43,12 @@ Public Class BExHelpWindows
     End Property
 
     ''' <summary>The save dialog for the workbook (iName: its description); iSave saves it. cNewName: the description it was saved under.</summary>
-    Public Shared Function SaveWorkbook(ByVal iName As String, ByVal iSave As SaveWorkbookCallback2, ByRef cNewName As String) As BExMessages
+    Public Shared Function SaveWorkbook(ByVal iName As String, ByVal iSave As SaveWorkbookCallback, ByRef cNewName As String) As BExMessages
         Return New OSServicesProvider().Save("WORKBOOK", "Save Workbook", iName, Function(k, t, o, r) iSave(k, t, r), cNewName)
     End Function
 
     ''' <summary>The save dialog for a query view (iName: its technical name); iSave saves it.</summary>
-    Public Shared Sub SaveView(ByVal iName As String, ByVal iSave As SaveViewCallback2)
+    Public Shared Sub SaveView(ByVal iName As String, ByVal iSave As SaveViewCallback)
         Call New OSServicesProvider().Save("VIEW", "Save View", iName, Function(k, t, o, r) iSave(k, t, o), Nothing)
     End Sub
 

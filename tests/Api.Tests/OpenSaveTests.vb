@@ -225,7 +225,7 @@ Public Class OpenSaveTests
         Dim lDataProvider As BExDataProvider = OpenQuery("ZSALES_Q01")
         Dim lOverwrite As New List(Of Boolean)
         Dim lMessage As String = ""
-        Dim lSave As BExHelpWindows.SaveViewCallback2 = Function(name, text, overwrite)
+        Dim lSave As BExHelpWindows.SaveViewCallback = Function(name, text, overwrite)
                                                              lOverwrite.Add(overwrite)
                                                              lDataProvider.SaveView(name, text, overwrite, False)
                                                              Return True
