@@ -110,7 +110,7 @@ Imports dramevel.bi.et.BExOpenSaveServices
             Return Nothing
         End Try
 
-        'Bug#170694 - BusinessExplorer sometimes crash during refresh of c# tests for the application. BEx application crashed if clicking on (Delete Assignment) button 
+        'BusinessExplorer sometimes crash during refresh of c# tests for the application. BEx application crashed if clicking on (Delete Assignment) button 
         'even if the user clicked on cancel button. this is due to account also for the cancel case.
         If (lChangeDataProvider.ShowDialog(iWindow) = Windows.Forms.DialogResult.OK) Then
             ' The caller's description changes only on OK. Cancel or Abort leaves it as it
@@ -476,7 +476,6 @@ Imports dramevel.bi.et.BExOpenSaveServices
                 End If
                 'Check if BW supports Begin of Transaction
                 If (BExUtil.CheckServerVersion("70013")) Then
-                    'Bug 103234
                     If (pApplication.VariableContainer.Possible) AndAlso (pApplication.VariableContainer.Neccessary) AndAlso (Not pApplication.VariableContainer.Submitted) Then
                         'DO NOTHING
                     Else

@@ -74,7 +74,7 @@ Partial Public Class BExClippingDisplay
                 Case "SCROLL"
                     rbScrollX.Checked = True
                 Case Else
-                    rbScrollKeepLeadX.Checked = True    '#7899 - Gives default value as ScrollKeepLead
+                    rbScrollKeepLeadX.Checked = True    'Gives default value as ScrollKeepLead
             End Select
             lValue = lParameter.Item("CLIPMODEY")
             Select Case lValue

@@ -111,7 +111,6 @@ Partial Public NotInheritable Class BExConnect
                     End If
                 End If
             End If
-            'OSS 2363809  
         Catch ex As System.Runtime.InteropServices.COMException
             ' A COM failure anywhere in the close handling falls back to the dialog at index 5. If
             ' that dialog returns False, the close is cancelled.

@@ -248,7 +248,6 @@ Partial Public NotInheritable Class BExConnect
 			Dim lPoint As Point
 			lPoint = System.Windows.Forms.Cursor.Position
 
-			' Ursache 218164
 			' Problem: In einer mehrseitigen Excel-Kalkulationstabelle gab es an der angegebenen Bildschirmposition kein Ergebnis.
 			' Wenn RangeFromPoint aufgerufen wird, muss als X- Koordinate ein Point-Wert übergeben werden.
 			' Wenn aber das englische Excel in der Einstellung RightToLeft erzeugt wird, wird als X- Koordinate ein Twip-Wert erzeugt, der nicht konvertiert wurde.

@@ -62,7 +62,6 @@ Public NotInheritable Class BExDragAndDropProcessor
     <CLSCompliant(False)> _
     Public Class BExDragSource
         'code modified for OBA Addin
-        '5160126
         Friend DragDropSourceType As BExDragAndDropProcessor.BExDragDropSourceType
 
         ''' <summary>
@@ -350,7 +349,7 @@ Public NotInheritable Class BExDragAndDropProcessor
         Try
             Dim rangeAddress As String = CStr(range.address)
             Dim sheetName As String = CStr(range.parent.name)
-            '1643385: Point addin does not correctly handle drag operation starting in selected block, which is outside the query grid
+            'Point addin does not correctly handle drag operation starting in selected block, which is outside the query grid
             Try
                 ' A drag that starts outside the current selection first selects the cell under
                 ' the mouse, so the drag source matches what the user sees selected.

@@ -47,7 +47,7 @@ Partial Public Class BExExcelApplication
 
                 Me.Workbook.styles.merge(BExConnect.ExcelApplication.Workbooks("BExAnalyzer.xla"))
             Catch ex As COMException
-                'issue 9077 - system with different language (displays 0x800A03EC)
+                'system with different language (displays 0x800A03EC)
                 Trace.WriteLine("BExExcelApplication.EnsureStyles: -1" & ex.Message)
             End Try
             BExConnect.ExcelApplication.DisplayAlerts = displayAlerts
@@ -182,7 +182,7 @@ Partial Public Class BExExcelApplication
         End If
 
         'It is enough to do this once for the first instance of the procedure in each XL process
-        'hier aufgesplittet behebt angeblichen Fehler 7167
+        'hier aufgesplittet behebt angeblichen Fehler
         Dim lWindowTuple As WindowProcedureTuple
         ' Handles already in the list are skipped, so a handle listed twice is subclassed only
         ' once.

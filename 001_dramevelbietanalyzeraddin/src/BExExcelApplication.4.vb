@@ -388,7 +388,6 @@ Partial Public Class BExExcelApplication
             pConstructed = True
             pWorkbook.Saved = lFormat
 
-            'Code Added for Incident No. 1020031647.
             Try
                 ' Both tests run because Or does not short-circuit. A Nothing description also
                 ' equals "" in VB, so either test catches it.

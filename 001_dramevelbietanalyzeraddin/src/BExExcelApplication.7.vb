@@ -227,13 +227,13 @@ Partial Public Class BExExcelApplication
                     ' its earlier value, not forced on.
                     BExConnect.ExcelApplication.screenupdating = False
                     lApplication.Workbook.windows(1).visible = True
-                    'Note 1286382 - Unicode in caption isn't working
+                    'Unicode in caption isn't working
                     SetWindowCaptionUnicode(lApplication, lApplication.Description, True)
                     lApplication.Workbook.windows(1).visible = False
                     ' reset the original state
                     BExConnect.ExcelApplication.screenupdating = screenUpdatingState
                 Else
-                    'Note 1286382 - Unicode in caption isn't working
+                    'Unicode in caption isn't working
                     SetWindowCaptionUnicode(lApplication, lApplication.Description, True)
                 End If
             Catch excException As COMException

@@ -43,7 +43,6 @@ Partial Public Class BExExcelApplication
         Dim lDataProvider As BExDataProvider
 
 
-        '2399501
         Dim lWorkbookFileName As String
         Dim lResponseDataArray() As Byte
         Dim lWorkbookParams As BExParameter
@@ -213,7 +212,6 @@ Partial Public Class BExExcelApplication
 
         lWorkbookParams = New BExParameter
 
-        'Fehler 1591026
         Dim lDataProviderNumber As Integer = 0
         Dim lViewNumber As Integer = 0
         ' GENUNIID and VIEWNM are numbered separately from 0, skipping providers with empty
@@ -282,7 +280,7 @@ Partial Public Class BExExcelApplication
                 lWorkbookParams.Add("PARENT_NAME", ParentName)
             End If
 
-            ' 1347219 - fix for image issue on server save
+            ' fix for image issue on server save
             If (iPersonalize) Then
                 lWorkbookParams.Add("WORKBOOK_PERSONALIZE", "X")
             End If

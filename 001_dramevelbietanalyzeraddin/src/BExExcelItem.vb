@@ -1343,7 +1343,6 @@ Public MustInherit Class BExExcelItem
                 Next
 
             Catch ex As COMException
-                'BUG10013
                 Trace.WriteLine(" BExExcelItem:SetDesignShape -- The excel sheet we are trying to get is wrong ")
             Catch ex8 As AccessViolationException
                 'BUG2135
@@ -1499,7 +1498,6 @@ Public MustInherit Class BExExcelItem
             Dim iRange As Object = Range(iSheetName, iRangeAddress)
             OnF4ValueHelp(iRange, cHandled)
         Catch ex As Exception
-            'BUG11970
             BExConnect.Application_UnhandledException(ex)
         End Try
     End Sub

@@ -436,7 +436,7 @@ Public Class BExItemButton
   ''' <summary>
   ''' Diese Funktion wird ausschliesslich im RuntimeModus benötigt. Und zwar muss 
   ''' das Setzen des Visible Flags, vor dem Render Vorgang erfolgen. Darum ist dies 
-  ''' in OnSwitchToRuntimeMode nicht möglich (zB bei Refresh all - siehe Bug 601).
+  ''' in OnSwitchToRuntimeMode nicht möglich (zB bei Refresh all).
   ''' SetVisible
   ''' </summary>
   Private Sub SetButtonVisible(Optional ByVal iVisible As Boolean = True)

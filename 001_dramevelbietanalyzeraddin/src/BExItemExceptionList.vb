@@ -7,7 +7,6 @@ Option Explicit On
 <CLSCompliant(False)> Public Class BExItemExceptionList
     Inherits BExExcelItem
 
-    '++ Feature 2775: MLineNumber: 15
 #Region " Constants "
     Private Const cCreateException As String = "CreateException"
     Private Const cShapeException As String = "ExceptionShape"
@@ -33,13 +32,11 @@ Option Explicit On
 ''' </summary>
 Private pExceptions As IDictionary = New Hashtable
 
-'++ Feature 2996: Start: 1
 Public Overrides ReadOnly Property AutoFitEnabled() As Boolean
 Get
 Return pAutoFit
 End Get
 End Property
-'++ Feature 2996: End
 
 Public Overrides ReadOnly Property PossibleContextMenuEntries() As BExItemContextMenu.BExEntries()
 Get
@@ -87,7 +84,6 @@ Protected Overrides Sub CreateStandardContextMenu()
 Me(BExItemContextMenu.BExEntries.ToggleExceptionState) = BExItemContextMenu.BExVisibility.Always
 End Sub 'CreateStandardContextMenu
 
-'++ Feature 2996: Start: 1
 Protected Overrides Function GetAttributes() As dramevel.bi.et.analyzer.api.BExDeSer_ItemProp()
 Dim lAttributes As New ArrayList
 Dim lItemAttribute As dramevel.bi.et.analyzer.api.BExDeSer_ItemProp
@@ -105,7 +101,6 @@ lAttributes.Add(lItemAttribute)
 
 Return CType(lAttributes.ToArray(GetType(dramevel.bi.et.analyzer.api.BExDeSer_ItemProp)), dramevel.bi.et.analyzer.api.BExDeSer_ItemProp())
 End Function 'GetAttributes
-'++ Feature 2996: End
 
 Protected Overrides Sub OnDelete()
 ' DeleteMe raised while clearing is ignored so the base deletion still runs.

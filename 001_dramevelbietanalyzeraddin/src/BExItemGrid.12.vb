@@ -63,7 +63,7 @@ Partial Public Class BExItemGrid
                     Dim tX As Integer = System.Windows.Forms.Cursor.Position.X
                     Dim tY As Integer = System.Windows.Forms.Cursor.Position.Y
 
-                    ' Workaround for SP3 (Bug #62775)
+                    ' Workaround for SP3
                     If BExConnect.ExcelApplication.version >= 15 Then
                         Me.Worksheet.range(iRange.address.ToString).select()
                         BExConnect.ExcelApplication.ScreenUpdating = True

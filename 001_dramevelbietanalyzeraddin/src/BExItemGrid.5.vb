@@ -53,7 +53,6 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
                             ' value is such a node, lFilters ends up empty.
                             If (.Dimension.HierarchyActive) Then
                                 ' BEx do not want to store hierarchay node filters by click. 
-                                ' BEx Feature 1681/2003
                             Else
                                 lFilterDescription.Sign = BExFilters.BExSign.SignI
 
@@ -291,9 +290,8 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
 #Region "SelectionChange"
 
     Private Sub OnSelectionChange(ByVal iSheetName As String, ByVal iRangeAddress As String) Handles oBExApplication.SelectionChanged
-        ' Balloon text is only generated for Excel versions before 2007 and input ready queries Bug 6283
+        ' Balloon text is only generated for Excel versions before 2007 and input ready queries
         ' Avoid BalloonText for large ranges
-        ' Bug 380937, 396832
         If Not (BExConnect.ExcelVersion < 12 _
         AndAlso DataProvider IsNot Nothing _
         AndAlso DataProvider.Request.Properties.AllowInput) _
@@ -317,7 +315,6 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
                     lAreas = lDataRange.areas
                 End If
             Catch lError As System.Runtime.InteropServices.COMException
-                ' Bug 1280922
                 Throw New BExItem.DeleteMe()
             End Try
         Catch lEx As BExItem.DeleteMe

@@ -948,7 +948,7 @@ Imports dramevel.bi.et.Communication
 
     ' Handels the RadioButton pressed event - if an event comes the support to refresh the underlying model must be given here
     ' this is done by calling the defined methods on the modelitem 
-    'ISSUE: 131660 Multiclick capabilites must be supported by the application
+    'Multiclick capabilites must be supported by the application
     Private Sub pRadioButton_Clicked(ByVal iShape As BExShape)
         'get context - is any filter selected
         ' find which selection is done

@@ -380,7 +380,7 @@ NotInheritable Class BExUserInteraction
 				bCLearMessage = False
 			End If
 
-			'Jira sap-5251 If user is clicking on pager buttons.
+			'If user is clicking on pager buttons.
 			'ERR button is clicked. 
 			If Not pSubDelegate Is Nothing AndAlso Not pSubDelegate.Target Is Nothing AndAlso TypeOf pSubDelegate.Target Is BExShape Then
 				Dim mShape As BExShape = CType(pSubDelegate.Target, BExShape)

@@ -52,7 +52,7 @@ Partial Friend NotInheritable Class BExMenu
 
         ' This count must be taken after the last static button and before the history loop. A
         ' static button added below this line would be counted as a history entry.
-        pToolbarNavigationSubMenuOpenCallerItemsFix = GetCommandBarItems(pToolbarNavigationSubMenuOpen, True) ' alle Controls vor Einträgen aus Lokaler History ermitteln/loggen SBA2000012028
+        pToolbarNavigationSubMenuOpenCallerItemsFix = GetCommandBarItems(pToolbarNavigationSubMenuOpen, True) ' alle Controls vor Einträgen aus Lokaler History ermitteln/loggen
 
         ' The design-mode pass runs before the history loop, so history buttons never go through
         ' UpdateCommandBarButton.
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class BExMenu
             ' history. An empty history adds no buttons and leaves the count unchanged.
             AddCommandBarButton(pToolbarNavigationSubMenuOpen, lQueryDescription.GenUniId, lMenuText, lImage, CMD.OpenFromHistory.ToString(), first, 1)
             If first Then
-                pToolbarNavigationSubMenuOpenCallerItemsFix += 1    ' wir haben einen Trenner hinzugefügt, also muss die Anzahl der statischen Items im Open - Subitem angepasst werden SBA2000012028
+                pToolbarNavigationSubMenuOpenCallerItemsFix += 1    ' wir haben einen Trenner hinzugefügt, also muss die Anzahl der statischen Items im Open - Subitem angepasst werden
             End If
             first = False
         Next

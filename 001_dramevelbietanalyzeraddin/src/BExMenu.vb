@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class BExMenu
     ''' Used to tell the static items at the top of the Open popup apart from the history items that
     ''' follow them.
     ''' </summary>
-    Private Shared pToolbarNavigationSubMenuOpenCallerItemsFix As Integer = 0   ' Anzahl der Controls auf dem Open - Untermenu vor den Einträgen aus der History  SBA2000012028
+    Private Shared pToolbarNavigationSubMenuOpenCallerItemsFix As Integer = 0   ' Anzahl der Controls auf dem Open - Untermenu vor den Einträgen aus der History
 
     ''' <summary>
     ''' Cleared only after both toolbars have been created successfully. A failed attempt leaves

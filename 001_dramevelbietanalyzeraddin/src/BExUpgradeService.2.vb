@@ -72,7 +72,7 @@ Partial Public Class BExUpgradeService
                     ' Names whose reference no longer resolves throw a COMException here. They are
                     ' skipped rather than aborting the scan.
                     Try
-                        ' BugId: 86415 - Catch COMException for reference not valid 
+                        ' Catch COMException for reference not valid 
                         vCurrentRefersToRange = oName.RefersToRange
 
                         vIsReference = True

@@ -1420,7 +1420,7 @@ Partial Public Class BExWBProperties
                     Dim lListBox As ListBox = CType(sender, ListBox)
                     Dim lPosition As Point
                     lPosition = lListBox.PointToClient(Cursor.Position)
-                    Dim lIndex As Integer = lListBox.IndexFromPoint(lPosition) ' Fix 2818658
+                    Dim lIndex As Integer = lListBox.IndexFromPoint(lPosition)
                     lListBox.SelectedIndex = lIndex
                     lListBox.Focus()
                 End If
