@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The command wizard's meta items: the top-level item groups and the children of an item. The
-''' first commit holds no command metadata for the wizard, so there are no item groups.
+''' add-in holds no command metadata for the wizard, so there are no item groups.
 ''' </summary>
 <CLSCompliant(False)>
 Public NotInheritable Class BExCWMetaDataHelper
