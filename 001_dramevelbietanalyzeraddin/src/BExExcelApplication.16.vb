@@ -157,7 +157,7 @@ Partial Public Class BExExcelApplication
             Dim lSheet As Object
             For Each lSheet In Me.Workbook.Sheets
                 ' -1 is xlSheetVisible. Hidden sheets cannot be activated and are skipped.
-                If lSheet.visible = -1 Then
+                If lSheet.visible = cxlSheetVisible Then
                     Try
                         Dim lFromZoom As Long = 100
 
@@ -205,7 +205,7 @@ Partial Public Class BExExcelApplication
                     Continue For
                 End If
 
-                If ticSheet.visible = -1 Then
+                If ticSheet.visible = cxlSheetVisible Then
                     If pSheetZoomLevels.Contains(ticSheet) Then
                         ' The sheet must be active because the zoom is set on the active window.
                         ticSheet.activate()
@@ -253,10 +253,10 @@ Partial Public Class BExExcelApplication
                 ' If the stored sheet is now hidden, the first visible worksheet is activated
                 ' instead. A stored name that no longer exists raises a COMException, which is
                 ' only traced.
-                If Me.Workbook.Sheets(pStoreActiveSheetName).visible <> -1 Then
+                If Me.Workbook.Sheets(pStoreActiveSheetName).visible <> cxlSheetVisible Then
                     Dim lSheet As Object
                     For Each lSheet In Me.Workbook.worksheets
-                        If lSheet.visible = -1 Then
+                        If lSheet.visible = cxlSheetVisible Then
                             'Selecting the proper sheet to display
                             lSheet.activate()
                             Exit For

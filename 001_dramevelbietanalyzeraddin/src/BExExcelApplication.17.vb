@@ -149,9 +149,9 @@ Partial Public Class BExExcelApplication
 		If pWorkbook.Activesheet IsNot Nothing Then
 			' If the active sheet is hidden, the first visible sheet is activated so the workbook
 			' is saved with a visible sheet active.
-			If pWorkbook.Activesheet.Visible <> -1 Then
+			If pWorkbook.Activesheet.Visible <> cxlSheetVisible Then
 				For Each sheet In pWorkbook.Worksheets
-					If sheet.Visible = -1 Then
+					If sheet.Visible = cxlSheetVisible Then
 						sheet.Activate()
 						Exit For
 					End If

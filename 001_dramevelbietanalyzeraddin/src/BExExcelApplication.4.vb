@@ -310,9 +310,9 @@ Partial Public Class BExExcelApplication
                 If pWorkbook.Activesheet IsNot Nothing Then
                     ' -1 is Excel's xlSheetVisible. A hidden active sheet is replaced by the first
                     ' visible worksheet. If no worksheet is visible, nothing changes.
-                    If pWorkbook.Activesheet.Visible <> -1 Then
+                    If pWorkbook.Activesheet.Visible <> cxlSheetVisible Then
                         For Each visible_Sheet As Object In pWorkbook.Worksheets
-                            If visible_Sheet.Visible = -1 Then
+                            If visible_Sheet.Visible = cxlSheetVisible Then
                                 visible_Sheet.Activate()
                                 Exit For
                             End If

@@ -81,12 +81,12 @@ Partial Public Class BExExcelApplication
                         lRange = lWorksheet.UsedRange
                     Else
                         ' perform the search only within the cells containing formulas
-                        lRange = lWorksheet.cells.specialcells(-4123, cxlExtraSpecial)
+                        lRange = lWorksheet.cells.specialcells(cxlCellTypeFormulas, cxlExtraSpecial)
                     End If
                     If lRange IsNot Nothing Then
                         ' LookIn -4123 searches formulas, and LookAt 2 matches part of the text,
                         ' so any formula containing "BEX" in any case is found.
-                        lFoundRange = lRange.Find(What:="BEX", LookIn:=-4123, LookAt:=2, MatchCase:=False)
+                        lFoundRange = lRange.Find(What:="BEX", LookIn:=cxlFormula, LookAt:=cxlPart, MatchCase:=False)
 
                         If lFoundRange IsNot Nothing Then
                             ' Ranges of more than 100 cells are dirtied in one call, e.g. 250

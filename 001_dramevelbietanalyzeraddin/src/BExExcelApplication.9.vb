@@ -371,7 +371,7 @@ Partial Public Class BExExcelApplication
             Dim odummy, oentry, owb As Object
             ' LinkSources(1) asks for Excel workbook links. It gives Nothing when the workbook has
             ' no such links.
-            odummy = workbook.LinkSources(1)
+            odummy = workbook.LinkSources(cxlExcelLinks)
             If Not odummy Is Nothing Then
                 For Each oentry In odummy
                     ' InStr returns the match position, so any nonzero result counts as a match.
