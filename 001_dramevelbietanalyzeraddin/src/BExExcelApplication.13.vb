@@ -79,8 +79,7 @@ Partial Public Class BExExcelApplication
 
     ''' <summary>
     ''' Excel color values hold red in the low byte, green in the next and blue in the third.
-    ''' Example: 16711680 gives R=0, G=0, B=255. The row-limit constant is used here only
-    ''' because it equals 65536, the divisor for the blue byte.
+    ''' Example: 16711680 gives R=0, G=0, B=255.
     ''' </summary>
     Private Shared Function FromRGB(ByVal iInt As Integer) As System.Drawing.Color
         Dim R As Integer
@@ -88,7 +87,7 @@ Partial Public Class BExExcelApplication
         Dim B As Integer
         R = iInt And RGB(255, 0, 0)
         G = (iInt And RGB(0, 255, 0)) \ 256
-        B = (iInt And RGB(0, 0, 255)) \ cExcel2003MaxRows
+        B = (iInt And RGB(0, 0, 255)) \ 65536
         Return Color.FromArgb(R, G, B)
     End Function
 

@@ -138,9 +138,9 @@ Partial Public Class BExExcelApplication
                         'Workbook is reciever of the jump
                         'Create OSObjectinformation because of call of OpenQuery()
                         lOSInformation.ObjTechName = iReceiverContext.COMPID
-                        ' A workbook receiver is opened with ObjType 12 (cExcel2007Version). lUrl
+                        ' A workbook receiver is opened with ObjType 12 (BExObjectType.Query). lUrl
                         ' stays empty here, so the browser launch below is skipped.
-                        lOSInformation.ObjType = cExcel2007Version
+                        lOSInformation.ObjType = dramevel.bi.et.common.BExObjects.BExObjectType.Query
                         OpenQuery(lOSInformation, iReceiverContext.PARAM_NAME, iReceiverContext.PARAM_VALUE)
                     End If
 				Case Else

@@ -104,15 +104,13 @@ Partial Public Class BExExcelApplication
                             '-------------------------------------------------------------------------------------------
                             Dim serverTimeMapi As DateTime
                             ' Both timestamps are read as 14 digits, yyyyMMddHHmmss.
-                            ' cExcel2007Version is 12 here, which is exactly the offset of the two
-                            ' seconds digits.
                             serverTimeMapi = New DateTime(
                                 CType(eTime.Substring(0, 4), Integer),
                                 CType(eTime.Substring(4, 2), Integer),
                                 CType(eTime.Substring(6, 2), Integer),
                                 CType(eTime.Substring(8, 2), Integer),
                                 CType(eTime.Substring(10, 2), Integer),
-                                CType(eTime.Substring(cExcel2007Version, 2), Integer))
+                                CType(eTime.Substring(12, 2), Integer))
 
                             Dim serverTimeLocalDB As DateTime
                             serverTimeLocalDB = New DateTime(
@@ -121,7 +119,7 @@ Partial Public Class BExExcelApplication
                                 CType(eServerTime.Substring(6, 2), Integer),
                                 CType(eServerTime.Substring(8, 2), Integer),
                                 CType(eServerTime.Substring(10, 2), Integer),
-                                CType(eServerTime.Substring(cExcel2007Version, 2), Integer))
+                                CType(eServerTime.Substring(12, 2), Integer))
 
                             Dim clientTime As DateTime = DateTime.UtcNow
 
