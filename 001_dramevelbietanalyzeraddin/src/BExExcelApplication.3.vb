@@ -375,7 +375,7 @@ Partial Public Class BExExcelApplication
             lShape.TextFrame2.TextRange.Text = iValue
         Else ' shape given does not exist
             ' A small hidden shape is enough, since it only carries text.
-            Dim lNewShape As Object = iRepositorySheet.Shapes.AddShape(1, 5, 5, 5, 5)
+            Dim lNewShape As Object = iRepositorySheet.Shapes.AddShape(cMsoShapeRectangle, 5, 5, 5, 5)
             lNewShape.Name = cRepositorySheet
             lNewShape.Visible = False
             lNewShape.TextFrame2.TextRange.Text = iValue

@@ -312,7 +312,7 @@ Partial Public Class BExItemGrid
                 pPartialFormula = 1 * IIf(CInt(iSymbol.TLevel) <> 0, CInt(iSymbol.TLevel) - 1, 0) + 2 * iSymbol.IconShift
                 If ExcelVersion < 12L Then
                     'Left = 1 (left border) + PartialFormula * Distance per Level + PartialFormula * width('-' or '+')
-                    lShape.Left = CType(lLeft + IIf(pPartialFormula > 14, 14, pPartialFormula) * 9 + 1, Single)
+                    lShape.Left = CType(lLeft + IIf(pPartialFormula > 14, 14, pPartialFormula) * cIndentSizeExcel2003 + 1, Single)
                 Else
                     ' From version 12 on it is 6.75 points per unit with no cap. So 4 units give
                     ' 28 points.

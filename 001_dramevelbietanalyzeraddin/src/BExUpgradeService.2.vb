@@ -268,13 +268,13 @@ Partial Public Class BExUpgradeService
                                         ' vCount is shared across all names and never reset. Each
                                         ' search therefore starts at the row of the previous
                                         ' match.
-                                        While CStr(vOldFilterSheet.cells(4 + vCount, psConOffset).value) <> String.Empty
-                                            If CStr(vOldFilterSheet.cells(4 + vCount, psConOffset).value) = vConditionNameToSearch Then
+                                        While CStr(vOldFilterSheet.cells(psRowOffset + vCount, psConOffset).value) <> String.Empty
+                                            If CStr(vOldFilterSheet.cells(psRowOffset + vCount, psConOffset).value) = vConditionNameToSearch Then
                                                 ' Rows marked "2" in column 160 widen the exception
                                                 ' area, and rows marked "1" widen the condition
                                                 ' area. Each area grows to cover all matching
                                                 ' ranges.
-                                                If CStr(vOldFilterSheet.cells(4 + vCount, 160).value) = "2" Then
+                                                If CStr(vOldFilterSheet.cells(psRowOffset + vCount, 160).value) = "2" Then
                                                     ' Addresses are compared as text. The smallest start
                                                     ' address and the largest end address are kept, and
                                                     ' an empty start means no bound has been set yet.
@@ -289,7 +289,7 @@ Partial Public Class BExUpgradeService
                                                     If vCurrentFilters.Address > vOldAreaNavRangeEnd Then
                                                         vOldAreaNavRangeEnd = vCurrentRefersToRange.Cells(vCurrentRefersToRange.Rows.Count, vCurrentRefersToRange.Columns.Count).Address
                                                     End If
-                                                ElseIf CStr(vOldFilterSheet.cells(4 + vCount, 160).value) = "1" And Not vFoundFlag Then
+                                                ElseIf CStr(vOldFilterSheet.cells(psRowOffset + vCount, 160).value) = "1" And Not vFoundFlag Then
                                                     If vCurrentRefersToRange.Cells(1, 1).Address < vNewAreaNavRangeStart OrElse _
                                                         vNewAreaNavRangeStart = System.String.Empty Then
                                                         vNewAreaNavRangeStart = vCurrentRefersToRange.Cells(1, 1).Address
