@@ -87,10 +87,6 @@ Partial Public Class BExItemGrid
        End Sub
 
        ''' <summary>
-       ''' Values are written before formats, indents and comments, and Rendered is raised last, so
-       ''' listeners see the finished grid.
-       ''' </summary>
-       ''' <summary>
        ''' Draws the result in the clip area: values, formats, indents and input cells, comments and
        ''' charts; the item's range and print area then follow the clip area. The icons come with
        ''' AfterAutoFit. Nothing is drawn in design mode.
@@ -116,6 +112,10 @@ Partial Public Class BExItemGrid
            clearOldRange()
        End Sub
 
+       ''' <summary>
+       ''' Values are written before formats, indents and comments, and Rendered is raised last, so
+       ''' listeners see the finished grid.
+       ''' </summary>
        Friend Sub ScrollRender()
            RenderValues()
            RenderFormats1()
