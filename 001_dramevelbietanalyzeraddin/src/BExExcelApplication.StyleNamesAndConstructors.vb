@@ -310,9 +310,9 @@ Partial Public Class BExExcelApplication
                 If pWorkbook.Activesheet IsNot Nothing Then
                     ' -1 is Excel's xlSheetVisible. A hidden active sheet is replaced by the first
                     ' visible worksheet. If no worksheet is visible, nothing changes.
-                    If pWorkbook.Activesheet.Visible <> -1 Then
+                    If pWorkbook.Activesheet.Visible <> cxlSheetVisible Then
                         For Each visible_Sheet As Object In pWorkbook.Worksheets
-                            If visible_Sheet.Visible = -1 Then
+                            If visible_Sheet.Visible = cxlSheetVisible Then
                                 visible_Sheet.Activate()
                                 Exit For
                             End If
@@ -388,7 +388,6 @@ Partial Public Class BExExcelApplication
             pConstructed = True
             pWorkbook.Saved = lFormat
 
-            'Code Added for Incident No. 1020031647.
             Try
                 ' Both tests run because Or does not short-circuit. A Nothing description also
                 ' equals "" in VB, so either test catches it.
