@@ -119,7 +119,7 @@ Friend NotInheritable Class BExDataGridButton
     Public isInEditOrNavigateMode As Boolean
     Public Sub New()
         MyBase.new()
-        isInEditOrNavigateMode = True 'Added for bug-12164
+        isInEditOrNavigateMode = True
         Me.ImageList = BExSharedImageList.SmallImageList
         Me.ImageIndex = 14
     End Sub
@@ -140,7 +140,7 @@ Friend NotInheritable Class BExDataGridComboButton
 
     Public Sub New()
         MyBase.new()
-        isInEditOrNavigateMode = True 'Added for bug-12164
+        isInEditOrNavigateMode = True
     End Sub
 
     Public Sub RaisePaint()

@@ -325,7 +325,7 @@ Partial Public NotInheritable Class BExConnect
     ''' </summary>
     Friend Shared ReadOnly Property WorkbookTrusted() As Boolean
         Get
-            'liest die BEx Trust-Registry aus Code 20080116_Oss652332
+            'liest die BEx Trust-Registry
             Try
                 Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SAP.BusinessExplorer.Analyzer\ANA_TRUST_XL2010").GetValue("TRUST").Equals("X")
             Catch ex As Exception

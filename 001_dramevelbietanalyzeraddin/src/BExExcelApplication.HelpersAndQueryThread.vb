@@ -320,7 +320,6 @@ Partial Public Class BExExcelApplication
                 End If
 
                 If Not lApp Is Nothing Then
-                    'errorfix 2652
                     For Each DataProvider In lApp.DataProviders
 
                         If Not lQueryName = "" Then

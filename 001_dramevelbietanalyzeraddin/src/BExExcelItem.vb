@@ -33,7 +33,7 @@ Public MustInherit Class BExExcelItem
     End Structure
 
     Protected oAutofitRangeAddress As String = Nothing
-    Protected WithEvents oBExApplication As BExExcelApplication = Nothing 'BUG7295
+    Protected WithEvents oBExApplication As BExExcelApplication = Nothing
     Protected oCurrentlySwitchingToOlapMode As Boolean = False
     Protected oInfoObjectLocation As IDictionary = Nothing
     Protected oShapeList As IList = Nothing
@@ -576,7 +576,7 @@ Public MustInherit Class BExExcelItem
 
     End Sub
 
-    'BUG7028 bad workaround
+    'bad workaround
     Public Function ConvertTheViewIntoTable(ByVal iTableView As DataView) As DataTable
         Dim oResultTable As DataTable = iTableView.Table.Clone
         Dim iColumn As Integer = 0
@@ -758,7 +758,6 @@ Public MustInherit Class BExExcelItem
 
 
             If Not MyRect.IsEmpty Then
-                'BUG7464
                 Return Worksheet.Range(Worksheet.Cells(MyRect.Y, MyRect.X), Worksheet.Cells(MyRect.Bottom, MyRect.Right))
             Else
                 Return Nothing
@@ -778,7 +777,6 @@ Public MustInherit Class BExExcelItem
     ''' a null range or a COM failure all give False.
     ''' </summary>
     Friend Shared Function IntersectsWith(ByVal iRangeLeft As Object, ByVal iRangeRight As Object) As Boolean
-        'BUG1667
 
         Try
             Dim LeftRange As Object = GetFirstRange(iRangeLeft), _
@@ -818,7 +816,6 @@ Public MustInherit Class BExExcelItem
     ''' other path, including Nothing arguments, gives False.
     ''' </summary>
     Friend Shared Function IsSubSet(ByVal iRangeLeft As Object, ByVal iRangeRight As Object) As Boolean
-        'BUG1667
 
         If iRangeLeft Is Nothing Then
             Return False
@@ -853,7 +850,6 @@ Public MustInherit Class BExExcelItem
     Friend Function ShapeOverRange(ByVal iRange As Object) As Boolean
         pShapeWasRightClicked = False
         If IntersectsWith(Range, iRange) Then
-            'BUG5634
             DesignShape.Control.Select()
             pShapeWasRightClicked = True
             Return True
@@ -993,7 +989,7 @@ Public MustInherit Class BExExcelItem
 
         MyBase.Create(iParameter)
 
-        oBExApplication = Application 'BUG7295
+        oBExApplication = Application
         pDragAndDropProcessor = Application.DragAndDropProcessor
         pExcelName = iParameter.Item("EXCEL_NAME", 0)
 
@@ -1039,7 +1035,6 @@ Public MustInherit Class BExExcelItem
     ''' </summary>
     Protected Function GetShapeAddress(ByVal iShape As BExShape) As String
         Dim oReturnValue As String = ""
-        'BUG1803
         Dim m_AppIsRTL As Boolean = Worksheet.DisplayRightToLeft
 
         If m_AppIsRTL Then Worksheet.DisplayRightToLeft = False
@@ -1077,7 +1072,7 @@ Public MustInherit Class BExExcelItem
             OnRenderClearOldRange()
             pDesignShape.Delete(Application)
         Catch ex As COMException
-        Catch ex As NullReferenceException   'BUG8326
+        Catch ex As NullReferenceException
         Catch ex2 As ArgumentException
         Catch ex3 As BExItem.DeleteMe
             'do nothing, the item will soon be deleted anyway
@@ -1310,7 +1305,6 @@ Public MustInherit Class BExExcelItem
                 m_Sheet.Activate()
             Catch ex2 As COMException
 
-                'BUG2260
                 Dim m_Worksheet As Object
                 For Each m_Worksheet In Application.Workbook.Worksheets
                     Try
@@ -1328,7 +1322,7 @@ Public MustInherit Class BExExcelItem
                     End Try
 
                 Next
-            End Try 'BUG2260
+            End Try
 
             If m_Sheet Is Nothing Then
                 Me.Dispose()
@@ -1345,10 +1339,8 @@ Public MustInherit Class BExExcelItem
             Catch ex As COMException
                 Trace.WriteLine(" BExExcelItem:SetDesignShape -- The excel sheet we are trying to get is wrong ")
             Catch ex8 As AccessViolationException
-                'BUG2135
                 m_Sheet.Shapes(m_ShapeName).Delete()
             End Try
-            'BUG2712
             Try
                 If Application.Properties.ProtectWB Then
                     Application.Workbook.Worksheets(iParameter.Item("SHEET", 0)).Unprotect(Application.Properties.Password)
@@ -1515,7 +1507,6 @@ Public MustInherit Class BExExcelItem
                 iExcelItem = Me
                 Return
             End If
-            'BUG8034
 
         Catch exc3 As System.MissingMemberException
 
@@ -1528,7 +1519,7 @@ Public MustInherit Class BExExcelItem
     ''' Keys are rebuilt after save so that lookups by location still match.
     ''' </summary>
     Private Sub oBExApplication_PostProcessSave() Handles oBExApplication.PostProcesSave
-        ' BUG169:2410 : when modified name is configured in ini file, key is not get correctly 
+        ' when modified name is configured in ini file, key is not get correctly 
         ResetAddress()
     End Sub
 
@@ -1541,7 +1532,7 @@ Public MustInherit Class BExExcelItem
 
         Try
             If Application.WorkbookName <> BExConnect.ActiveWorkbookName Then Return
-        Catch ex As NullReferenceException    'BUG8326
+        Catch ex As NullReferenceException
             Return
         End Try
 
@@ -1600,7 +1591,7 @@ Public MustInherit Class BExExcelItem
 
         oCurrentlySwitchingToOlapMode = True
 
-        pDesignShape_OnMoved()  'BUG7293
+        pDesignShape_OnMoved()
         pShapeWasRightClicked = False
 
         Try
@@ -1628,11 +1619,10 @@ Public MustInherit Class BExExcelItem
     ''' password check passes. A lost connection is shown as a server error.
     ''' </summary>
     Private Sub pDesignShape_Clicked(ByVal iShape As BExShape, ByVal iParent As BExItem) Handles pDesignShape.Clicked
-        'BUG2510
         Try
             pShapeWasRightClicked = False
 
-            pDesignShape_OnMoved()  'BUG7293
+            pDesignShape_OnMoved()
             If Not Application.CheckAndProcessPasswordValidation() Then
                 Return
             End If
@@ -1644,7 +1634,6 @@ Public MustInherit Class BExExcelItem
 
     End Sub
 
-    'BUG7293
     Private Sub pDesignShape_OnMoved()
         If Not pShapeWasRightClicked Then Exit Sub
 

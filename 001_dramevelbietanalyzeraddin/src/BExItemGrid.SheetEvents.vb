@@ -299,7 +299,7 @@ Partial Public Class BExItemGrid
 
 #End Region
 
-#Region "Workaround: Bug 451540"
+#Region "Workaround"
 
 #End Region
 

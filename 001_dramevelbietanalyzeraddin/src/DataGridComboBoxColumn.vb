@@ -12,7 +12,6 @@ Friend NotInheritable Class DataGridComboBoxColumn
     End Sub
     'The setter for Items property is protected(overriden from ListControl which is the base class for 
     'this ComboBox), So we will call this member function instead of setting the property[Items]]
-    'FIX for bug 4102.
     Protected Overrides Sub SetItemsCore(ByVal iItems As System.Collections.IList)
         MyBase.SetItemsCore(iItems)
     End Sub
