@@ -84,7 +84,7 @@ Public Class BExSAPConnection
         ' thus retrieved and cached at the same time
         Public BI_RUNTIME_URL_PREFIX As String
 
-        'Article 1455510 - Identification of 3R-Systems via WEBDYNPRO_URL_PREFIX
+        'Identification of 3R-Systems via WEBDYNPRO_URL_PREFIX
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public WEBDYNPRO_URL_PREFIX As String
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public SYSTEM_CATEGORY As String
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public IS_CONTENT_SYSTEM As String
@@ -99,7 +99,6 @@ Public Class BExSAPConnection
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public USER_DEBUG_SETTING As String
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public CURRENT_DEBUG_SETTING As String
 
-        ' Bugfix 786427
         ' if set to X, then this requires the explicit conversion code so that we use SAP user settings for date number formatting
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public MASK_DATE As String ' "MM/dd/yyyy" (Date mask, e.g.)
         <System.Xml.Serialization.XmlElement(IsNullable:=False)> Public MASK_TIME As String  ' "HH:mm:ss" (Time mask, e.g.)
@@ -398,7 +397,7 @@ Public Class BExSAPConnection
 
     Public ReadOnly Property IsSystemChangeable As Boolean
         Get
-            'Bugfix 787053 IS_SYSTEM_CHANGEABLE might be empty for older backends which does not support this check
+            'IS_SYSTEM_CHANGEABLE might be empty for older backends which does not support this check
             If mSystemInfo.IS_SYSTEM_CHANGEABLE Is Nothing Then
                 Return True
             End If
@@ -898,7 +897,7 @@ Public Class BExSAPConnection
 #Region "getSystemInformationFailed"
     Private Sub GetSystemInformation(Optional ByVal iToolVersionMapping As Hashtable = Nothing, Optional ByVal iKeepStatisticInfo As Boolean = False, Optional ByVal iDebugLevel As BExDebugLevel = BExDebugLevel.useDefault)
         Dim lStartTime As Long = DateTime.Now.Ticks
-        Dim lParameter As New BExParameter 'BUG 768524 replace RFC_INIT_BEX in BExSAPConnection
+        Dim lParameter As New BExParameter 'replace RFC_INIT_BEX in BExSAPConnection
         Dim lRetXMLServer As String
         Dim lMsgServer As RSR_XLS_RFC.BICS_PROV_T_MESSAGE
         Dim lXMLDocument As New Xml.XmlDocument
@@ -998,7 +997,7 @@ Public Class BExSAPConnection
                         System.Diagnostics.Debugger.Break()
                     End If
                 End If
-                'Fix for SP < 17 In This SPs, the function module RS_SYSTEM_INFORMATION still exists (sp 16) when changing this line check Bug (1652993) delivered components in BEx Analyzer
+                'Fix for SP < 17 In This SPs, the function module RS_SYSTEM_INFORMATION still exists (sp 16) when changing this line check delivered components in BEx Analyzer
             Next
             ' Reads the version through CommunicationFactory.SAPConnection rather than this
             ' instance. Below "70007", roles count as changeable regardless of what the backend

@@ -120,7 +120,7 @@ Public Class CommunicationFactory
                     psUserSettings = BExUserSettings.LoadUserSettingsFromTempFile(lStorageLocation)
                 Else
                     If BExUserSettings.CheckFIPSEnabled Then
-                        'FIPS Enabled - no reading of cfg files       '******* BUG 1714573 ****** 2013-02-06
+                        'FIPS Enabled - no reading of cfg files
                         BExUserSettings.FIPSCheck()
                     Else
                         ' FileMode.Open on a missing store file throws FileNotFoundException,
@@ -157,7 +157,6 @@ Public Class CommunicationFactory
         ''' HKCU\Software\SAP\BEx\FIPSEvaluated and is reset by Save when FIPS is off again.
         ''' </summary>
         Public Shared Sub FIPSCheck(Optional ByVal iMsgText As String = "", Optional ByVal iMsgCaption As String = "Save & Read User Settings", Optional ByVal iMsgNoteNumber As String = "1714573")
-            'BUG 1714573
             Dim lKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\SAP\BEx")
             ' Relies on HKCU\Software\SAP\BEx existing; the opened key is used without a
             ' Nothing check. The cached FIPSEvaluated is the default when the value is
@@ -692,7 +691,7 @@ Public Class CommunicationFactory
             ' stay in this order.
             SetNCoRfcConfigParameters(psNCoRfcConfigParameters, "SNC_SSO", "1")
 
-            ' BUG 10075 - error message in NCo.log file
+            ' error message in NCo.log file
             ' Assumption - error is caused below (if also smth else is wrong in parameters).
             'E 20-05-10 15:45:14 38CACEE52A660026E10000008C1581E2 SncSsoSyncEvents            164      "SSO event for 'CN=HANA, O=SAP-AG, C=DE' does not exist" Message: Mutex(Global\NCO3-SSO-CN=HANA, O=SAP-AG, C=DE) wasn't found
             ' E 20-05-10 15:45:14 38CACEE52A660026E10000008C1581E2 SapSnc3                 309      Initialization failed, error code = "General failure" Message: RfcInit - SncInit failed (error code: 21)
@@ -768,7 +767,6 @@ Public Class CommunicationFactory
             ' Handlers run before the frontend check, so they see the connection even if the
             ' check then reports an outdated frontend.
             RaiseEvent MainConnectionChanged(New BExCommunicationEventArgs(psConnection))
-            ' System request 420054866 - 2007
             Dim lCheckFrontend As New BExCheckFrontend
             ' Passes the shared property, which at this point is the connection just created.
             lCheckFrontend.CheckFrontend(SAPConnection)
@@ -877,7 +875,6 @@ Public Class CommunicationFactory
 
             RaiseEvent MainConnectionChanged(New BExCommunicationEventArgs(psConnection))
 
-            ' System request 420054866 - 2007
             Dim lCheckFrontend As New BExCheckFrontend
             lCheckFrontend.CheckFrontend(SAPConnection)
 
@@ -970,7 +967,6 @@ Public Class CommunicationFactory
 
             RaiseEvent MainConnectionChanged(New BExCommunicationEventArgs(psConnection))
 
-            ' System request 420054866 - 2007
             Dim lCheckFrontend As New BExCheckFrontend
             lCheckFrontend.CheckFrontend(SAPConnection)
 
@@ -983,7 +979,6 @@ Public Class CommunicationFactory
         End Try
     End Function
 
-    ' BUG-ID: 597745
     Public Shared Function LogOn(ByVal iWHND As IntPtr, _
                           Optional ByVal iDebugLevel As BExSAPConnection.BExDebugLevel = BExSAPConnection.BExDebugLevel.useDefault) As BExSAPConnection
         ' Reuses the GUI and statistic flags saved by the previous logon, or False when no
@@ -1086,7 +1081,6 @@ Public Class CommunicationFactory
 
             RaiseEvent MainConnectionChanged(New BExCommunicationEventArgs(psConnection))
 
-            ' System request 420054866 - 2007
             Dim lCheckFrontend As New BExCheckFrontend
             lCheckFrontend.CheckFrontend(SAPConnection)
 
