@@ -338,9 +338,9 @@ Friend Class BEXHWindGlobalSettings
             pDefaultWorkbookType = BExExcelApplication.BExDefaultWorkbookType.Standard
         End If
         If pWorkbookDescription.ObjText <> "" Then
-            tbxCurrentDefaultWorkbook.Text = pWorkbookDescription.AttributeText + " [" + pWorkbookDescription.ObjTechName + "]"
+            tbxCurrentDefaultWorkbook.Text = pWorkbookDescription.ObjText + " [" + pWorkbookDescription.ObjTechName + "]"
         Else
-            tbxCurrentDefaultWorkbook.Text = pWorkbookDescription.ObjText
+            tbxCurrentDefaultWorkbook.Text = pWorkbookDescription.ObjTechName
         End If
         SetTooltips()
     End Sub
