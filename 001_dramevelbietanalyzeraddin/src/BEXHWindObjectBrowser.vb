@@ -106,6 +106,8 @@ Partial Public Class BEXHWindObjectBrowser
                 pInit = False
                 Me.BexTreeView.Nodes.Clear()
                 Me.ExcelTreeView.Nodes.Clear()
+                Me.pList.Clear()
+                Me.pEmptyCellNodes.Clear()
                 ' The BEx tree must be built before the Excel tree. Initialize_BexTreeView adds
                 ' the JumpTo entries with their keys, and Initialize_ExcelTreeView only fills
                 ' ExcelTreeNode into entries that already exist. In the reverse order no entry
@@ -631,7 +633,7 @@ Partial Public Class BEXHWindObjectBrowser
         For Each lItem As BExItem In Me.pBExApplication.Items
 
             ' Items are grouped under a data provider by comparing names, not object identity.
-            If lItem.DataProvider.Name = iDataProvider.Name Then
+            If Not lItem.DataProvider Is Nothing AndAlso lItem.DataProvider.Name = iDataProvider.Name Then
                 lItemsCount = lItemsCount + 1
                 Dim lItemNode As New TreeNode
                 lItemNode.Name = lItem.Name
@@ -1108,7 +1110,7 @@ Partial Public Class BEXHWindObjectBrowser
             Catch ex As Exception
             End Try
             For Each lItem As BExItem In Me.pBExApplication.Items
-                If TypeOf lItem Is BExItemGrid And lItem.DataProvider.Name = lDataProvider.Name Then
+                If TypeOf lItem Is BExItemGrid AndAlso Not lItem.DataProvider Is Nothing AndAlso lItem.DataProvider.Name = lDataProvider.Name Then
                     Try
 
                         ' X1/Y1 give the top-left cell and X2/Y2 the bottom-right cell in model
@@ -1128,7 +1130,7 @@ Partial Public Class BEXHWindObjectBrowser
                     End Try
                 End If
             Next
-        ElseIf Not iNode.Parent Is Nothing AndAlso iNode.Parent.Text = "BExGrid" Then
+        ElseIf Not iNode.Parent Is Nothing AndAlso iNode.Parent.Text = "BExGrid" AndAlso iNode.Text.StartsWith("(") AndAlso iNode.Text.IndexOf(")") > 0 Then
             Dim lDataProvider As BExDataProvider = Nothing
             Try
                 ' Cell node, BExGrid, BExResult, DataProvider node, as for formats.
@@ -1143,7 +1145,7 @@ Partial Public Class BEXHWindObjectBrowser
             lColumn = lArray.Substring(0, lArray.IndexOf(","))
             lRow = lArray.Substring(lArray.IndexOf(",") + 1)
             For Each lItem As BExItem In Me.pBExApplication.Items
-                If TypeOf lItem Is BExItemGrid And lItem.DataProvider.Name = lDataProvider.Name Then
+                If TypeOf lItem Is BExItemGrid AndAlso Not lItem.DataProvider Is Nothing AndAlso lItem.DataProvider.Name = lDataProvider.Name Then
                     Try
                         ' The tree shows zero-based array indices, and one is added to each before
                         ' the call. For the "(2,5)" node, model coordinates (3,6) are asked for.
@@ -1301,7 +1303,7 @@ Partial Public Class BEXHWindObjectBrowser
         For Each lItem As BExExcelItem In Me.pBExApplication.Items
             Dim lItemNodeKey As String = "I_" & lItem.Name
             Dim lIndex As Integer = 0
-            Dim lItemNode As New TreeNode
+            Dim lItemNode As TreeNode = Nothing
             ' Every item is checked against every worksheet, and only items whose worksheet name
             ' equals this sheet's name are placed under it.
             If TypeOf (lItem) Is BExItemTextElement And iWorksheetName = lItem.Worksheet.Name Then
@@ -1725,7 +1727,7 @@ Partial Public Class BEXHWindObjectBrowser
         lExcelNode = Me.ExcelTreeView.SelectedNode
         For Each lj As JumpTo In pList
 
-            If lExcelNode.Text = lj.ExcelTreeNode.Text Then
+            If Not lj.ExcelTreeNode Is Nothing AndAlso lExcelNode.Text = lj.ExcelTreeNode.Text Then
                 ' As in JumpToExcelView, the tab change sets the combo to "BEx View", which equals
                 ' the new tab.
                 Me.ObjectBrowserTabControl.SelectedIndex = 0
