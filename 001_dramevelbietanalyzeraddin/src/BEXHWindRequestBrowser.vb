@@ -518,8 +518,8 @@ Public Class BEXHWindRequestBrowser
         ' string is never empty here.
         lString = lString.Substring(0, lString.Length - 1) & vbLf
         For Each lRow As DataRow In iTable.Rows
-            For Each lItem As String In lRow.ItemArray
-                lString = lString & lItem & ","
+            For Each lItem As Object In lRow.ItemArray
+                lString = lString & Convert.ToString(lItem) & ","
             Next
         Next
 
@@ -554,20 +554,6 @@ Public Class BEXHWindRequestBrowser
 
         Dim lFilePath As String
 
-        lFilePath = BExConnect.Temp & "\BExApplicationXML_" & pBExApplication.Description & ".xml"
-        If System.IO.File.Exists(lFilePath) Then
-            lFilePath = BExConnect.Temp & "\BExApplicationXML_" & BExGUID.GetGuid25() & ".xml"
-        End If
-        Dim lSwSerString As System.IO.StreamWriter
-
-        Try
-            ' The file is written as UTF-16 (Encoding.Unicode).
-            lSwSerString = New System.IO.StreamWriter(lFilePath, False, System.Text.Encoding.Unicode)
-        Catch ex As Exception
-            ' If the name built from Description cannot be opened, a GUID name is used instead.
-            lFilePath = BExConnect.Temp & "\BExApplicationXML_" & BExGUID.GetGuid25() & ".xml"
-            lSwSerString = New System.IO.StreamWriter(lFilePath, False, System.Text.Encoding.Unicode)
-        End Try
         If pBExApplication Is Nothing Then
             MsgBox("BExApplication is Nothing", MsgBoxStyle.Exclamation, cBExRequestBrowser)
             Return
@@ -585,11 +571,29 @@ Public Class BEXHWindRequestBrowser
             ' it is replaced with a space.
             lSerString = BExCompression.DeCompress(lSerString, Nothing).Replace("&#x0;", " ")
         End If
-        lSwSerString.Write(lSerString)
-        lSwSerString.Close()
-        Process.Start("notepad++.exe", lFilePath)
+
+        lFilePath = BExConnect.Temp & "\BExApplicationXML_" & pBExApplication.Description & ".xml"
+        If System.IO.File.Exists(lFilePath) Then
+            lFilePath = BExConnect.Temp & "\BExApplicationXML_" & BExGUID.GetGuid25() & ".xml"
+        End If
+        Dim lSwSerString As System.IO.StreamWriter
+
+        Try
+            ' The file is written as UTF-16 (Encoding.Unicode).
+            lSwSerString = New System.IO.StreamWriter(lFilePath, False, System.Text.Encoding.Unicode)
+        Catch ex As Exception
+            ' If the name built from Description cannot be opened, a GUID name is used instead.
+            lFilePath = BExConnect.Temp & "\BExApplicationXML_" & BExGUID.GetGuid25() & ".xml"
+            lSwSerString = New System.IO.StreamWriter(lFilePath, False, System.Text.Encoding.Unicode)
+        End Try
         ' The file is recorded here so it is deleted when the form closes.
         pFilelist.Add(lFilePath)
+        Try
+            lSwSerString.Write(lSerString)
+        Finally
+            lSwSerString.Close()
+        End Try
+        Process.Start("notepad++.exe", lFilePath)
 
     End Sub
 
