@@ -481,7 +481,7 @@ Partial Friend NotInheritable Class BExAddInTexts
 
 	Friend Shared ReadOnly Property Maximum() As String
 		Get
-			Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "602", "Count (do not count zero values)", New String() {})
+			Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT", "602", "Maximum", New String() {})
 		End Get
 	End Property
 
