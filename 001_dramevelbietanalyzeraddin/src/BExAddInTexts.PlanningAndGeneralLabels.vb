@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class BExAddInTexts
         Get
             ' As with the other parameterised texts, the workbook name goes both into the
             ' default and into the argument array.
-            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "026", "The Workbook &" & iWorkbook & " Contains Unsaved Plan Values", New String() {iWorkbook})
+            Return BExTextPool.BWTextReport("RSR_BEXANALYZER_TEXT_DE", "026", "The Workbook " & iWorkbook & " Contains Unsaved Plan Values", New String() {iWorkbook})
         End Get
     End Property
 
