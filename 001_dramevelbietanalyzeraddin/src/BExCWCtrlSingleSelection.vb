@@ -69,6 +69,7 @@ Public Class BExCWCtrlSingleSelection
         Dim entry As CWComboEntry
 
         cmbSingleSelection.Items.Clear()
+        pSelectedValue = Nothing
         ' With no provider name the list stays cleared, so dimensions of an earlier provider do
         ' not remain.
         If iDPName Is Nothing OrElse iDPName = "" Then
