@@ -36,6 +36,7 @@ Public Class BExCWFormCommandOverview
 
         ' The list is reloaded only when the wizard returns OK.
         ret = frmCommandWizard.ShowDialog()
+        frmCommandWizard.Dispose()
         If ret = Windows.Forms.DialogResult.OK Then
             LoadCommandList()
         End If
@@ -74,6 +75,7 @@ Public Class BExCWFormCommandOverview
         ' The item's Tag must hold a BExCWMetaItem or Nothing, otherwise the cast throws.
         frmCommandWizard = New BExCWFormCommandWizard(CWTEditMode.EditCommand, cmd, CType(lviItem.Tag, BExCWMetaItem))
         ret = frmCommandWizard.ShowDialog()
+        frmCommandWizard.Dispose()
         If ret = Windows.Forms.DialogResult.OK Then
             LoadCommandList()
         End If
