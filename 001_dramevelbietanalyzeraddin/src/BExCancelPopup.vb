@@ -110,7 +110,7 @@ Imports dramevel.bi.et.Communication
         lSW.Write(iMessage.Text)
         lSW.Close()
         lString = BExConnect.Connect.DefaultBrowser
-        Call System.Diagnostics.Process.Start(lString, lFileName)
+        Call System.Diagnostics.Process.Start(lString, """" & lFileName & """")
     End Sub
 
     Private Function StringToBytes(ByVal iString As String) As Byte()
