@@ -117,6 +117,7 @@ Imports dramevel.bi.et.BExOpenSaveServices
             ' was, even after an assignment was deleted or chosen.
             iQueryDescription = lChangeDataProvider.pQueryDescription
         End If
+        lChangeDataProvider.Dispose()
         ' Looked up again by name after the dialog, whatever the dialog result.
         Return iApplication.DataProviders(iDPName)
     End Function
