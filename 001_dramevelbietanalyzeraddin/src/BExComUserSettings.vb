@@ -358,6 +358,7 @@ End Class
             eHeight = CInt(lSize.Height)
             lG.Dispose()
             lBmp.Dispose()
+            lFont.Dispose()
         End Sub
 
         ''' <summary>
@@ -593,7 +594,7 @@ End Class
         Friend Shared Function FindWindowEx(ByVal hwndParent As Integer, ByVal hwndChildAfter As Integer, ByVal lpszClass As String, ByVal lpszWindow As String) As Integer
         End Function
 
-        Friend Declare Function GetCursorPos Lib "user32" (ByVal lpPoint As System.Drawing.Point) As Integer
+        Friend Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As System.Drawing.Point) As Integer
 
         <DllImport("user32.dll", EntryPoint:="LoadCursorFromFile")> _
         Friend Shared Function LoadCursorFromFile(ByVal iFileName As String) As Integer
