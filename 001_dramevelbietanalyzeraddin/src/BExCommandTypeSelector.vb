@@ -129,7 +129,9 @@ Friend NotInheritable Class BExDataGridButton
         ClipRect.Y = Me.Top
         ClipRect.Height = Me.Height
         ClipRect.Width = Me.Width
-        Me.InvokePaint(Me, New PaintEventArgs(Me.CreateGraphics(), ClipRect))
+        Using g As Graphics = Me.CreateGraphics()
+            Me.InvokePaint(Me, New PaintEventArgs(g, ClipRect))
+        End Using
     End Sub
 
 End Class
@@ -149,7 +151,9 @@ Friend NotInheritable Class BExDataGridComboButton
         ClipRect.Y = Me.Top
         ClipRect.Height = Me.Height
         ClipRect.Width = Me.Width
-        Me.InvokePaint(Me, New PaintEventArgs(Me.CreateGraphics(), ClipRect))
+        Using g As Graphics = Me.CreateGraphics()
+            Me.InvokePaint(Me, New PaintEventArgs(g, ClipRect))
+        End Using
     End Sub
 
     Protected Overrides Sub RefreshItem(ByVal iIndex As Integer)
