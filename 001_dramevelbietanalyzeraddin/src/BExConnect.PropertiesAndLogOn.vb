@@ -61,23 +61,24 @@ Partial Public NotInheritable Class BExConnect
                 Return BExColorScheme.Blue
             Else
                 Try
-                    Dim ColorSchemeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(REG, False)
-                    If ColorSchemeKey Is Nothing Then
-                        Return BExColorScheme.Blue
-                    End If
-                    If ColorSchemeKey.GetValue("Theme") Is Nothing Then
-                        Return BExColorScheme.Blue
-                    End If
-                    Select Case ColorSchemeKey.GetValue("Theme").ToString
-                        Case "1"
+                    Using ColorSchemeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(REG, False)
+                        If ColorSchemeKey Is Nothing Then
                             Return BExColorScheme.Blue
-                        Case "2"
-                            Return BExColorScheme.Silver
-                        Case "3"
-                            Return BExColorScheme.Black
-                        Case Else
+                        End If
+                        If ColorSchemeKey.GetValue("Theme") Is Nothing Then
                             Return BExColorScheme.Blue
-                    End Select
+                        End If
+                        Select Case ColorSchemeKey.GetValue("Theme").ToString
+                            Case "1"
+                                Return BExColorScheme.Blue
+                            Case "2"
+                                Return BExColorScheme.Silver
+                            Case "3"
+                                Return BExColorScheme.Black
+                            Case Else
+                                Return BExColorScheme.Blue
+                        End Select
+                    End Using
                 Catch e As System.Security.SecurityException
                     Return BExColorScheme.Blue
                 Catch e As UnauthorizedAccessException
@@ -327,7 +328,9 @@ Partial Public NotInheritable Class BExConnect
         Get
             'liest die BEx Trust-Registry
             Try
-                Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SAP.BusinessExplorer.Analyzer\ANA_TRUST_XL2010").GetValue("TRUST").Equals("X")
+                Using trustKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SAP.BusinessExplorer.Analyzer\ANA_TRUST_XL2010")
+                    Return trustKey.GetValue("TRUST").Equals("X")
+                End Using
             Catch ex As Exception
                 Return False
             End Try
@@ -341,7 +344,9 @@ Partial Public NotInheritable Class BExConnect
         Get
             'liest die BEx hide WorkSheet-Registry aus 
             Try
-                Return Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SAP.BusinessExplorer.Analyzer\ANA_HIDE_WORKSHEET").GetValue("HIDE").Equals("X")
+                Using hideKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SAP.BusinessExplorer.Analyzer\ANA_HIDE_WORKSHEET")
+                    Return hideKey.GetValue("HIDE").Equals("X")
+                End Using
             Catch ex As Exception
                 Return False
             End Try
