@@ -142,12 +142,16 @@ Partial Public NotInheritable Class BExConnect
                 ' those processes.
                 oSemaphore = New System.Threading.Semaphore(1, 1, cLockSaveExcel)
                 Call oSemaphore.WaitOne()
-                Trace.WriteLine("BExConnect.MenuRefreshPrecalc:Entering the semaphore for Save Excel ")
-                Trace.Flush()
-                lBExApp.Workbook.save()
-                Trace.WriteLine("BExConnect.MenuRefreshPrecalc:Exiting the semaphore for Save Excel ")
-                Trace.Flush()
-                oSemaphore.Release()
+                Try
+                    Trace.WriteLine("BExConnect.MenuRefreshPrecalc:Entering the semaphore for Save Excel ")
+                    Trace.Flush()
+                    lBExApp.Workbook.save()
+                    Trace.WriteLine("BExConnect.MenuRefreshPrecalc:Exiting the semaphore for Save Excel ")
+                    Trace.Flush()
+                Finally
+                    oSemaphore.Release()
+                    oSemaphore.Close()
+                End Try
                 Trace.WriteLine("BExConnect.MenuRefreshPrecalc: After Save")
                 Trace.Flush()
                 cTrace = BExExcelTraceListener.getTraceString
@@ -190,12 +194,14 @@ Partial Public NotInheritable Class BExConnect
                     If System.IO.File.Exists(lFilePath) = False Then
                         'File not present, copy from embedded resource
                         Dim lAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
-                        Dim lFileStream As System.IO.Stream = lAssembly.GetManifestResourceStream("EXCEL.EXE.manifest")
-                        Dim lDestFileStream As System.IO.FileStream = System.IO.File.Create(lFilePath)
-                        Dim lByteArray(CInt(lFileStream.Length)) As Byte
-                        lFileStream.Read(lByteArray, 0, CInt(lFileStream.Length))
-                        lDestFileStream.Write(lByteArray, 0, lByteArray.Length - 1)
-                        lDestFileStream.Close()
+                        Using lFileStream As System.IO.Stream = lAssembly.GetManifestResourceStream("EXCEL.EXE.manifest")
+                            Using lDestFileStream As System.IO.FileStream = System.IO.File.Create(lFilePath)
+                                Dim lByteArray(CInt(lFileStream.Length)) As Byte
+                                lFileStream.Read(lByteArray, 0, CInt(lFileStream.Length))
+                                lDestFileStream.Write(lByteArray, 0, lByteArray.Length - 1)
+                                lDestFileStream.Close()
+                            End Using
+                        End Using
                     End If
 
                 End If
