@@ -218,6 +218,8 @@ Partial Public NotInheritable Class BExConnect
             If iMemberX <> "" And iMemberY <> "" Then
                 '-- if both dimensions are specified
                 '-- the result is returned unchanged
+                pIsprecalculating = False
+                CurrentlyCalculating = False
                 Return lValue
             End If
 
@@ -299,6 +301,8 @@ Partial Public NotInheritable Class BExConnect
                 End If
 
             End If
+
+            If iDataprovider.IndexOf("!"c) = -1 Then pWorkbookName = ExcelApplication.ActiveWorkbook.Name
 
             '-- handle calculation situations in excel sheets, if excel
             '-- messages process the RowColChanged after BeforeSelectionChage
