@@ -244,18 +244,19 @@ Partial Public NotInheritable Class BExConnect
     End Sub
 
     ''' <summary>
-    ''' While pSetDirtyHintForCopy is not set, the method returns before passing the event on, so
-    ''' SheetActivate listeners are reached only while the flag is set.
+    ''' While pSetDirtyHintForCopy is set, the report workbook is marked dirty first; the event is
+    ''' always passed on to SheetActivate listeners.
     ''' </summary>
     Private Sub ProcessSheetActivate(ByVal iSheet As Object)
         'sicherstellen, dass alle sheets öffnenden nach dem copy auf dirty gesetzt sind
-        If Not pSetDirtyHintForCopy Then Exit Sub
-        Dim lBExWorkbook As BExExcelApplication = BExExcelApplication.BExApplication(CType(iSheet.Parent.Name, String), False)
-        If Not lBExWorkbook Is Nothing Then
-            lBExWorkbook.SetDirty()
-            ' The flag is always True here, so this clears it. Only the first activated sheet of a
-            ' report workbook uses up the hint; sheets of other workbooks leave it set.
-            pSetDirtyHintForCopy = Not pSetDirtyHintForCopy
+        If pSetDirtyHintForCopy Then
+            Dim lBExWorkbook As BExExcelApplication = BExExcelApplication.BExApplication(CType(iSheet.Parent.Name, String), False)
+            If Not lBExWorkbook Is Nothing Then
+                lBExWorkbook.SetDirty()
+                ' The flag is always True here, so this clears it. Only the first activated sheet of a
+                ' report workbook uses up the hint; sheets of other workbooks leave it set.
+                pSetDirtyHintForCopy = Not pSetDirtyHintForCopy
+            End If
         End If
         ' Aufruf des Events _Workbook.SheetActivate für alle offenen Workbooks
         Connect.RaiseEventSheetActivate(iSheet)
@@ -357,8 +358,10 @@ Partial Public NotInheritable Class BExConnect
             ' A missing key is created and then opened writable.
             If lSubKey Is Nothing Then
 
-                Microsoft.Win32.Registry.ClassesRoot. _
+                Dim lCreatedKey As Microsoft.Win32.RegistryKey = _
+                    Microsoft.Win32.Registry.ClassesRoot. _
                     CreateSubKey(lKeyName)
+                If lCreatedKey IsNot Nothing Then lCreatedKey.Close()
                 lSubKey = _
                     Microsoft.Win32.Registry.ClassesRoot. _
                     OpenSubKey(lKeyName, True)
@@ -367,7 +370,11 @@ Partial Public NotInheritable Class BExConnect
 
             ' Security and access errors are only traced, so the value stays unwritten and the
             ' caller gets no error.
-            lSubKey.SetValue("", iSubKeyValue)
+            Try
+                lSubKey.SetValue("", iSubKeyValue)
+            Finally
+                If lSubKey IsNot Nothing Then lSubKey.Close()
+            End Try
 
         Catch SecurityException1 As System.Security.SecurityException
             'object is in local computer security policy
