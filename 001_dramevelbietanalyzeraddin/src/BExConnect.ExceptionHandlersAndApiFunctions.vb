@@ -179,6 +179,10 @@ Partial Public NotInheritable Class BExConnect
 
         lBExExcelApplication = BExConnect.BExWorkbook(iWorkbookName)
 
+        If iRange Is Nothing Then
+            Return Nothing
+        End If
+
         For Each lBExItem In lBExExcelApplication.Items
 
             ' Intersect only works with ranges on one sheet, so the sheet names are compared
@@ -293,7 +297,7 @@ Partial Public NotInheritable Class BExConnect
         Else
 
             iIntValue = lDimension.GetFilterText(1000)
-            If lDimension.HierarchyActive Then
+            If lDimension.HierarchyActive AndAlso lDimension.Filters.Count > 0 Then
                 iHierValue = lDimension.Filters(0).High
             Else
                 iHierValue = ""
