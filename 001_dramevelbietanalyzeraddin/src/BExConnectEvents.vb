@@ -175,13 +175,14 @@ Partial Public NotInheritable Class BExConnect
 			' This is an information box only; no connection is kept.
 			MsgBox(BExAddInTexts.TheSystemIsNotABWSystem, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, BExAddInTexts.BusinessExplorer)
 		Catch ex As BExRfcRuntimeException
-			' The popup shows the exception text under message 856.
+			' The popup shows the server error text and the exception text under message 856.
 			Dim lMessageTable As New BICS_PROV_T_MESSAGE()
 			Dim lStandard As New BICS_PROV_MESSAGE()
 			lStandard.Msgid = "RSR_EXCEL_RUNTIME"
 			lStandard.Msgty = "E"
 			lStandard.Msgno = "856"
 			lStandard.Text = BExAddInTexts.ServerError
+			lMessageTable.Add(lStandard)
 
 			lStandard = New BICS_PROV_MESSAGE()
 			lStandard.Msgid = "RSR_EXCEL_RUNTIME"
@@ -274,7 +275,7 @@ Partial Public NotInheritable Class BExConnect
 				lBreite = lExcelApp.Width + lExcelApp.Left
 				lPointX = lPointX - (lExcelApp.Left * lDpiX)
 			End If
-			If lActiveWindow.Left <> ExcelWindowState.xlMaximized Then
+			If lActiveWindow.WindowState <> ExcelWindowState.xlMaximized Then
 				lBreite = lBreite - (lExcelApp.Width - (lActiveWindow.Left + lActiveWindow.Width))
 				lPointX = lPointX - (lActiveWindow.Left * lDpiX)
 			End If
@@ -287,7 +288,7 @@ Partial Public NotInheritable Class BExConnect
 	End Function
 
 	Friend Shared Function RegistryGet(ByVal iSubKeyName As String) As String
-		Dim lKey As RegistryKey
+		Dim lKey As RegistryKey = Nothing
 		Try
 			' The key is opened read-only under the current user. A missing key or value returns
 			' "".
@@ -303,6 +304,8 @@ Partial Public NotInheritable Class BExConnect
 			Trace.WriteLine("BExConnect.RegistryGet: System.UnauthorizedAccessException" + ex.Message)
 		Catch ex As Exception
 			Throw New Exception("CriticalProgramError", ex)
+		Finally
+			If lKey IsNot Nothing Then lKey.Close()
 		End Try
 		Return ""
 	End Function
