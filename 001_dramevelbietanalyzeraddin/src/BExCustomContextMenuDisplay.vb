@@ -68,7 +68,7 @@ Partial Public Class BExCustomContextMenuDisplay
                     iParameter.Add("CCONTEXT_MENU_POSITION", iRowCount, BExItemContextMenu.Position.Bottom.ToString())
             End Select
 
-            aColumn = CType(aRow.Item(cColumnCellType), System.String)
+            aColumn = Convert.ToString(aRow.Item(cColumnCellType))
             Select Case (aColumn)
                 Case BExAddInTexts.CellType_All
                     iParameter.Add("CCONTEXT_MENU_CELLTYPE", iRowCount, BExItemContextMenu.CellType.All.ToString())
@@ -270,7 +270,7 @@ Partial Public Class BExCustomContextMenuDisplay
         Dim aDataRow As DataRow = aDataTable.NewRow()
         ' ItemArray is positional, so this order must match the column order added in
         ' SetProperties: label, visibility, function, position, cell type.
-        aDataRow.ItemArray = New Object() {aName, aVisibleString, "", aPosition, "All"}
+        aDataRow.ItemArray = New Object() {aName, aVisibleString, "", aPosition, BExAddInTexts.CellType_All}
         aDataTable.Rows.Add(aDataRow)
         ' Commits the change so the table keeps no pending added or deleted row states.
         aDataTable.AcceptChanges()
