@@ -82,7 +82,7 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
                 ' Adds the chosen or typed text to the combo's table so it can be picked
                 ' again. The table must have Name and Text columns.
                 Dim lmydt As DataTable = CType(Me.pCombo.DataSource, DataTable)
-                If Not (Me.pCombo.Items.Contains(lInstantText)) Then
+                If Not ContainsName(lmydt, lInstantText) Then
                     Dim newRow As DataRow = lmydt.NewRow
                     newRow("Name") = lInstantText
                     newRow("Text") = lInstantText
@@ -95,7 +95,7 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
                 End If
                 Dim lmydt As DataTable = CType(Me.pCombo.DataSource, DataTable)
 
-                If Not (Me.pCombo.Items.Contains(lInstantText)) Then
+                If Not ContainsName(lmydt, lInstantText) Then
                     Dim newRow As DataRow = lmydt.NewRow
                     newRow("Name") = lInstantText
                     newRow("Text") = lInstantText
@@ -103,9 +103,13 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
                 End If
             End If
 
-            ' Every branch writes the value here as a string. A DBNull becomes an empty
-            ' string.
-            SetColumnValueAtRow(iDataSource, iRowNum, lValue.ToString)
+            ' Every branch writes the value here as a string, except a DBNull, which is
+            ' written as is.
+            If lValue Is Convert.DBNull Then
+                SetColumnValueAtRow(iDataSource, iRowNum, lValue)
+            Else
+                SetColumnValueAtRow(iDataSource, iRowNum, lValue.ToString)
+            End If
 
         Catch ex As Exception
             Trace.WriteLine("DataGridComboBox.Commit: " + ex.Message)
@@ -177,9 +181,9 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
         End Try
 
         ' Non-null instant text means editing began with a keystroke. That text replaces the
-        ' selection, and the caret goes to the end instead of selecting everything.
+        ' combo text, and the caret goes to the end instead of selecting everything.
         If iInstantText IsNot Nothing Then
-            pCombo.SelectedValue = iInstantText
+            pCombo.text = iInstantText
         End If
 
         pCombo.RightToLeft = DataGridTableStyle.DataGrid.RightToLeft
@@ -220,7 +224,9 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
                 lPos = lText.IndexOf("r\\n", lPos + 1)
                 lCount += 1
             Loop
+            Exit Do
         Loop
+        Return lCount * DataGridTableStyle.DataGrid.Font.Height + pYMargin
 
     End Function
 
@@ -328,6 +334,7 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
         iG.FillRectangle(iBackBrush, lTextBounds)
         lTextBounds.Offset(0, pYMargin)
         lTextBounds.Height = lTextBounds.Height - pYMargin
+        lLayout = lTextBounds
         iG.DrawString(iText, DataGridTableStyle.DataGrid.Font, iForeBrush, lLayout, lFormat)
         lFormat.Dispose()
 
@@ -338,6 +345,13 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
         pCombo.text = pOldVal
 
     End Sub
+
+    Private Function ContainsName(ByVal iTable As DataTable, ByVal iName As String) As Boolean
+        For Each lRow As DataRow In iTable.Rows
+            If lRow("Name").ToString = iName Then Return True
+        Next
+        Return False
+    End Function
 
     ''' <summary>
     ''' Moves the combo into the new grid's controls so it is drawn over that grid's cells.
@@ -427,16 +441,20 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
             For Each iVar As BExDeSer_VariableDefinition In mVarContainer.VariableContainer.Definitions
                 ' Acts on values that have been retrieved and deserialized
                 'add in combo
+                Dim lFound As Boolean = False
                 For Each lRow As DataRow In CType(Me.pCombo.DataSource, DataTable).Rows
-                    ' Leaves at the first variable already in the list, so variables after it
-                    ' are not added.
+                    ' A variable already in the list is skipped, and the next one is
+                    ' checked.
                     If CType(lRow("Name"), String) = iVar.VNAM Then
-                        Exit Sub
+                        lFound = True
+                        Exit For
                     End If
                 Next
                 ' The array fills the columns in table order, which assumes Name and Text are
                 ' the first two columns.
-                CType(Me.pCombo.DataSource, DataTable).Rows.Add(New Object() {iVar.VNAM, iVar.VNAM})
+                If Not lFound Then
+                    CType(Me.pCombo.DataSource, DataTable).Rows.Add(New Object() {iVar.VNAM, iVar.VNAM})
+                End If
 
             Next
         Catch ex As Exception
