@@ -146,7 +146,7 @@ Partial Public Class BExDataProviderDisplay
                 If BExUtil.isActiveANA_DESIGNMODE_OPT Then
                     Me.btnDataProviderChange.Enabled = True
                 Else
-                    If pDataProvider.Online = True Then
+                    If pDataProvider IsNot Nothing AndAlso pDataProvider.Online = True Then
                         Me.btnDataProviderChange.Enabled = True
                     Else
                         Me.btnDataProviderChange.Enabled = False
