@@ -607,7 +607,7 @@ Public NotInheritable Class BExDragAndDropProcessor
                                                     ByVal ilParam As Integer) As Integer
 
         Hook()
-        Dim wasDragging As Boolean
+        Dim wasDragging As Boolean = Me.pDragging
         ' For WM_SETCURSOR, wParam is the window that contains the cursor; any other window resets
         ' the drag state.
         If iwParam <> iWindowHandle Then
