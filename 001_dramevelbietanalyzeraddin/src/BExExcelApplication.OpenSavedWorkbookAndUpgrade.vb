@@ -114,6 +114,7 @@ Partial Public Class BExExcelApplication
 
             wb = excelapp.Workbook()
             excelapp.pWorkbookID = iWbid
+            Dim lEventsStatus As Boolean = BExConnect.ExcelApplication.EnableEvents()
 
             Try
                 If iAddin = False Then
@@ -123,7 +124,7 @@ Partial Public Class BExExcelApplication
                     For iIndexWb = 1 To iUpperLimit
                         ' Events stay off while windows are toggled and are restored before the
                         ' final show. Every window ends visible, whatever its starting state.
-                        Dim lEventsStatus As Boolean = BExConnect.ExcelApplication.EnableEvents()
+                        lEventsStatus = BExConnect.ExcelApplication.EnableEvents()
                         BExConnect.ExcelApplication.EnableEvents = False
 
 
@@ -150,6 +151,7 @@ Partial Public Class BExExcelApplication
                 End If
 
             Catch COMEx As COMException
+                BExConnect.ExcelApplication.EnableEvents = lEventsStatus
 
 
                 Dim BICS_ProvMessage As New BICS_PROV_TYPES.BICS_PROV_MESSAGE
@@ -250,6 +252,7 @@ Partial Public Class BExExcelApplication
     Private Function DoUpgrade(Optional ByVal iCancel As Boolean = False) As Boolean
 
         If Not iCancel Then
+            Dim bOrigScreenUpdating As Boolean = BExConnect.ExcelApplication.ScreenUpdating()
 
             Try
 
@@ -257,7 +260,6 @@ Partial Public Class BExExcelApplication
                 BExConnect.Cursor = BExConnect.MousePointer.Wait
 
                 Dim deserApp As BExDeSer_Page
-                Dim bOrigScreenUpdating As Boolean = BExConnect.ExcelApplication.ScreenUpdating()
 
 
                 'for Upgrade
@@ -296,6 +298,7 @@ Partial Public Class BExExcelApplication
 
 
             Catch ex As Runtime.InteropServices.COMException
+                BExConnect.ExcelApplication.ScreenUpdating = bOrigScreenUpdating
                 BExConnect.Cursor = BExConnect.MousePointer.Default
                 Trace.WriteLine("BExExcelApplication.New: Upgrade failed")
             End Try
