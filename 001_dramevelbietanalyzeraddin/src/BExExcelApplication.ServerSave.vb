@@ -120,11 +120,17 @@ Partial Public Class BExExcelApplication
                 Dim lSaveMessage As String = BExAddInTexts.SavingWithMacro
                 lDialogResult = MessageBox.Show(lSaveMessage, lSaveLabel, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
-                ' If the user declines, the windows are made visible again, screen updating is
-                ' restored and the function returns False without uploading.
+                ' If the user declines or the old-format save fails, the windows are made visible
+                ' again, screen updating is restored and the function returns False without uploading.
                 If lDialogResult = DialogResult.Yes Then
-                    Workbook.SaveAs(Filename:=lConnectionName, FileFormat:=ExcelFileFormat.xlExcelXLS)
-                Else
+                    Try
+                        Workbook.SaveAs(Filename:=lConnectionName, FileFormat:=ExcelFileFormat.xlExcelXLS)
+                    Catch
+                        lDialogResult = DialogResult.No
+                    End Try
+                End If
+                If lDialogResult <> DialogResult.Yes Then
+                    Me.pInsideServerSave = False
                     'All Worksheets sichtbar schalten
                     lWorksheetsCount = lExcelWorkbook.Windows.Count
                     For lWorksheetIndex = 1 To lWorksheetsCount
