@@ -80,13 +80,14 @@ Partial Public Class BExExcelApplication
     End Sub
 
     Private Function HandleHugeWorkbookOffline(ByVal lFileName As String) As Boolean
+        Dim lSr As StreamReader = Nothing
         Try
             Dim lRepositorySheet = RepositorySheet
             If lRepositorySheet Is Nothing Then
                 lRepositorySheet = RepositorySheet
                 If lRepositorySheet Is Nothing Then Exit Function
             End If
-            Dim lSr As StreamReader = New StreamReader(lFileName)
+            lSr = New StreamReader(lFileName)
             ' .xls workbooks keep the metadata in a named script on the repository sheet;
             ' other formats use a custom XML part.
             If IsXlsWorkbookFormat() Then
@@ -107,6 +108,7 @@ Partial Public Class BExExcelApplication
                     Catch UnhauthAccEx As System.UnauthorizedAccessException
                         BExExcelTraceListener.WriteExceptionToTrace(UnhauthAccEx)
                         Trace.WriteLine("BExExcelapplication.SerString: Exception at lRepositorySheet.Scripts.Add")
+                        Throw
                     End Try
                 End If
             Else
@@ -133,6 +135,7 @@ Partial Public Class BExExcelApplication
             lSr.Close()
             HandleHugeWorkbookOffline = False
         Catch ex As Exception
+            If Not lSr Is Nothing Then lSr.Close()
             HandleHugeWorkbookOffline = True
         End Try
 
