@@ -33,7 +33,7 @@ Partial Public Class BExExcelApplication
 				' a style without a palette colour takes the theme's index here.
 				If style.Interior.ColorIndex < 1 Then style.Interior.ColorIndex = sStyle.ColorIndex
 				Try
-					BExConnect.SetColor(WorkbookName, style.Interior.ColorIndex, iColors(style.Interior.ColorIndex))
+					BExConnect.SetColor(WorkbookName, sStyle.ColorIndex, iColors(sStyle.ColorIndex))
 				Catch ex As IndexOutOfRangeException
 				End Try
 			End If
