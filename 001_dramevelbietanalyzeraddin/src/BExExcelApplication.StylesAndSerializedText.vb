@@ -193,6 +193,10 @@ Partial Public Class BExExcelApplication
                     Return True
                 Case "SAPBEXstdItemX"
                     Return True
+                Case "SAPBEXresData"
+                    Return True
+                Case "SAPBEXresItem"
+                    Return True
             End Select
             Return False
         End Get
@@ -288,6 +292,7 @@ Partial Public Class BExExcelApplication
                     Catch ex As System.UnauthorizedAccessException
                         BExExcelTraceListener.WriteExceptionToTrace(ex)
                         Trace.WriteLine("BExExcelapplication.SerString: Exception at lRepositorySheet.Scripts.Add")
+                        lScript = Nothing
                         'now there is no possibility to store the data in the sheet
                     End Try
                 End If
