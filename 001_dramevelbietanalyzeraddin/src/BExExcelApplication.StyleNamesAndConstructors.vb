@@ -173,7 +173,8 @@ Partial Public Class BExExcelApplication
                     Style = BExTheme.BExStyle.resDataEmph
                 Case "SAPBEXundefined"
                     Style = BExTheme.BExStyle.undefined
-                ' The unassignedItem name has no entry here, so it ends up in Case Else.
+                Case "SAPBEXunassignedItem"
+                    Style = BExTheme.BExStyle.unassignedItem
                 Case Else
             End Select
 
