@@ -193,8 +193,11 @@ Partial Public Class BExExcelApplication
 			If Properties.ApplicationMode = dramevel.bi.et.analyzer.api.BExApplicationProperties.BExApplicationMode.Background Then
 				' In background mode, Excel redraw is switched off while processing runs.
 				BExConnect.ExcelApplication.ScreenUpdating = False
-				MyBase.Process(iParameter)
-				BExConnect.ExcelApplication.ScreenUpdating = True
+				Try
+					MyBase.Process(iParameter)
+				Finally
+					BExConnect.ExcelApplication.ScreenUpdating = True
+				End Try
 			Else
 				MyBase.Process(iParameter)
 			End If
