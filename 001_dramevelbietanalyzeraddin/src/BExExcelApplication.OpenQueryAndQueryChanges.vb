@@ -267,7 +267,7 @@ Partial Public Class BExExcelApplication
 
         Catch exception As Exception
             BExExcelTraceListener.WriteExceptionToTrace(exception)
-            If Not TypeOf exception Is COMException AndAlso CType(exception, COMException).ErrorCode = -2146827284 Then
+            If Not (TypeOf exception Is COMException AndAlso (CType(exception, COMException).ErrorCode = -2147417839 OrElse CType(exception, COMException).ErrorCode = -2146827284)) Then
                 ' -2147417839 = The message was filtered out by the application
                 ' -2146827284 = LogError 0
                 'MS Office Error
