@@ -124,6 +124,7 @@ Partial Public Class BExExcelApplication
                 Workbook.Saved = lOldSavedState 'restore the value of Saved that was saved before the value of enableevents was changed to False, otherwise, closing workbook after undo will ocure the question if the user wants to save the workbook.
             End Try
         Next
+        Workbook.Saved = lOldSavedState
         BExConnect.ExcelApplication.enableevents = lOldEnableEvents
     End Sub
 
@@ -258,8 +259,8 @@ Partial Public Class BExExcelApplication
 
         If CommunicationFactory.Connected Then
             lOldScreenUpdating = BExConnect.ExcelApplication.ScreenUpdating
-            ' Calculation stays manual for all of design mode. It is restored only by the
-            ' PopCalculationMode in SwitchModeToAnalysisMode.
+            ' Calculation stays manual for all of design mode. It is restored by the
+            ' PopCalculationMode in SwitchModeToAnalysisMode, or below when the switch stops.
             PushCalculationMode(cxlManual)
             BExUtil.BExTrace.StartTrace("BExExcelApplication.SwitchToDesignMode - Synchronize and Update", False)
             Dim lRender As Boolean = False
@@ -272,6 +273,7 @@ Partial Public Class BExExcelApplication
                 Else
                     SynchronizeApplication(True, BExSynchronizationMode.bxcSynchronizationModeDataProviderStates)
                     If Not ServerStateExists Then
+                        PopCalculationMode()
                         Return False
                     End If
                 End If
@@ -284,6 +286,7 @@ Partial Public Class BExExcelApplication
             End If
 
             If Not CheckPlanValuesTransferred(True) Then
+                PopCalculationMode()
                 Return False
             End If
 
@@ -311,6 +314,9 @@ Partial Public Class BExExcelApplication
             Try
                 If RepositorySheet Is Nothing Then
                     If Not AttachRepositorySheet(True) Then
+                        RestoreSheetState(String.Empty, Nothing)
+                        BExConnect.ExcelApplication.ScreenUpdating = lOldScreenUpdating
+                        PopCalculationMode()
                         Return False
                     End If
                 End If
