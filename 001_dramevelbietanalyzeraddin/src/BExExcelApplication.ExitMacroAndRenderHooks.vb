@@ -250,19 +250,21 @@ Partial Public Class BExExcelApplication
         End Try
         Try
             'check if macro acess is disabled
-            Dim oRegistryKey_GPO As RegistryKey = Registry.CurrentUser.OpenSubKey(pRegExcelTrustVBASetting_GPO)
-            Dim oRegistryKey As RegistryKey = Registry.CurrentUser.OpenSubKey(pRegExcelTrustVBASetting)
-            ' The policy key wins: once it has an accessvbom value, the user key is not read.
-            ' Equals(1) matches only an integer value of 1.
-            If oRegistryKey_GPO IsNot Nothing AndAlso oRegistryKey_GPO.GetValue("accessvbom") IsNot Nothing Then
-                If oRegistryKey_GPO.GetValue("accessvbom").Equals(1) Then
-                    RaiseEvent CodeGeneration()
-                End If
-            ElseIf oRegistryKey IsNot Nothing AndAlso oRegistryKey.GetValue("AccessVBOM") IsNot Nothing Then
-                If oRegistryKey.GetValue("AccessVBOM").Equals(1) Then
-                    RaiseEvent CodeGeneration()
-                End If
-            End If
+            Using oRegistryKey_GPO As RegistryKey = Registry.CurrentUser.OpenSubKey(pRegExcelTrustVBASetting_GPO)
+                Using oRegistryKey As RegistryKey = Registry.CurrentUser.OpenSubKey(pRegExcelTrustVBASetting)
+                    ' The policy key wins: once it has an accessvbom value, the user key is not read.
+                    ' Equals(1) matches only an integer value of 1.
+                    If oRegistryKey_GPO IsNot Nothing AndAlso oRegistryKey_GPO.GetValue("accessvbom") IsNot Nothing Then
+                        If oRegistryKey_GPO.GetValue("accessvbom").Equals(1) Then
+                            RaiseEvent CodeGeneration()
+                        End If
+                    ElseIf oRegistryKey IsNot Nothing AndAlso oRegistryKey.GetValue("AccessVBOM") IsNot Nothing Then
+                        If oRegistryKey.GetValue("AccessVBOM").Equals(1) Then
+                            RaiseEvent CodeGeneration()
+                        End If
+                    End If
+                End Using
+            End Using
         Catch ex As UnauthorizedAccessException
             Trace.WriteLine("BExExcelApplication.RegistryGet: System.UnauthorizedAccessException" + ex.Message)
             ' Without read access to the keys, code generation is still attempted. Other errors
