@@ -166,44 +166,47 @@ Partial Public Class BExExcelApplication
 
         ' This flag is True only while the file is being written here, letting other handlers tell
         ' a server save from a user save.
-        pInsideServerSave = True
-
-        ' CheckCompatibility exists only from Excel 12 on. Turning it off keeps the compatibility
-        ' dialog from interrupting the save.
-        If Not BExConnect.ExcelVersion < 12 Then
-            lWorkBook.CheckCompatibility = False
-        End If
-
-        lWorkBook.Save()
-
-        pInsideServerSave = False
-
         Try
-            If (Not BExConnect.HideWorkSheet) Then
-                'Need to Unprotect all sheets
-                For i As Integer = 1 To CType(lWorkBook, Object).Windows.Count
-                    CType(lWorkBook, Object).Windows(i).Visible = True
-                Next
+            pInsideServerSave = True
 
-                'Need to Unprotect all sheets
-                For Each lWorksheet As Object In CType(lWorkBook, Object).Sheets
-
-                    Dim lBExWorksheet As Worksheet = CType(lWorksheets.Item(lWorksheet.Name), BExExcelApplication.Worksheet)
-
-                    lWorksheet.Visible = lBExWorksheet.Visible
-                Next
+            ' CheckCompatibility exists only from Excel 12 on. Turning it off keeps the compatibility
+            ' dialog from interrupting the save.
+            If Not BExConnect.ExcelVersion < 12 Then
+                lWorkBook.CheckCompatibility = False
             End If
 
-        Catch e As COMException
-            System.Diagnostics.Trace.WriteLine("BExExcelApplication.Unprotect: " & e.Message)
+            lWorkBook.Save()
+
+        Finally
+            pInsideServerSave = False
+
+            Try
+                If (Not BExConnect.HideWorkSheet) Then
+                    'Need to Unprotect all sheets
+                    For i As Integer = 1 To CType(lWorkBook, Object).Windows.Count
+                        CType(lWorkBook, Object).Windows(i).Visible = True
+                    Next
+
+                    'Need to Unprotect all sheets
+                    For Each lWorksheet As Object In CType(lWorkBook, Object).Sheets
+
+                        Dim lBExWorksheet As Worksheet = CType(lWorksheets.Item(lWorksheet.Name), BExExcelApplication.Worksheet)
+
+                        lWorksheet.Visible = lBExWorksheet.Visible
+                    Next
+                End If
+
+            Catch e As COMException
+                System.Diagnostics.Trace.WriteLine("BExExcelApplication.Unprotect: " & e.Message)
+            End Try
+
+            lWorkBook.Sheets(lExcelActiveSheet).Activate()
+
+
+            pWorkbook = lWorkBook
+
+            BExConnect.ExcelApplication.ScreenUpdating = lScreenUpdating
         End Try
-
-        lWorkBook.Sheets(lExcelActiveSheet).Activate()
-
-
-        pWorkbook = lWorkBook
-
-        BExConnect.ExcelApplication.ScreenUpdating = lScreenUpdating
 
         ' The bytes sent to the server are read from the file just written, so they must be read
         ' after Save.
