@@ -42,6 +42,7 @@ Partial Public Class BExExcelApplication
 
                 '---------------------------------------------------
                 eSysFileName = "00"
+                newStatTicks = DateTime.Now.Ticks
             Else
 
                 '---------------------------------------------------------------
@@ -394,7 +395,7 @@ Partial Public Class BExExcelApplication
         ' switches to a GUID name.
         For Each newObj As Object In BExConnect.ExcelApplication.workbooks
             If newObj.name = cExcelName Then
-                cExcelName = BExGUID.GetGuid25() & newExtension
+                cExcelName = BExGUID.GetGuid25() & GetWorkbookExtensionFromCode(iExtensionCode)
                 cLocalFileName = BExFileUtilities.Workbooks & "\" & cExcelName
                 Exit For
             End If
@@ -419,9 +420,8 @@ Partial Public Class BExExcelApplication
             Try
                 BExConnect.ExcelApplication.Cursor = 2 ' vbAppStarting
                 newOsResult = BExHelpWindows.OpenWorkbook(0)
+            Finally
                 BExConnect.ExcelApplication.Cursor = -4143 'vbDefault
-            Catch ex As Exception
-                Throw ex
             End Try
 
             If Not newOsResult Is Nothing Then
