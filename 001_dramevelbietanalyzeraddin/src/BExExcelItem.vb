@@ -232,7 +232,7 @@ Public MustInherit Class BExExcelItem
                         Catch ex1 As COMException
                             Return Nothing
                         Catch ex3 As Exception
-                            Throw New Exception("CriticalProgramError", ex)
+                            Throw New Exception("BExExcelItem.Range-01", ex3)
                         End Try
 
                     End If
@@ -321,8 +321,9 @@ Public MustInherit Class BExExcelItem
         Set(ByVal value As String)
             ' Every failure in the setter is swallowed, so pRange may be left Nothing after a
             ' bad address.
+            Dim m_ExcelZoom As Integer = 100
             Try
-                Dim m_ExcelZoom As Integer = BExConnect.ExcelApplication.Windows(1).Zoom
+                m_ExcelZoom = BExConnect.ExcelApplication.Windows(1).Zoom
                 ' Zoom is forced to 100 while the shape is sized and restored afterwards.
                 ' GetShapeAddress does the same.
                 If m_ExcelZoom <> 100 Then BExConnect.ExcelApplication.Windows(1).Zoom = 100
@@ -356,6 +357,9 @@ Public MustInherit Class BExExcelItem
                     End Try
                 End If
 
+            Catch ex As Exception
+            End Try
+            Try
                 If m_ExcelZoom <> 100 Then BExConnect.ExcelApplication.Windows(1).Zoom = m_ExcelZoom
             Catch ex As Exception
             End Try
@@ -630,6 +634,7 @@ Public MustInherit Class BExExcelItem
 
         Dim oNewAttributes As New BExParameter
         Dim oProperties As BExDeSer_ItemProp() = GetAttributes()
+        If oProperties Is Nothing Then Return
         Dim oChartDescr As BExChart.ChartDescription
         Dim oChartsHash As New Hashtable
         Dim m_number As Integer
@@ -723,7 +728,7 @@ Public MustInherit Class BExExcelItem
     ''' <summary>
     ''' There are three possible results: False when the sheets differ, Nothing when the
     ''' rectangles do not overlap, and otherwise the overlapping worksheet range. Only the first
-    ''' area of iFriendRange gives the position.
+    ''' area of iFriendRange gives the position and size.
     ''' </summary>
     Friend Function Intersect(ByVal iFriendRange As Object) _
         As Object
@@ -746,13 +751,8 @@ Public MustInherit Class BExExcelItem
 
             YourRect.X = FriendRange.Column
             YourRect.Y = FriendRange.Row
-            If iFriendRange.areas.count > 1 Then
-                YourRect.Width = iFriendRange.count - 1
-                YourRect.Height = iFriendRange.count - 1
-            Else
-                YourRect.Width = FriendRange.Columns.Count - 1
-                YourRect.Height = FriendRange.Rows.Count - 1
-            End If
+            YourRect.Width = FriendRange.Columns.Count - 1
+            YourRect.Height = FriendRange.Rows.Count - 1
 
             MyRect.Intersect(YourRect)
 
@@ -1031,26 +1031,35 @@ Public MustInherit Class BExExcelItem
     ''' <summary>
     ''' Reads the cells under the shape as "TopLeft:BottomRight". Right-to-left display is
     ''' turned off and zoom forced to 100 while reading, then both are put back. On any failure
-    ''' the result is "", but right-to-left is still restored.
+    ''' the result is "", but right-to-left, zoom and the shape's size are still restored.
     ''' </summary>
     Protected Function GetShapeAddress(ByVal iShape As BExShape) As String
         Dim oReturnValue As String = ""
         Dim m_AppIsRTL As Boolean = Worksheet.DisplayRightToLeft
 
         If m_AppIsRTL Then Worksheet.DisplayRightToLeft = False
+        Dim m_ExcelZoom As Integer = 100
+        Dim iShapeWidth As Double = -1, iShapeHeight As Double = -1
         Try
-            Dim m_ExcelZoom As Integer = BExConnect.ExcelApplication.Windows(1).Zoom
+            m_ExcelZoom = BExConnect.ExcelApplication.Windows(1).Zoom
             If m_ExcelZoom <> 100 Then BExConnect.ExcelApplication.Windows(1).Zoom = 100
 
-            Dim iShapeWidth As Double = iShape.Control.Width, iShapeHeight As Double = iShape.Control.Height
+            iShapeWidth = iShape.Control.Width
+            iShapeHeight = iShape.Control.Height
 
             ' An edge lying exactly on a cell border would report the next cell, so the shape
             ' is shrunk by one point before reading and then given back its size.
             iShape.Control.Width = iShape.Control.Width - 1
             iShape.Control.Height = iShape.Control.Height - 1
             oReturnValue = iShape.Control.TopLeftCell.Address & ":" & iShape.Control.BottomRightCell.Address
-            iShape.Control.Width = iShapeWidth
-            iShape.Control.Height = iShapeHeight
+        Catch ex As Exception
+        End Try
+        Try
+            If iShapeWidth >= 0 Then iShape.Control.Width = iShapeWidth
+            If iShapeHeight >= 0 Then iShape.Control.Height = iShapeHeight
+        Catch ex As Exception
+        End Try
+        Try
             If m_ExcelZoom <> 100 Then BExConnect.ExcelApplication.Windows(1).Zoom = m_ExcelZoom
         Catch ex As Exception
         End Try
@@ -1245,7 +1254,7 @@ Public MustInherit Class BExExcelItem
 
     ''' <summary>
     ''' RANGE is applied only when it is non-empty and differs from the current address. The old
-    ''' address is cleared after the move, on the current sheet.
+    ''' address is cleared after the move, on the current sheet, unless the move left it unchanged.
     ''' </summary>
     Protected Overrides Sub SetAttributes(ByVal iParameter As BExParameter)
         MyBase.SetAttributes(iParameter)
@@ -1255,7 +1264,7 @@ Public MustInherit Class BExExcelItem
 
             If m_CurrentRangeAddress <> m_NewRangeAddress Then
                 RangeAddress = m_NewRangeAddress
-                If m_CurrentRangeAddress <> "" Then
+                If m_CurrentRangeAddress <> "" AndAlso RangeAddress <> m_CurrentRangeAddress Then
                     ' Events are off while the old range is cleared, so the clear is no input into the item.
                     Dim lEnableEvents As Boolean = BExConnect.EnableEvents
                     BExConnect.EnableEvents = False
