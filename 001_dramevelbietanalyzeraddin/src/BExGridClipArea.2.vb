@@ -1153,7 +1153,7 @@ Imports System.Runtime.InteropServices
                 ' are used for new lines.
                 nP2Y = pOffsetY + Min(Grid.Rows - pOffsetY, ItemRange.Rows.Count - nHScrollBar)
             Case ClipMode.ScrollKeepLead
-                If ItemRange.Rows.Count < NrLeadRows Then Return (False)
+                If ItemRange.Rows.Count - nHScrollBar <= NrLeadRows Then Return (False)
                 If ((NrLeadRows + 1 + pOffsetY) > Grid.Rows) Then Return (False)
                 nP1Y = NrLeadRows + 1 + pOffsetY
                 nP2Y = NrLeadRows + pOffsetY + Min(Grid.Rows - NrLeadRows - pOffsetY, ItemRange.Rows.Count - NrLeadRows - nHScrollBar)
