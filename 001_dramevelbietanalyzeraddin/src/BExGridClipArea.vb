@@ -922,7 +922,7 @@ Public Class BExGridClipArea
                                         aValue = Me.ItemRange.cells(aCoord.Y, aCoord.X).value()
                                         If TypeOf aValue Is System.DateTime Then
                                             aX = CType(aValue, System.DateTime).ToString(CType(Item.DataProvider.Application, BExExcelApplication).LocalDateMask)
-                                        Else
+                                        ElseIf Not aValue Is Nothing Then
                                             aX = aValue.ToString
                                         End If
                                         If aX Is Nothing OrElse (aX.Trim = "") Then
@@ -1349,7 +1349,7 @@ Public Class BExGridClipArea
                 aP1 = 1 + pOffsetY
                 aP2 = pOffsetY + Min(Me.Grid.Rows - pOffsetY, Me.ItemRange.Rows.Count - aScrollBarHeight)
             Case ClipMode.ScrollKeepLead
-                If Me.ItemRange.Rows.Count < Me.NrLeadRows Then Return False
+                If Me.ItemRange.Rows.Count - aScrollBarHeight <= Me.NrLeadRows Then Return False
                 If Me.NrLeadRows + 1 + Me.pOffsetY > Me.Grid.Rows Then Return False
                 aP1 = Me.NrLeadRows + 1 + Me.pOffsetY
                 aP2 = Me.NrLeadRows + Me.pOffsetY + Min(Me.Grid.Rows - Me.NrLeadRows - pOffsetY, Me.ItemRange.Rows.Count - Me.NrLeadRows - aScrollBarHeight)
