@@ -845,13 +845,14 @@ Public Class BExHWINDCondition
     ''' ItemCheck fires before the new state is applied, so Checked still holds the old value. A
     ''' checked item is being cleared and its characteristic is deleted; an unchecked item is being
     ''' set and gets one added. This event also fires when code sets Checked, as
-    ''' SetCharacteristicSelections and UpdateCharacteristicList do, and it has no pInitializeActive
-    ''' check.
+    ''' SetCharacteristicSelections and UpdateCharacteristicList do, and it does nothing while
+    ''' pInitializeActive is set.
     ''' </summary>
     Private Sub lstviewCharacteristics_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles lstviewCharacteristics.ItemCheck
         Dim lPos As New Point
         Dim lListView As ListView
         Dim lListViewItem As ListViewItem
+        If pInitializeActive Then Return
         lListView = CType(sender, ListView)
         lListViewItem = lListView.Items(e.Index)
         If Not lListViewItem Is Nothing Then
@@ -1025,6 +1026,7 @@ Public Class BExHWINDCondition
 
         'remove all menu items from context menu
         ctmCondition.MenuItems.Clear()
+        pListOfMenuItems.Clear()
 
         'determine selection
         If lListView.SelectedItems.Count > 0 Then lSelected = lListView.SelectedItems(0)
