@@ -368,7 +368,7 @@ Partial Class BExHWINDException
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.cmdCancel
-        Me.ClientSize = New System.Drawing.Size(818, 384)
+        Me.ClientSize = New System.Drawing.Size(845, 434)
         Me.Controls.Add(Me.cmdOkay)
         Me.Controls.Add(Me.cmdCancel)
         Me.Controls.Add(Me.tbctrlExceptionProperties)
