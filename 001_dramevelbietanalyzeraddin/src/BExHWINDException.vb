@@ -1379,9 +1379,9 @@ Public Class BExHWINDException
 
     Private Sub picValueHelp_Click(ByVal sender As Object, ByVal e As EventArgs) Handles picValueHelp.Click
 
-        BExApplication.SendProcessDialogStartEvent("SELECTOR")
-
         If CType(cmbChararacteristic.SelectedItem, System.Data.DataRowView) Is Nothing Then Return
+
+        BExApplication.SendProcessDialogStartEvent("SELECTOR")
 
         Me.Cursor = Cursors.WaitCursor
         Dim lCubeName As String
@@ -1601,6 +1601,7 @@ Public Class BExHWINDException
         ' The menu is rebuilt on each popup, so Edit and Delete always carry the term of the row
         ' selected now. Without a selection they are added disabled and carry no term.
         ctmException.MenuItems.Clear()
+        pListOfMenuItems.Clear()
         If lListView.SelectedItems.Count > 0 Then
             lSelectedItem = lListView.SelectedItems(0)
         End If
@@ -1664,6 +1665,7 @@ Public Class BExHWINDException
         Dim lSelectedItem As ListViewItem = Nothing
 
         ctmExceptionCellRest.MenuItems.Clear()
+        pListOfMenuItems.Clear()
         If lListView.SelectedItems.Count > 0 Then
             lSelectedItem = lListView.SelectedItems(0)
         End If
