@@ -1285,7 +1285,7 @@ Public Class BExHWindCharacteristicProperties
     Private Sub drdnSortObject_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim cAttribute As String = ""
         ' SetSortType also resets the selected sort type.
-        If TypeOf drdnSortObject.SelectedValue Is BExAttribute Then cAttribute = CType(drdnSortObject.SelectedValue, BExAttribute).AttributeName
+        If Not drdnSortObject.SelectedValue Is Nothing AndAlso drdnSortObject.SelectedValue.ToString <> pDimension.InfoObject Then cAttribute = drdnSortObject.SelectedValue.ToString
         SetSortType(pDimension, cAttribute)
 
         SetToolTips()
@@ -1369,6 +1369,7 @@ Public Class BExHWindCharacteristicProperties
         ' reset only after it closes.
         Dim cProperties As Form = New BExHWindAttrProperties(cAttribute, CType(cListBox.SelectedItem, DataRowView).Row)
         cProperties.ShowDialog()
+        cProperties.Dispose()
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -1418,6 +1419,7 @@ Public Class BExHWindCharacteristicProperties
 
         Dim cProperties As Form = New BExHWindNodeTypeProperties(cNodeType, CType(cListBox.SelectedItem, DataRowView).Row)
         cProperties.ShowDialog()
+        cProperties.Dispose()
     End Sub
 
     ''' <summary>
