@@ -551,7 +551,11 @@ Friend NotInheritable Class BExHWindLocalFormula       ' local formula implement
             tbxText.ForeColor = Color.Red
         End If
 
-        lblText.Font = lFontNormal
+        If lblText.Font.Equals(lFontNormal) Then
+            lFontNormal.Dispose()
+        Else
+            lblText.Font = lFontNormal
+        End If
         EnableDisableButton()
     End Sub
 
