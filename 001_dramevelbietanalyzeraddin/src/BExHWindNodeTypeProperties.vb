@@ -240,7 +240,9 @@ Friend NotInheritable Class BExHWindNodeTypeProperties
 #End Region
 
     Private Sub btnOkay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOkay.Click
-        Me.pDataRow.Item("Presentation") = Me.drdnPresentation.SelectedValue
+        If Me.drdnPresentation.SelectedValue IsNot Nothing Then
+            Me.pDataRow.Item("Presentation") = Me.drdnPresentation.SelectedValue
+        End If
 
         ' Matches the disabling in SetTextTypes, so an unsupported text type is never saved.
         If Me.drdnText.Enabled Then
