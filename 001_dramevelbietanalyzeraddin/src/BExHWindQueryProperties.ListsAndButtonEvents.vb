@@ -139,8 +139,8 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             ' equal to the stored key.
             drdnDataFormattingUniversalHierarchyColumns.SelectedValue = pSelectedDataFormatingColumn.Key
         Else
-            ' select the universal hierarchy row (0)
-            drdnDataFormattingUniversalHierarchyColumns.SelectedValue = 0
+            ' select the first hierarchy column (key 1)
+            drdnDataFormattingUniversalHierarchyColumns.SelectedValue = 1
         End If
     End Sub
 
@@ -197,8 +197,8 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
         If lSelectedSet Then
             drdnDataFormattingUniversalHierarchyRows.SelectedValue = pSelectedDataFormatingRow.Key
         Else
-            ' select the universal hierarchy row (0)
-            drdnDataFormattingUniversalHierarchyRows.SelectedValue = 0
+            ' select the first hierarchy row (key 1)
+            drdnDataFormattingUniversalHierarchyRows.SelectedValue = 1
         End If
 
     End Sub
