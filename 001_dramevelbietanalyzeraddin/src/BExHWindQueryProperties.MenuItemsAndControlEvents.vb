@@ -109,6 +109,10 @@ Partial Friend NotInheritable Class BExHWindQueryProperties
             ' to list boxes.
             Dim lListBox As ListBox = ctmNavigation.SourceControl
             ctmNavigation.MenuItems.Clear()
+            For Each lOldItem As MenuItem In pListOfMenuItems
+                RemoveHandler lOldItem.Click, AddressOf ctmNavigationMenuItem_Click
+            Next
+            pListOfMenuItems.Clear()
 
             ' determine item that a context menu should be shown for
             Dim lIndex As Integer = lListBox.SelectedIndex
