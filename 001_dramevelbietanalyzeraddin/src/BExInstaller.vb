@@ -151,12 +151,16 @@ Imports System.Reflection
                 ' CreateSubKey also creates missing parent keys, so a nested path like
                 ' bex_file\shell\open\command needs one call. The key is then reopened
                 ' writable before the value is set.
-                Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(SubKeyName)
+                Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(SubKeyName).Close()
                 ' initialize variable
                 RegKeyResult = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(SubKeyName, True)
             End If
             ' write value
-            RegKeyResult.SetValue(iSubKeyName, iSubKeyValue)
+            Try
+                RegKeyResult.SetValue(iSubKeyName, iSubKeyValue)
+            Finally
+                If RegKeyResult IsNot Nothing Then RegKeyResult.Close()
+            End Try
         Catch securityError As System.Security.SecurityException
             ' Registry failures are only traced, so Install goes on even if the file link was
             ' not written.
@@ -282,6 +286,8 @@ Imports System.Reflection
         RegistryRemove(BEX_AUTO_FILE & "\shell")
         RegistryRemove(BEX_AUTO_FILE)
         Trace.WriteLine("Removed the sufrixes.")
+        'remove the thebexconnect assemblies from the GAC
+        RemoveAssembliesFromGAC()
 
     End Sub
 
