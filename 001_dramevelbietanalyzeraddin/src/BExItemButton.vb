@@ -612,6 +612,9 @@ Public Class BExItemButton
         Catch ex As ArgumentNullException
           i = 0
           Trace.WriteLine("BexItemButton.OnButtonClic-01k: " & ex.Message)
+        Catch ex As FormatException
+          i = 0
+          Trace.WriteLine("BexItemButton.OnButtonClic-01k: " & ex.Message)
         End Try
 
         If Not command.Name Is Nothing Then
