@@ -146,6 +146,7 @@ Public Class BExItemButtonProperties
         If lParameter("COMMAND_RANGE_ADDRESS", 0) <> "" Then
             tbxCommandRange.Text = lParameter("COMMAND_RANGE_ADDRESS", 0)
         End If
+        tbxShapeFile.Text = pItem.ShapeFileName
 
         Dim lDataGridStyle As New DataGridTableStyle()
 
@@ -508,7 +509,7 @@ Public Class BExItemButtonProperties
         ' which includes the six spare rows. Wizard results all get max + 1; with indexes 1 and 2
         ' present, new rows get 3.
         For Each lRow As DataRow In lDataTable.Rows
-            If iCount < CInt(lRow(cColumnIndex)) Then
+            If Not IsDBNull(lRow(cColumnIndex)) AndAlso iCount < CInt(lRow(cColumnIndex)) Then
                 iCount = CInt(lRow(cColumnIndex))
             End If
             If lRow(cColumnName) Is Nothing OrElse lRow(cColumnName).ToString() = "" Then
@@ -529,7 +530,7 @@ Public Class BExItemButtonProperties
                 lNewRow(cColumnIndex) = iCount
                 lNewRow(cColumnValue) = lProp.Value
 
-                If Not lNewRow(cColumnName) Is Nothing OrElse CStr(lNewRow(cColumnName)) <> "" Then lDataTable.Rows.Add(lNewRow)
+                If Not lNewRow(cColumnName) Is Nothing AndAlso lNewRow(cColumnName).ToString() <> "" Then lDataTable.Rows.Add(lNewRow)
             Next
         End If
     End Sub
