@@ -132,7 +132,7 @@ Friend Class BExItemConditionListProperties
   End Sub
 
 
-  Private Sub pRangeDisplay_RangeEntered(ByVal iCorrect As Boolean)
+  Private Sub pRangeDisplay_RangeEntered(ByVal iCorrect As Boolean) Handles pRangeDisplay.RangeEntered
     ' OK stays disabled while the entered range is not valid.
     btnOkay.Enabled = iCorrect
   End Sub
