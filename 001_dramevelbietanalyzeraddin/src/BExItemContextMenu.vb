@@ -505,8 +505,8 @@ Partial Public Class BExItemContextMenu
     Protected Sub AddMenuItemExplain(ByVal iCoordinate As Point)
         ' We get the display (matrix) coordinates of the cell here!
         ' However, for explain we need the data (cube) coordinates, so we map them.
-        Dim vCoordinate As Point = New Point(Item.DataProvider.Result.Grid.CellColumn(iCoordinate.X, iCoordinate.Y), Item.DataProvider.Result.Grid.CellRow(iCoordinate.X, iCoordinate.Y))
         If Item.DataProvider IsNot Nothing Then
+            Dim vCoordinate As Point = New Point(Item.DataProvider.Result.Grid.CellColumn(iCoordinate.X, iCoordinate.Y), Item.DataProvider.Result.Grid.CellRow(iCoordinate.X, iCoordinate.Y))
             Dim cExecuter As BExThreads.BExExecuter
             cExecuter = New ExplainKeyfigure(Item.DataProvider, vCoordinate)
             AddMenuItem(New BExMenuItem(cExecuter, BExMenuItem.BExVisibility.Always, BExAddInTexts.Explain, 0, True), False)
@@ -620,7 +620,7 @@ Partial Public Class BExItemContextMenu
 
 
     Protected Sub AddMenuItemCurrentConditions()
-        If Me.Item.DataProvider IsNot Nothing And pItem.DataProvider.Request.Conditions.Count > 0 Then
+        If Me.Item.DataProvider IsNot Nothing AndAlso pItem.DataProvider.Request.Conditions.Count > 0 Then
             Dim cExecuter As BExThreads.BExExecuter
             AddMenuItemCaption(BExAddInTexts.ToggleConditionState, BExEntries.CurrentConditions)
             Dim vConditions As New ArrayList
@@ -788,6 +788,7 @@ Partial Public Class BExItemContextMenu
             BExHWINDCondition.BExConditionDisplayMode.Create, False)
 
             vForm.ShowDialog()
+            vForm.Dispose()
 
         End Sub
     End Class
@@ -854,11 +855,13 @@ Partial Public Class BExItemContextMenu
         End If
 
         Dim vReciever As BExReciever
-        For Each vReciever In iRecievers
-            cExecuter = New BExThreads.ProcessJumpExecuter(vReciever, iDataRow, iDataColumn, iInfoObject)
-            cBExMenuItem = New BExMenuItem(cExecuter, Item.Item(BExEntries.FilterAndDrillDown), vReciever.Text, 4, True)
-            AddMenuItem(cBExMenuItem, iIsSubMenu)
-        Next
+        If Not iRecievers Is Nothing Then
+            For Each vReciever In iRecievers
+                cExecuter = New BExThreads.ProcessJumpExecuter(vReciever, iDataRow, iDataColumn, iInfoObject)
+                cBExMenuItem = New BExMenuItem(cExecuter, Item.Item(BExEntries.FilterAndDrillDown), vReciever.Text, 4, True)
+                AddMenuItem(cBExMenuItem, iIsSubMenu)
+            Next
+        End If
 
     End Sub
 
@@ -1748,8 +1751,6 @@ ByVal x As Int32, ByVal y As Int32, ByVal nReserved As Int32, ByVal hwnd As Int3
         ' Fill context menu
         BuildMenu(iAreas)
 
-        If Not CheckSelection(iAreas) Then Return False
-
         ' Switch screen updating to the previous state
         If BExConnect.ExcelApplication.version >= 15 AndAlso Item.Worksheet.DisplayRightToLeft Then
             BExConnect.ExcelApplication.ScreenUpdating = vOldScreenUpdating
@@ -1758,6 +1759,8 @@ ByVal x As Int32, ByVal y As Int32, ByVal nReserved As Int32, ByVal hwnd As Int3
         ' Reset so that the next build starts without a pending entry and no separator can
         ' come first.
         pEntryExist = False
+
+        If Not CheckSelection(iAreas) Then Return False
 
         ' Display context menu and wait for user click
         vCommand = Me.GetCmd(iPosX, iPosY)
