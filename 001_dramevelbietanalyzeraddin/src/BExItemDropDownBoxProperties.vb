@@ -179,6 +179,7 @@ Public Class BExItemDropDownBoxProperties
         iParameter.Add("DISPLAY_ALL", 0, CStr(IIf(Me.cbxDisplayAllEntry.Checked, "X", "")))
 
         iParameter.Add("SELECT_OWN_VIEWS", 0, CStr(IIf(Me.cbxFilterViewOwn.Checked, "X", "")))
+        iParameter.Add("SELECT_BOOKMARK_VIEWS", 0, CStr(IIf(Me.cbxFilterViewBookmarks.Checked, "X", "")))
 
         If (drdnPresentation.DataSource IsNot Nothing) AndAlso (drdnPresentation.SelectedValue IsNot Nothing) Then
             Select Case CType(drdnPresentation.SelectedValue, BExDimension.BExDimensionPresentation)
