@@ -230,7 +230,7 @@ Partial Public Class BExItemExceptionListProperties
     ''' handles the event that a range for the related property is entered
     ''' </summary>
     ''' <param name="iCorrect">entered range is correct</param>
-    Private Sub pRangeDisplay_RangeEntered(ByVal iCorrect As Boolean)
+    Private Sub pRangeDisplay_RangeEntered(ByVal iCorrect As Boolean) Handles pRangeDisplay.RangeEntered
 
         ' OK stays disabled while the entered range is invalid.
         btnOkay.Enabled = iCorrect
