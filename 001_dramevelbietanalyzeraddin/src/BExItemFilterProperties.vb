@@ -349,6 +349,9 @@ Public Class BExItemFilterProperties
         For Each lInfoobject In iSelectedDimensions
 
             lDimension = iRequest.Dimensions(lInfoobject)
+            If lDimension Is Nothing Then
+                Continue For
+            End If
             lListViewItem = New ListViewItem(New String() {lDimension.Text, lDimension.InfoObject})
             lListViewItem.Tag = lDimension
             Me.ltvSelectedDimensions.Items.AddRange(New ListViewItem() {lListViewItem})
