@@ -54,6 +54,7 @@ Partial Public Class BExItemGrid
                    Not Me.DataProvider.VariableContainer.Submitted AndAlso _
                    Me.Application.ServerStateExists Then
                     eCancel = True
+                    BExConnect.ExcelApplication.ScreenUpdating = True
                     Exit Sub
                 Else
                     eCancel = True
