@@ -66,13 +66,12 @@ Partial Public Class BExItemGrid
                         Dim iMaxRows As Integer
                         ' Smaller ranges are tried only for grids over 10000 rows; a smaller
                         ' grid that runs out of memory keeps the chart's previous source. The
-                        ' range ends at sheet row 10000, then 5000, then 1000, counted from
-                        ' the top of the sheet rather than from Y1.
+                        ' range spans 10000, then 5000, then 1000 rows, counted from Y1.
                         If DataProvider.Result.Grid.Rows > 10000 Then
                             iMaxRows = 10000
                             Dim oRange As Object = _
                             Worksheet.Range(Worksheet.cells(Y1, X1), _
-                                Worksheet.cells(iMaxRows, X2))
+                                Worksheet.cells(Y1 + iMaxRows - 1, X2))
                             Try
                                 If iPlotBy = 2 Then
                                     oChartWizard.ChartWizard _
@@ -92,7 +91,7 @@ Partial Public Class BExItemGrid
                                 iMaxRows = 5000
                                 oRange = _
                                 Worksheet.Range(Worksheet.cells(Y1, X1), _
-                                    Worksheet.cells(iMaxRows, X2))
+                                    Worksheet.cells(Y1 + iMaxRows - 1, X2))
                                 Try
                                     If iPlotBy = 2 Then
                                         oChartWizard.ChartWizard _
@@ -115,7 +114,7 @@ Partial Public Class BExItemGrid
                                     iMaxRows = 1000
                                     oRange = _
                                     Worksheet.Range(Worksheet.cells(Y1, X1), _
-                                        Worksheet.cells(iMaxRows, X2))
+                                        Worksheet.cells(Y1 + iMaxRows - 1, X2))
 
                                     If iPlotBy = 2 Then
                                         oChartWizard.ChartWizard _
@@ -203,6 +202,7 @@ Partial Public Class BExItemGrid
 
                 Catch ex As System.Runtime.InteropServices.COMException
                     Trace.WriteLine("BExItemGrid.WrapText 04:" & ex.ToString)
+                    Exit Do
                 End Try
             Else
                 Exit Do
