@@ -161,7 +161,8 @@ Partial Public Class BExItemGrid
                 ' It is allowed to multiply by the share/weight of the value itself
                 ' Example: The value is 10% and it is to be multiplied by 12%, 
                 'i.e. *12% or *0.12.
-                If (lValueStr.Trim(" "c).Chars(lValueStr.Length - 1) = "%"c) Then
+                lValueStr = lValueStr.Trim(" "c)
+                If (lValueStr.Chars(lValueStr.Length - 1) = "%"c) Then
 
                     Try
                         ' global conversion must change from user format to dot as decimal separator (US format),
@@ -179,6 +180,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
 
                 Else
@@ -195,6 +198,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 End If
             Case "+"c
@@ -212,6 +217,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 Else
                     Try
@@ -226,6 +233,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 End If
             Case "-"c
@@ -242,6 +251,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 Else
                     Try
@@ -256,6 +267,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 End If
             Case "/"c
@@ -273,6 +286,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 Else
                     Try
@@ -292,6 +307,8 @@ Partial Public Class BExItemGrid
                         Throw New ConvertToLocalFailed
                     Catch ex As FormatException
                         Throw New ConvertToLocalFailed
+                    Finally
+                        CurrentThread.CurrentCulture = BExApiSession.SpecialCultureInfo
                     End Try
                 End If
             Case Else
