@@ -113,7 +113,7 @@ Partial Public Class BExItemGrid
                                 ' and Address(False, True) a column-absolute one such as $A2, so
                                 ' each formula points at its column header in row 1 and its row
                                 ' header in column 1.
-                                arrCommandsAll.SetValue(("=BexSetData(" & stmp & sep _
+                                arrCommandsAll.SetValue(("=BexSetData(" & stmp.ToString(CultureInfo.InvariantCulture) & sep _
                                     & """" & DataProvider.Name & """" & sep _
                                     & Range.cells(1, cellcount_i).Address(True, False) & sep _
                                                         & Range.cells(cellcount_j, 1).address(False, True) & ")"), k + 1, m.Position - leftPosition)
@@ -230,8 +230,6 @@ Partial Public Class BExItemGrid
     Private Sub FillGridWithFormulaPivot()
 
         Dim pDataRange As Object
-
-        Dim nf As NumberFormatInfo = New NumberFormatInfo()
 
         Dim bIsFirstColFormular As Boolean = False ' check if at least one cell in the first column contains a formular (necessary for comma separator handling) 
         Dim bIsFirstRowFormular As Boolean = False ' check if at least one cell in the first row contains a formular (necessary for comma separator handling) 
@@ -396,15 +394,15 @@ Partial Public Class BExItemGrid
                     If DataProvider.Result.Grid.Inputable(col, row) Then
                         sStr = cSetData
                         ' The current culture's group separator is removed before parsing with
-                        ' invariant-style symbols, e.g. "1,234.5" under en-US becomes 1234.5.
+                        ' the current culture's symbols, e.g. "1,234.5" under en-US becomes 1234.5.
                         ' Empty or unparseable values pass an empty string literal instead.
                         sCellValue = DataProvider.Result.Grid.Data(col, row).ToString().Replace(CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator, "")
                         If sCellValue = "" Then
                             sStr = sStr & """""" & sSeparator
                         Else
                             Dim numericValue As Double = 0
-                            If Double.TryParse(sCellValue, NumberStyles.Float, nf, numericValue) Then
-                                sStr = sStr & numericValue.ToString & sSeparator
+                            If Double.TryParse(sCellValue, NumberStyles.Float, CultureInfo.CurrentCulture, numericValue) Then
+                                sStr = sStr & numericValue.ToString(CultureInfo.InvariantCulture) & sSeparator
                             Else
                                 sStr = sStr & """""" & sSeparator
                             End If
