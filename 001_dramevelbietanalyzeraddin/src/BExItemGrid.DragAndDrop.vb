@@ -170,8 +170,8 @@ Partial Public Class BExItemGrid
             'dragCoords
             lDropCellCoordinatesInItemRange = Me.GetCoordinatesInItemRange(lDragRange.Column, lDragRange.Row, True)
             lDropCoordinatesInModel = pGridClipArea.GetCoordinatesInModel(lDropCellCoordinatesInItemRange.X + 1, lDropCellCoordinatesInItemRange.Y + 1)
-            lDropZoneCellColRow.X = lDropCellCoordinatesInItemRange.X
-            lDropZoneCellColRow.Y = lDropCellCoordinatesInItemRange.Y
+            lDropZoneCellColRow.X = lDropCoordinatesInModel.X - 1
+            lDropZoneCellColRow.Y = lDropCoordinatesInModel.Y - 1
 
             ' True when the target column is at or left of the drag source column. The
             ' structure-member reorder then inserts the dragged values before the target member
