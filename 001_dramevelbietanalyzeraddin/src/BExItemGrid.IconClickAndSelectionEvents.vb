@@ -295,6 +295,7 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
         If Not (BExConnect.ExcelVersion < 12 _
         AndAlso DataProvider IsNot Nothing _
         AndAlso DataProvider.Request.Properties.AllowInput) _
+        OrElse Range(iSheetName, iRangeAddress) Is Nothing _
         OrElse Range(iSheetName, iRangeAddress).Cells.Count > 1000 Then
             Exit Sub
         End If
