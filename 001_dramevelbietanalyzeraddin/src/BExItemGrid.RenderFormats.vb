@@ -59,7 +59,6 @@ Partial Public Class BExItemGrid
 
         Try
             wks.Application.DisplayAlerts = False
-            wks.Application.displayAlerts = screenUpdating
         Catch coe As COMException
 
             BExExcelTraceListener.WriteExceptionToTrace(coe)
@@ -195,6 +194,12 @@ Partial Public Class BExItemGrid
                 Me.Range.NumberFormat = Nothing
             End If
         End If
+
+        Try
+            wks.Application.DisplayAlerts = screenUpdating
+        Catch coe As COMException
+            BExExcelTraceListener.WriteExceptionToTrace(coe)
+        End Try
 
     End Sub
 
