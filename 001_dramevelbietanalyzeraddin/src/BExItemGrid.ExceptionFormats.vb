@@ -56,14 +56,14 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
         End If
         For Each alert As BExException In ExceptionList
             myFacList = alert.Factors.FacList
-            ' Return, not Continue For: an inactive rule ends the whole sub, so no rules after it
-            ' in ExceptionList are processed.
+            ' An inactive rule is skipped, and the rules after it in ExceptionList are still
+            ' processed.
             If (Not alert.Active) Then
-                Return
+                Continue For
             End If
-            ' This also leaves the sub, so no later rule is processed either.
+            ' A rule not flagged for after-list calculation is skipped the same way.
             If (Not alert.ExceptionAfterListCalc) Then
-                Return
+                Continue For
             End If
 
             ' With two structures, the second structure's range is read from FacList index 2, not
@@ -396,11 +396,12 @@ Partial Public Class BExItemGrid : Inherits BExExcelItem
                             If zone IsNot String.Empty Then FillTables(oBExFormatsHor, oBExFormatsVer, zone, excelcoords)
                         Else
                             ' The alert style is looked up once at loc and used for every
-                            ' collected point. Once zone is filled, by the alert style or by the
-                            ' first data style fallback, it is kept for the remaining points.
-                            zone = GetAlertStyle(gridS, myFacList, loc.X, loc.Y, iFormats)
+                            ' collected point. When it is empty, each point falls back to its
+                            ' own data style.
+                            Dim alertZone As String = GetAlertStyle(gridS, myFacList, loc.X, loc.Y, iFormats)
                             For Each cellloc As Point In cells
                                 excelcoords = GenerateExcelCoOrdinates(cellloc.X, cellloc.Y)
+                                zone = alertZone
                                 If zone Is String.Empty Or zone Is Nothing Then
                                     zone = GetDataStyle(cellloc.X, cellloc.Y)
                                 End If
