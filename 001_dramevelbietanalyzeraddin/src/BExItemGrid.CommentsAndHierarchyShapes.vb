@@ -335,8 +335,8 @@ Partial Public Class BExItemGrid
                     End Try
                 End If
 
-                If DisplaySortIcons Then
-                    ' The hierarchy icon moves 7 points right only when sort icons are shown.
+                If DisplaySortIcons AndAlso lCellContainsSortIcon Then
+                    ' The hierarchy icon moves 7 points right only when sort icons are shown and this cell holds one.
                     lShape.Left = lLeft + 7
                     'only move icontype if sort icon is displayed
                 End If
