@@ -331,7 +331,7 @@ Imports dramevel.bi.et.analyzer.api
                     If Not rCell Is Nothing Then
                         If rCellplainText Is Nothing OrElse rCellplainText = "" Then
                             Try
-                                If rCell.Member1.Members.Dimension.Axis = BExDimension.BExAxis.FREE Then
+                                If rCell.Member1.Members.Dimension.Axis = BExDimension.BExAxis.ROW Then
                                     rCellplainText = rCell.Member1.Text & " / *"
                                 Else
                                     rCellplainText = "* / " & rCell.Member2.Text
