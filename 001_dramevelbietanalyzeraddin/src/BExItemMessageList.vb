@@ -624,8 +624,11 @@ Imports BExAnalyzer = dramevel.bi.et.analyzer.api
                     ' The second argument False overwrites any partial file, and the text is
                     ' written as UTF-8.
                     lWriter = New System.IO.StreamWriter(sHTMLPath, False, Encoding.UTF8)
-                    lWriter.Write(sLongText)
-                    lWriter.Close()
+                    Try
+                        lWriter.Write(sLongText)
+                    Finally
+                        lWriter.Close()
+                    End Try
                 Else
                     sHTMLPath = ""
                 End If
