@@ -539,7 +539,7 @@ Public Class BExItemNavBlock
         End If
 
         ' Drops are accepted only from items bound to the same data provider.
-        If Not (DataProvider.Name = cDropHandler.DragSource.Item.DataProvider.Name) Then
+        If DataProvider Is Nothing OrElse Not (DataProvider.Name = cDropHandler.DragSource.Item.DataProvider.Name) Then
             Exit Sub
         End If
 
