@@ -319,14 +319,16 @@ Imports dramevel.bi.et.common
 
         lColumn1 = lRange.Column
         lColumn2 = lColumn1 + lColumnCount - 1
-        ' Keeps at least one column. Rows get no such clamp, so lRowCount must stay at 1 or
-        ' more.
+        ' Keeps at least one column. Rows are clamped the same way below.
         If lColumn2 < lColumn1 Then
             lColumn2 = lColumn1
         End If
 
         lRow1 = lRange.Row
         lRow2 = lRow1 + lRowCount - 1
+        If lRow2 < lRow1 Then
+            lRow2 = lRow1
+        End If
         lRange = BExRange.GetRange(pItem.Application.Workbook.Name, pItem.WorksheetName, lColumn1, lColumn2, lRow1, lRow2)
 
         ' RangeEntered is detached while the range is written back, so any event raised by
