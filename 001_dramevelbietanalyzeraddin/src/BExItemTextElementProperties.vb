@@ -136,6 +136,7 @@ Imports System.Reflection
         ' it, so provider changes before that are ignored.
         If Me.pSelectedTextElements Is Nothing Then Exit Sub
         Me.SetDataProvider(Me.pDataProviderDisplay.DataProvider)
+        Me.SetTechnicalNames()
     End Sub
     Private Sub pRangeDisplay_RangeEntered(ByVal iCorrect As Boolean) Handles pRangeDisplay.RangeEntered
         ' Each range entry enables OK when the range is valid and disables it otherwise.
