@@ -166,7 +166,8 @@ Partial Public Class BExUpgradeService
 							End If
 							lCount -= 1
 						End While
-					ElseIf mVBCs.codemodule.find("SAPBEXonRefresh", 1, 1, -1, -1) Then
+					End If
+					If mVBCs.codemodule.find("SAPBEXonRefresh", 1, 1, -1, -1) Then
 						bCheckRefreshFunctionName = True
 					End If
 				Catch ex As Exception
@@ -406,6 +407,9 @@ NotInheritable Class BExUserInteraction
 				Dim mBExServerError As New BExServerError(ex)
 				mBExServerError.Show()
 				CommunicationFactory.LogOff()
+			Catch ex As Exception
+				DoAfterUserInteraction(bShowMessage)
+				Throw
 			End Try
 			BExTrace.EndTrace("BExUserInteraction.Process")
 			DoAfterUserInteraction(bShowMessage)
@@ -414,8 +418,8 @@ NotInheritable Class BExUserInteraction
 			mBExServerError.ShowDialog()
 			BExConnect.Cursor = BExConnect.MousePointer.Default
 		Catch ex As Exception
-			' Any other failure skips DoAfterUserInteraction and is passed on wrapped as
-			' CriticalProgramError.
+			' Any other failure is passed on wrapped as CriticalProgramError; a failure of the
+			' invoked action runs DoAfterUserInteraction first.
 			Throw New Exception("CriticalProgramError", ex)
 		End Try
 		BExTrace.EndTrace("BExUserInteraction: " & pMethodName)
