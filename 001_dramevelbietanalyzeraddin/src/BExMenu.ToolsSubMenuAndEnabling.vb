@@ -170,28 +170,31 @@ Partial Friend NotInheritable Class BExMenu
                 ' already switched events or screen updating off keeps them off.
                 Dim tEnableEvents As Boolean = BExConnect.ExcelApplication.EnableEvents
                 Dim tScreenUpdating As Boolean = BExConnect.ExcelApplication.ScreenUpdating
-                BExConnect.ExcelApplication.EnableEvents = False
-                BExConnect.ExcelApplication.ScreenUpdating = False
-                ' The language is compared only while connected. pLanguageChanged is only ever set
-                ' here, never cleared, so whoever reads it must reset it.
-                If CommunicationFactory.Connected Then ' Flag to check for language change.
-                    Dim tLanguage As String = pLanguage
-                    pLanguage = CommunicationFactory.SAPConnection.BWLanguage
-                    If tLanguage <> pLanguage Then pLanguageChanged = True
-                End If
-                ' DesignMode is read once so the toolbar and the menu are updated with the same
-                ' value.
-                Dim tEditEnabled As Boolean = DesignMode
+                Try
+                    BExConnect.ExcelApplication.EnableEvents = False
+                    BExConnect.ExcelApplication.ScreenUpdating = False
+                    ' The language is compared only while connected. pLanguageChanged is only ever set
+                    ' here, never cleared, so whoever reads it must reset it.
+                    If CommunicationFactory.Connected Then ' Flag to check for language change.
+                        Dim tLanguage As String = pLanguage
+                        pLanguage = CommunicationFactory.SAPConnection.BWLanguage
+                        If tLanguage <> pLanguage Then pLanguageChanged = True
+                    End If
+                    ' DesignMode is read once so the toolbar and the menu are updated with the same
+                    ' value.
+                    Dim tEditEnabled As Boolean = DesignMode
 
-                UpdateToolbar(tEditEnabled)
-                UpdateMenu(tEditEnabled)
+                    UpdateToolbar(tEditEnabled)
+                    UpdateMenu(tEditEnabled)
 
-                ' The pending-update flag is cleared only after both updates finish. If either
-                ' throws, it stays set.
-                pUpdateBExMenu = False
+                    ' The pending-update flag is cleared only after both updates finish. If either
+                    ' throws, it stays set.
+                    pUpdateBExMenu = False
 
-                BExConnect.ExcelApplication.EnableEvents = tEnableEvents
-                BExConnect.ExcelApplication.ScreenUpdating = tScreenUpdating
+                Finally
+                    BExConnect.ExcelApplication.EnableEvents = tEnableEvents
+                    BExConnect.ExcelApplication.ScreenUpdating = tScreenUpdating
+                End Try
             End If
         Catch ex As Exception
             BExExcelTraceListener.WriteExceptionToTrace(ex)
