@@ -173,12 +173,12 @@ Partial Friend NotInheritable Class BExMenu
                             iCommandBarButton.TooltipText = iCommandBarButton.DescriptionText
                             iCommandBarButton.Caption = iCommandBarButton.DescriptionText
                         End If
-                        ' This block has no Enabled guard. When a connection exists in any mode
-                        ' other than deactivated, it sets Enabled to True. That replaces the
-                        ' result of the WorkbookExists, workbook-object and changeability checks
-                        ' above, so only the 3.x rule at the end of the save group can still
-                        ' disable the button.
-                        If Not CommunicationFactory.SAPConnection Is Nothing Then
+                        ' This block runs only while the button is still enabled. When a connection
+                        ' exists in any mode other than deactivated, it keeps Enabled at True. That
+                        ' leaves the result of the WorkbookExists, workbook-object and changeability
+                        ' checks above in place, and the 3.x rule at the end of the save group can
+                        ' still disable the button.
+                        If iCommandBarButton.Enabled AndAlso Not CommunicationFactory.SAPConnection Is Nothing Then
                             If CommunicationFactory.SAPConnection.B4HanaMode = BExSAPConnection.B4HanaModeValues.B4HanaModeDeactivated Then
                                 iCommandBarButton.Enabled = False
                             Else
@@ -484,7 +484,7 @@ Partial Friend NotInheritable Class BExMenu
                         If BExWorkbookLocal Is Nothing OrElse CommunicationFactory.Connected = False Then
                             iCommandBarButton.Enabled = False
                         Else
-                            If BExWorkbookLocal.LoadedFromServer Then
+                            If BExWorkbookLocal.LoadedFromServer AndAlso (CommunicationFactory.SAPConnection Is Nothing OrElse CommunicationFactory.SAPConnection.B4HanaMode <> BExSAPConnection.B4HanaModeValues.B4HanaModeDeactivated) Then
                                 EnableMenuBarItem(iCommandBarButton, True)
                             Else
                                 EnableMenuBarItem(iCommandBarButton, False)
