@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class BExMenu
 				BExUserInteraction.ProcessUserInteraction(New BExUserInteraction.Sub(AddressOf ProcessConnectionConnect), BExUserInteraction.BExStepType.Connect)
 
 			Case CMD.ConnectionDisConnect.ToString
-				BExUserInteraction.ProcessUserInteraction(New BExUserInteraction.Sub(AddressOf ProcessConnectionDisConnect), BExUserInteraction.BExStepType.Connect)
+				BExUserInteraction.ProcessUserInteraction(New BExUserInteraction.Sub(AddressOf ProcessConnectionDisConnect), BExUserInteraction.BExStepType.Disconnect)
 
 			Case CMD.About.ToString, cToolbarButtonAbout
 				CreateToolbarNavigationAboutSubMenu()
