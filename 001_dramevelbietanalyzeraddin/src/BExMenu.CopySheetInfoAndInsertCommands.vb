@@ -183,6 +183,7 @@ Partial Friend NotInheritable Class BExMenu
             ' 2016  http://msdn.microsoft.com/de-de/library/ff840029%28v=office.14%29.aspx
             oSheet = xl.Workbook.Worksheets(oldSheetName)
         Catch ex As ArgumentException
+            RestoreAfterCopySheet(xl, singleDpRefresh)
             Exit Sub
         End Try
 
@@ -200,6 +201,7 @@ Partial Friend NotInheritable Class BExMenu
 
         Catch ex As Exception
             Trace.WriteLine("BExMenu.ProcessCopySheet: " & oSheet.Name & " -- " & ex.StackTrace)
+            RestoreAfterCopySheet(xl, singleDpRefresh)
             Exit Sub
         End Try
         ' Ticks are 100 ns units, so dividing by 10,000,000 gives seconds. For example,
@@ -207,6 +209,7 @@ Partial Friend NotInheritable Class BExMenu
         Trace.WriteLine("BExMenu.ProcessCopySheet: CopySheet took: " & CStr((System.DateTime.Now.Ticks - startTime) / CDbl(10000000.ToString)))
 
         If oSheet Is Nothing Then
+            RestoreAfterCopySheet(xl, singleDpRefresh)
             Exit Sub
         Else
             startTime = System.DateTime.Now.Ticks
@@ -321,13 +324,29 @@ Partial Friend NotInheritable Class BExMenu
             Trace.WriteLine("BExMenu.ProcessCopySheet: Synchronizing took: " & CStr((System.DateTime.Now.Ticks - startTime) / CDbl(10000000.ToString)))
         End If
 
-        ' Screen updating and events are switched back on only at the end of this path.
+        ' Screen updating and events are switched back on here, or in RestoreAfterCopySheet
+        ' on an early exit.
         BExConnect.ExcelApplication.ScreenUpdating = True
         BExConnect.ExcelApplication.EnableEvents = True
 
         ' The shared flag is set after this action, as it is after every insert action here.
         pUpdateBExMenu = True
 
+    End Sub
+
+    ''' <Summary>
+    ''' Switches synchronization, screen updating and events back on when the sheet copy ends early.
+    ''' </Summary>
+    Private Shared Sub RestoreAfterCopySheet(ByVal xl As BExExcelApplication, ByVal singleDpRefresh As Boolean)
+        If Not singleDpRefresh Then
+            If Not BExUtil.isActiveANA_DESIGNMODE_OPT Then
+                xl.Synchronize = True
+            Else
+                xl.SynchronizeApplication(True, BExApplication.BExSynchronizationMode.iFrontendUpdate)
+            End If
+        End If
+        BExConnect.ExcelApplication.ScreenUpdating = True
+        BExConnect.ExcelApplication.EnableEvents = True
     End Sub
 
     ''' <Summary>
