@@ -175,7 +175,7 @@ Public Class BExMessageListClipArea
         Select Case Me.oClipModeY
             Case ClipMode.Full
                 If Me.NrMessageListRows < nItemRange.Rows.Count Then
-                    nY2 = nY1 + Me.NrMessageListRows - nOffset
+                    nY2 = nY1 + Me.NrMessageListRows - Min(1, Me.NrMessageListRows)
                 Else
                     nY2 = nY1 + Me.NrMessageListRows - 1
                 End If
