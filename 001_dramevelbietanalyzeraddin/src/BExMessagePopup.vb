@@ -127,8 +127,8 @@ Friend Class BExMessagePopup
                 hlpError.SetHelpNavigator(Me, HelpNavigator.Index)
             Catch lCommEx As CommunicationError
                 'BExServerError
+                BExExcelTraceListener.WriteExceptionToTrace(lCommEx)
                 If TypeOf lCommEx.InnerException Is BExRfcRuntimeException Then
-                    BExExcelTraceListener.WriteExceptionToTrace(lCommEx)
                     Dim lReturn As New Communication.RSR_XLS_RFC.BICS_PROV_T_MESSAGE
                     Dim lEx As New BExApplication.BExConnectionLostException(CType(lCommEx.InnerException, BExRfcRuntimeException), lReturn)
                     Dim lError As New BExServerError(lEx)
@@ -147,7 +147,7 @@ Friend Class BExMessagePopup
 
     Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
         Me.Cursor = Cursors.WaitCursor
-        If Not ListView1.SelectedItems(0) Is Nothing Then
+        If ListView1.SelectedItems.Count > 0 Then
             Dim lMessage As BExMessage = CType(ListView1.SelectedItems(0).Tag, BExMessage)
             Dim lText As String = GetLongText(lMessage)
             If lText <> "" Then
@@ -155,8 +155,8 @@ Friend Class BExMessagePopup
             Else
                 ShowShortText(lMessage)
             End If
-            Me.Cursor = Cursors.Default
         End If
+        Me.Cursor = Cursors.Default
     End Sub
     Private Sub ShowShortText(ByVal iMessage As BExMessage)
         Dim lFileName As String = BExConnect.Temp & "\BExError_" & BExGUID.GetGuid25() & ".html"
