@@ -143,7 +143,11 @@ Public Class BExNumberInput
             ' Empty text counts as 0 and then goes through the Min check.
             pNumber = 0
         Else
-            pNumber = CType(tbxNumber.Text, Integer)
+            If Not Integer.TryParse(tbxNumber.Text, pNumber) Then
+                ' More digits than an Integer can hold: keep the largest Integer.
+                pNumber = Integer.MaxValue
+                tbxNumber.Text = pNumber
+            End If
         End If
 
         ' check min
