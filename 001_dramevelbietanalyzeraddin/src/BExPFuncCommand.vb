@@ -255,8 +255,10 @@ Public Class BExPFuncCommand
         Communication.CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(lParameters.ToString, lMessage, _
         lDataMemberResult, lDBError, BExApplication.StatisticInfo)
 
-        ' With no reply the existing grid and its rows are left as they were.
+        ' With no reply the grid is emptied and hidden.
         If lMessage = "" Then
+            dgrVariables.DataSource = Nothing
+            dgrVariables.Visible = False
             Exit Sub
         End If
 
