@@ -67,8 +67,8 @@ Public Class BExPSeqCommand
         Dim vResultList As New ArrayList
         Dim vResult As BExDeSer_ItemProp
 
-        ' The caller gets the technical name as the command's display text.
-        eText = tbxPFuncName.Text
+        ' The caller gets the stored description, or the technical name, as the command's display text.
+        eText = PlanningSequenceText
 
         ' CMD is added first, ahead of all other parameters.
         vResult.Name = "CMD"
@@ -214,8 +214,12 @@ Public Class BExPSeqCommand
         Communication.CommunicationFactory.RSR_XLS_RFC.RSR_NET_INTERFACE(vParameter.ToString, vSurrogat, vBinDataTyp, vBics_Prov_t_message, BExApplication.StatisticInfo)
 
 
-        ' On an empty reply the grid keeps whatever it showed before.
-        If vSurrogat = "" Then Return
+        ' On an empty reply the grid is emptied and hidden.
+        If vSurrogat = "" Then
+            dgrVariables.DataSource = Nothing
+            dgrVariables.Visible = False
+            Return
+        End If
         Dim vXmlDocument As New XmlDocument
         vXmlDocument.LoadXml(vSurrogat)
 
@@ -339,7 +343,7 @@ Public Class BExPSeqCommand
     Private Sub btnChangePlanningSequence_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChangePlanningSequence.Click
         Dim vCmd As BExMenu.CMD.CMDOpenPlanningWorkbench
 
-        vCmd = New BExMenu.CMD.CMDOpenPlanningWorkbench("?app.objectType=PlanningSequence&&app.objectName=")
+        vCmd = New BExMenu.CMD.CMDOpenPlanningWorkbench("?app.objectType=PlanningSequence&app.objectName=" & tbxPFuncName.Text)
         BExMenu.ProcessCMD(vCmd)
         RaiseEvent BExWizStepControl_AdjustButtons()
     End Sub
