@@ -18,6 +18,8 @@ Public Class BExRangeDisplay
 
     Private pWorkbookName As String
     Private pWorksheetName As String
+
+    Private pCreatedFont As Font
 #End Region
 
 #Region "Events"
@@ -109,14 +111,18 @@ Public Class BExRangeDisplay
         Dim lTooltipText As String = Nothing
         Dim lFont As Font = Nothing
         If lCorrect Then
-            lFont = New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Regular)
+            lFont = New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
             lTooltipText = tbxRange.Text
         Else
-            lFont = New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Italic)
+            lFont = New Font("Microsoft Sans Serif", 8, FontStyle.Italic)
             lTooltipText = BExAddInTexts.PleaseEnterACorrectRange
         End If
 
         tbxRange.Font = lFont
+        If pCreatedFont IsNot Nothing Then
+            pCreatedFont.Dispose()
+        End If
+        pCreatedFont = lFont
 
         ttpRangeDisplay.SetToolTip(tbxRange, lTooltipText)
 
