@@ -114,7 +114,7 @@ Imports dramevel.bi.et.Communication
     End Sub
 
     Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.DoubleClick
-        If ListView1.SelectedItems.Item(0) Is Nothing Then Return
+        If ListView1.SelectedItems.Count = 0 Then Return
 
         Dim lMessage As BExMessage = CType(ListView1.SelectedItems.Item(0).Tag, BExMessage)
         Dim lFile As String = GetLongText(lMessage)
@@ -133,7 +133,7 @@ Imports dramevel.bi.et.Communication
 
         lFile = BExConnect.Temp & "\BExError_" + BExGUID.GetGuid25() & ".html"
         lSW = New StreamWriter(lFile)
-        lSW.Write(iMessage.Text)
+        lSW.Write(Web.HttpUtility.HtmlEncode(iMessage.Text))
         lSW.Close()
         lBro = BExConnect.Connect.DefaultBrowser
         System.Diagnostics.Process.Start(lBro, lFile)
