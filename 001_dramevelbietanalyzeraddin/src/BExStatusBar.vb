@@ -36,6 +36,10 @@ Friend NotInheritable Class BExStatusBar
     ''' Removing the handler stops the shared event from calling DoubleClick after disposal.
     ''' </summary>
     Friend Shared Sub Dispose()
+        If psDelegate IsNot Nothing Then
+            BExWinAPI.SetWindowLongFromPointer(psStatsBarHandle, cGWL_WNDPROC, psOldWindowProc)
+            pshooked = False
+        End If
         psDelegate = Nothing
         If psMainWindow IsNot Nothing Then
             RemoveHandler BExWindow.StatusBarDoubleClick, AddressOf DoubleClick
@@ -213,6 +217,7 @@ Friend NotInheritable Class BExStatusBar
 
     Private Shared Sub StartProgress()
 
+        RemoveHandler Application.ThreadException, AddressOf OnGuiUnhandledException
         AddHandler Application.ThreadException, AddressOf OnGuiUnhandledException
 
         'Sleep method of the Thread Class
