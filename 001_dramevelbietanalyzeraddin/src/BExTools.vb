@@ -108,7 +108,19 @@ Friend NotInheritable Class BExTools
                 ' put the add-in's culture back before anything else uses it.
                 Dim tempCultureInfo As CultureInfo = Thread.CurrentThread.CurrentCulture
                 Thread.CurrentThread.CurrentCulture = BExApiSession.OriginalCultureInfo
-                If QueryDesigner.Run Then
+                Dim RunResult As Boolean
+                Try
+                    RunResult = QueryDesigner.Run
+                Catch
+                    SendProcessDialogEndEvent()
+                    Thread.CurrentThread.CurrentCulture = tempCultureInfo
+                    If BExUtil.CheckServerVersion("70016") Then
+                        CommunicationFactory.SAPConnection.SetDebugLevel(OldDebugLevel)
+                    End If
+                    BExConnect.ExcelApplication.Cursor = -4143 ' xlDefault
+                    Throw
+                End Try
+                If RunResult Then
                     SendProcessDialogEndEvent()
                     Thread.CurrentThread.CurrentCulture = tempCultureInfo
                     If BExUtil.CheckServerVersion("70016") Then
@@ -143,10 +155,13 @@ Friend NotInheritable Class BExTools
             Path = "Q:\"
         End If
         Try
-            Global.dramevel.bi.et.common.BExTools.ReportDesigner(Path).Run(iQueryViewName)
-            If BExUtil.CheckServerVersion("70016") Then
-                CommunicationFactory.SAPConnection.SetDebugLevel(OldDebugLevel)
-            End If
+            Try
+                Global.dramevel.bi.et.common.BExTools.ReportDesigner(Path).Run(iQueryViewName)
+            Finally
+                If BExUtil.CheckServerVersion("70016") Then
+                    CommunicationFactory.SAPConnection.SetDebugLevel(OldDebugLevel)
+                End If
+            End Try
         Catch ex As Exception
             ' Any failure, including one while restoring the debug level, reaches the caller
             ' as CriticalProgramError, with the original exception kept as the inner one.
