@@ -73,7 +73,7 @@ Public Class BExUserSettings
         ' storage. Registry values under the Analyzer key are applied last and override
         ' whatever was loaded.
         Dim lTempFile As String
-        Dim FileStream As IsolatedStorageFileStream
+        Dim FileStream As IsolatedStorageFileStream = Nothing
         Dim lUserSettingsFromUser As UserSettings
 
         lTempFile = BExConnect.Temp
@@ -89,6 +89,7 @@ Public Class BExUserSettings
             Catch ex As System.InvalidCastException
                 BExExcelTraceListener.WriteExceptionToTrace(ex)
             End Try
+            lMachineKey.Close()
         End If
 
         Dim lXmlSerializer As New BExUserSettingsSerializer()
@@ -99,6 +100,7 @@ Public Class BExUserSettings
                 Dim lUserRegistry As RegistryKey
                 lUserRegistry = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\SAP\BEx")
                 Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegistry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
+                lUserRegistry.Close()
                 If Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = False Then
                     Communication.CommunicationFactory.BExUserSettings.FIPSCheck("", "Save & Read User Settings", "1714573")
                 End If
@@ -125,6 +127,8 @@ Public Class BExUserSettings
         Catch ex As Exception
             BExExcelTraceListener.WriteExceptionToTrace(ex)
 
+        Finally
+            If Not FileStream Is Nothing Then FileStream.Close()
         End Try
 
         ' Each value sits in its own Try, so one bad registry entry does not stop the others.
@@ -189,6 +193,7 @@ Public Class BExUserSettings
             Catch ex As System.InvalidCastException
                 BExExcelTraceListener.WriteExceptionToTrace(ex)
             End Try
+            lRegistry.Close()
         End If
     End Sub
 
@@ -219,7 +224,7 @@ Public Class BExUserSettings
         ''INIT SAVE SERIALIZER
         Dim lXmlSerializer As New BExUserSettingsSerializer()
 
-        Dim FileStream As IsolatedStorageFileStream
+        Dim FileStream As IsolatedStorageFileStream = Nothing
         Dim lLocalObjects As ArrayList
         Dim lToolbarDesc As ToolbarDescription
         Dim lQueryDescription As QueryDescription
@@ -228,7 +233,7 @@ Public Class BExUserSettings
         Dim lUseRoamingStorage As Boolean = False
         Dim lTempFile As String
         Dim lCommonFile As String
-        Dim lRegistry As Microsoft.Win32.RegistryKey
+        Dim lRegistry As Microsoft.Win32.RegistryKey = Nothing
         Dim lUserRegestry As Microsoft.Win32.RegistryKey
 
         lTempFile = BExConnect.Temp
@@ -244,11 +249,37 @@ Public Class BExUserSettings
             Catch ex As System.InvalidCastException
                 BExExcelTraceListener.WriteExceptionToTrace(ex)
             End Try
+            lMachineKey.Close()
         End If
 
         ' With FIPS enabled, settings go to a plain file in the temp folder. Otherwise they go
         ' to isolated storage.
         Try
+            ' This list is reused for the toolbars and then the history, and it is cleared
+            ' in between.
+            lLocalObjects = New ArrayList
+
+            If psToolBarSetting Is Nothing = False Then
+                For Each lToolbarDesc In psToolBarSetting.Values
+                    lLocalObjects.Add(lToolbarDesc)
+                Next
+
+                ' ToArray with a type gives the typed array the serializer needs.
+                ' Hashtable order is unspecified, so toolbars are written in no fixed
+                ' order.
+                psUserSettings.ToolBarDescription = CType(lLocalObjects.ToArray(GetType(ToolbarDescription)), ToolbarDescription())
+            End If
+
+            If psQueryHistory Is Nothing = False Then
+                lLocalObjects.Clear()
+                ' The queue array is oldest first. Reloading in this order keeps the
+                ' oldest entry at the front, where it is dropped first.
+                For Each lQueryDescription In psQueryHistory.ToArray()
+                    lLocalObjects.Add(lQueryDescription)
+                Next
+                psUserSettings.QueryDescription = CType(lLocalObjects.ToArray(GetType(QueryDescription)), QueryDescription())
+            End If
+
             If Communication.CommunicationFactory.BExUserSettings.CheckFIPSEnabled Then
                 Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegestry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
                 If Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = False Then
@@ -288,31 +319,6 @@ Public Class BExUserSettings
                 ' file would hide the settings written here on the next load.
                 If File.Exists(lCommonFile) Then File.Delete(lCommonFile)
 
-                ' This list is reused for the toolbars and then the history, and it is cleared
-                ' in between.
-                lLocalObjects = New ArrayList
-
-                If psToolBarSetting Is Nothing = False Then
-                    For Each lToolbarDesc In psToolBarSetting.Values
-                        lLocalObjects.Add(lToolbarDesc)
-                    Next
-
-                    ' ToArray with a type gives the typed array the serializer needs.
-                    ' Hashtable order is unspecified, so toolbars are written in no fixed
-                    ' order.
-                    psUserSettings.ToolBarDescription = CType(lLocalObjects.ToArray(GetType(ToolbarDescription)), ToolbarDescription())
-                End If
-
-                If psQueryHistory Is Nothing = False Then
-                    lLocalObjects.Clear()
-                    ' The queue array is oldest first. Reloading in this order keeps the
-                    ' oldest entry at the front, where it is dropped first.
-                    For Each lQueryDescription In psQueryHistory.ToArray()
-                        lLocalObjects.Add(lQueryDescription)
-                    Next
-                    psUserSettings.QueryDescription = CType(lLocalObjects.ToArray(GetType(QueryDescription)), QueryDescription())
-                End If
-
                 lXmlSerializer.Serialize(FileStream, psUserSettings)
 
                 FileStream.Close()
@@ -324,6 +330,9 @@ Public Class BExUserSettings
         Catch ex As Exception
             BExExcelTraceListener.WriteExceptionToTrace(ex)
 
+        Finally
+            If Not FileStream Is Nothing Then FileStream.Close()
+            If Not lUserRegestry Is Nothing Then lUserRegestry.Close()
         End Try
 
         'Save user settings in registry
@@ -372,6 +381,8 @@ Public Class BExUserSettings
             End If
         Catch ex As System.Exception
             Trace.WriteLine("BExUserSettings.Save: System.Exception" & ex.Message)
+        Finally
+            If Not lRegistry Is Nothing Then lRegistry.Close()
         End Try
 
     End Sub
@@ -472,13 +483,16 @@ Public Class BExUserSettings
         Dim lUserSetting As dramevel.bi.et.analyzer.api.UserSettings
         Dim lXmlSerializer As New System.Xml.Serialization.XmlSerializer(GetType(dramevel.bi.et.analyzer.api.UserSettings))
 
+        Dim lFile As System.IO.FileStream = Nothing
         Try
-            Dim lFile As System.IO.FileStream = System.IO.File.OpenRead(iFile)
+            lFile = System.IO.File.OpenRead(iFile)
             lUserSetting = CType(lXmlSerializer.Deserialize(lFile), UserSettings)
             psUserSettings = lUserSetting
             lFile.Close()
         Catch ex As Exception
             Trace.WriteLine("BExUserSettings.LoadUserSettingsFromTempFile: " & ex.Message)
+        Finally
+            If Not lFile Is Nothing Then lFile.Close()
         End Try
 
         Return lUserSetting
