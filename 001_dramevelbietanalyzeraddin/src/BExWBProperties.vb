@@ -624,7 +624,7 @@ Partial Public Class BExWBProperties
         Dim row As DataRow
 
         dataTable = New DataTable
-        dataTable.Columns.Add(cColumnName).DataType = GetType(BExApplication.BExStatisticHandleType)
+        dataTable.Columns.Add(cColumnName).DataType = GetType(BExApplication.BExTransferMode)
         dataTable.Columns.Add(cColumnText).DataType = GetType(String)
 
         row = dataTable.NewRow
@@ -769,7 +769,7 @@ Partial Public Class BExWBProperties
             btnThemeSave.Enabled = False
         Else
             btnThemeNew.Enabled = True
-            btnThemeSave.Enabled = True
+            btnThemeSave.Enabled = BexThemes.Authorized
         End If
     End Sub
 
@@ -1226,17 +1226,7 @@ Partial Public Class BExWBProperties
                     lDialog.ShowDialog()
                     Me.Cursor = Cursors.WaitCursor
                 Case DataProviderMenuItem.BExCommand.Properties
-                    Dim lSelectedDP As BExDataProvider = CType(lbxDataProvider.SelectedValue, BExDataProvider)
-                    Dim lObjectInfo As New OSObjectInformation
-                    lObjectInfo.ObjText = lSelectedDP.Query
-                    lObjectInfo.ObjType = common.BExObjects.BExObjectType.Query
-                    lObjectInfo.ObjTechName = lSelectedDP.Query
-                    Dim lOldAssignedObjectName As String = lObjectInfo.ObjTechName
-                    BexChangeDataProvider.ChangeDataProvider(Me, pApplication, lSelectedDP.Name, lObjectInfo)
-                    ' If the Query was changed, update list
-                    If lOldAssignedObjectName <> lObjectInfo.ObjTechName Then
-                        Me.SetPropertiesTabDataProvider()
-                    End If
+                    btnDataProviderProperties_Click(Nothing, Nothing)
                 Case DataProviderMenuItem.BExCommand.Delete
                     ProcessDeleteDataProvider()
                 Case DataProviderMenuItem.BExCommand.Copy
@@ -1383,6 +1373,7 @@ Partial Public Class BExWBProperties
 
             ' exchange and Fill List with Data
             HelperListBox.MoveItemSourceToTarget(lContext.ListBox, lSender, lSourceIndex, lTargetIndex)
+            SetDataProvidersPosition()
 
             ' Select the currently moved item
             If lContext.ListBox.Name = lSender.Name Then
