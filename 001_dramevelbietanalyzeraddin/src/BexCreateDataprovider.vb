@@ -101,16 +101,20 @@ Public Class BexCreateDataprovider
         ' OK means Tag holds the typed name, and the provider is looked up by it. Abort means Tag
         ' holds the connection-lost exception, which is rethrown to the caller. Cancel and any
         ' other result return Nothing.
-        lResult = iDataProviderDescription.ShowDialog(iWindow)
-        If lResult = Windows.Forms.DialogResult.OK Then
-            iQueryDescription = iDataProviderDescription.pQueryDescription
-            If iDataProviderDescription.Tag IsNot Nothing Then
-                Return iApplication.DataProviders(iDataProviderDescription.Tag.ToString)
+        Try
+            lResult = iDataProviderDescription.ShowDialog(iWindow)
+            If lResult = Windows.Forms.DialogResult.OK Then
+                iQueryDescription = iDataProviderDescription.pQueryDescription
+                If iDataProviderDescription.Tag IsNot Nothing Then
+                    Return iApplication.DataProviders(iDataProviderDescription.Tag.ToString)
+                End If
+                Return Nothing
+            ElseIf lResult = System.Windows.Forms.DialogResult.Abort Then
+                Throw CType(iDataProviderDescription.Tag, Exception)
             End If
-            Return Nothing
-        ElseIf lResult = System.Windows.Forms.DialogResult.Abort Then
-            Throw CType(iDataProviderDescription.Tag, Exception)
-        End If
+        Finally
+            iDataProviderDescription.Dispose()
+        End Try
 
         Return Nothing
     End Function
