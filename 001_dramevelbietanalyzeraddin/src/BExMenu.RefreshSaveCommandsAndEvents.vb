@@ -144,6 +144,7 @@ Partial Friend NotInheritable Class BExMenu
 
 		Dim tExecuter As BExThreads.BExExecuter
 		Dim tBExWorkbook As BExExcelApplication = BExConnect.BExWorkbook(Nothing, False)
+		If (tBExWorkbook Is Nothing) Then Return
 
 		Dim tBExDataProvider As BExDataProvider = tBExWorkbook.DataProviderForActiveCell
 		' Cells outside any data provider do nothing.
@@ -204,13 +205,13 @@ Partial Friend NotInheritable Class BExMenu
 					If BExAddInApp.pActiveDP.Count > 0 Then
 						For tIndex = 0 To BExAddInApp.pActiveDP.Count - 1
 							If (tBExItem.DataProvider.Name = tBExDataProvider.Name) Or (tBExItem.DataProvider.Name = BExAddInApp.pActiveDP.Item(tIndex).name) Then
-								tActiveArraylist.Add(tBExItem)
+								If Not tActiveArraylist.Contains(tBExItem) Then tActiveArraylist.Add(tBExItem)
 							Else
 								' An item also counts when the active data provider is one of its
 								' target data providers.
 								For Each tBExDP As BExDataProvider In tBExItem.TargetDataProviders
-									If (tBExDP.Name = tBExDataProvider.Name) Or (tBExItem.DataProvider.Name = BExAddInApp.pActiveDP.Item(tIndex).name) Then
-										tActiveArraylist.Add(tBExItem)
+									If (tBExDP.Name = tBExDataProvider.Name) Or (tBExDP.Name = BExAddInApp.pActiveDP.Item(tIndex).name) Then
+										If Not tActiveArraylist.Contains(tBExItem) Then tActiveArraylist.Add(tBExItem)
 									End If
 								Next
 							End If
