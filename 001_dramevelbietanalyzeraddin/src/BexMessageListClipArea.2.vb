@@ -197,7 +197,7 @@ dispFound:
         Select Case oClipModeY
             Case BExClipAreaAbstract.ClipMode.Full
                 If NrMessageListRows < bExAPIRange.Rows.Count Then
-                    lastRow = startRow + NrMessageListRows - countResultCols
+                    lastRow = startRow + NrMessageListRows - Min(NrMessageListRows, 1)
                 Else
                     ' Full mode grows the area to hold every message. Example: start row 5
                     ' with 20 messages ends at row 24.
