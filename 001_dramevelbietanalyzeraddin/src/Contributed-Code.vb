@@ -472,6 +472,14 @@ Public Class NestedDgvCell
         Return MyBase.GetContentBounds(graphics, cellStyle, rowIndex)
     End Function
 
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If img IsNot Nothing Then img.Dispose()
+            dgv.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
 
     Private Sub SetupDGVToDraw()
         ' Builds only on the first paint. Once img exists, every later paint reuses the same
@@ -531,7 +539,9 @@ Public Class NestedDgvCell
 
         ' Filled over the whole cell after the base paint, so any background or content the base
         ' drew is covered.
-        graphics.FillRectangle(New System.Drawing.SolidBrush(cellStyle.BackColor), cellBounds)
+        Using backBrush As New System.Drawing.SolidBrush(cellStyle.BackColor)
+            graphics.FillRectangle(backBrush, cellBounds)
+        End Using
 
       If dgv.RowCount > 0 Then
         ' Stretches the whole bitmap into cellBounds, so the nested table is scaled rather than
@@ -540,7 +550,9 @@ Public Class NestedDgvCell
       Else
         ' Shifted one pixel up and left so the outline lands on the grid lines shared with
         ' neighbouring cells. Uses the owning grid's GridColor, not the nested grid's.
-        graphics.DrawRectangle(New Pen(DataGridView.GridColor), cellBounds.X - 1, cellBounds.Y - 1, cellBounds.Width, cellBounds.Height)
+        Using gridPen As New Pen(DataGridView.GridColor)
+            graphics.DrawRectangle(gridPen, cellBounds.X - 1, cellBounds.Y - 1, cellBounds.Width, cellBounds.Height)
+        End Using
       End If
 
     End Sub
