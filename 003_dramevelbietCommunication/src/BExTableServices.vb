@@ -27,9 +27,9 @@ Public Class BExTableServices
     End Property
     ''' <summary>
     ''' Every character in this set counts as a field boundary, not only the tab. A text field
-    ''' containing one of the other two characters is therefore split at it.
+    ''' containing the other character is therefore split at it.
     ''' </summary>
-    Shared mcSeparator() As Char = {ControlChars.Tab, ChrW(&H900), "?"c}
+    Shared mcSeparator() As Char = {ControlChars.Tab, ChrW(&H900)}
 
     ''' <summary>
     ''' Reflected once per type load and shared by all calls.
@@ -44,11 +44,14 @@ Public Class BExTableServices
         lFileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Export.html")
 
         Dim objWriter As StreamWriter = File.CreateText(lFileName)
-        objWriter.WriteLine(Table2HTML_GetHeader())
-        objWriter.WriteLine(Table2HTML_int(itTable))
-        objWriter.WriteLine("<br><br>")
-        objWriter.WriteLine(Table2HTML_GetFooter(iHeaderText))
-        objWriter.Close()
+        Try
+            objWriter.WriteLine(Table2HTML_GetHeader())
+            objWriter.WriteLine(Table2HTML_int(itTable))
+            objWriter.WriteLine("<br><br>")
+            objWriter.WriteLine(Table2HTML_GetFooter(iHeaderText))
+        Finally
+            objWriter.Close()
+        End Try
         lFileName = Replace(lFileName, "'", "\""")
         Return lFileName
     End Function
@@ -67,17 +70,20 @@ Public Class BExTableServices
 
         Dim lDE As DictionaryEntry
         Dim objWriter As StreamWriter = File.CreateText(lFileName)
-        objWriter.WriteLine(Table2HTML_GetHeader())
-        ' Only values that implement IList are written. Other entries are skipped silently.
-        For Each lDE In iTables ' as Hashtable
-            If TypeOf lDE.Value Is System.Collections.IList Then
-                Dim lCollection As System.Collections.CollectionBase = lDE.Value
-                Dim lTableName As String = lDE.Key.ToString
-                objWriter.WriteLine(Table2HTML_int(lCollection, lTableName))
-            End If
-        Next
-        objWriter.WriteLine(Table2HTML_GetFooter(iHeaderText))
-        objWriter.Close()
+        Try
+            objWriter.WriteLine(Table2HTML_GetHeader())
+            ' Only values that implement IList are written. Other entries are skipped silently.
+            For Each lDE In iTables ' as Hashtable
+                If TypeOf lDE.Value Is System.Collections.IList Then
+                    Dim lCollection As System.Collections.CollectionBase = lDE.Value
+                    Dim lTableName As String = lDE.Key.ToString
+                    objWriter.WriteLine(Table2HTML_int(lCollection, lTableName))
+                End If
+            Next
+            objWriter.WriteLine(Table2HTML_GetFooter(iHeaderText))
+        Finally
+            objWriter.Close()
+        End Try
         lFileName = Replace(lFileName, "'", "\""")
         Return lFileName
     End Function
@@ -88,7 +94,7 @@ Public Class BExTableServices
         Dim lTableName As String = ""
         Dim lHTMLName As String = ""
         For Each lDE As DictionaryEntry In iCollection ' as Hashtable
-            lTables.Add(lDE.GetType.Name, lDE)
+            lTables.Add(lDE.Key, lDE.Value)
         Next
         ' An empty collection returns an empty string, not Nothing.
         If lTables.Count > 0 Then
@@ -185,7 +191,7 @@ Public Class BExTableServices
         ' 16 is the length of "</TH><TH nowrap>". Removing it drops the empty header cell opened
         ' after the last property name. A named empty table has already returned above and never
         ' reaches this line.
-        lHTMLHeader = Microsoft.VisualBasic.Left(lHTMLHeader, Len(lHTMLHeader) - 16) & "</TH></TR>" & ControlChars.NewLine
+        lHTMLHeader = Microsoft.VisualBasic.Left(lHTMLHeader, Math.Max(0, Len(lHTMLHeader) - 16)) & "</TH></TR>" & ControlChars.NewLine
         lHTML &= lHTMLHeader
         lHTML = lHTML & lHTMLRows & ControlChars.NewLine & "</TABLE><br><br>"
 
@@ -253,6 +259,7 @@ Public Class BExTableServices
     Public Shared Sub TableOutput(ByVal itTable As System.Collections.CollectionBase, ByVal iStructureType As System.Type)
         Dim lTextWriter As System.IO.StringWriter = Nothing
         TableOutput(itTable, lTextWriter, iStructureType)
+        System.Diagnostics.Debug.Write(lTextWriter.ToString)
     End Sub
     ''' <summary>
     ''' Ausgabe einer Table
@@ -409,9 +416,9 @@ Public Class BExTableServices
             lCurrentDTRow = Activator.CreateInstance(iStructureType)
             For i = 0 To lDataTable.Columns.Count - 1
                 If lMapTableColumns(i) >= 0 Then
-                    ' Cell values are passed to SetValue as read, so each property type must
-                    ' accept the value the DataSet holds for that column.
-                    lPropertyInfos(lMapTableColumns(i)).SetValue(lCurrentDTRow, lCurrentRow(i), Nothing)
+                    ' Cell values are converted to the property type before they are passed to
+                    ' SetValue.
+                    lPropertyInfos(lMapTableColumns(i)).SetValue(lCurrentDTRow, Convert.ChangeType(lCurrentRow(i), lPropertyInfos(lMapTableColumns(i)).PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
                 End If
             Next
             ' Rows are appended; the target table is not cleared first.
@@ -446,10 +453,10 @@ Public Class BExTableServices
             Case "RSZ_X_CELTable" : lReturn = New RZX0.RSZ_X_CELTable
             Case "RSZ_X_UID_SERVERTable" : lReturn = New RZX0.RSZ_X_UID_SERVERTable
             ' ELTTXT_UI, ELTPRIO_2 and HIER_INFO are known to GetStructureType but not here, so
-            ' those names return Nothing. This break is not gated on an attached debugger.
+            ' those names return Nothing. This break only happens with an attached debugger.
             Case Else
                 lReturn = Nothing
-                Debugger.Break()
+                If Debugger.IsAttached Then Debugger.Break()
         End Select
         Return lReturn
     End Function
@@ -465,7 +472,7 @@ Public Class BExTableServices
         lFullFileName = Path.Combine(iPath, iFileName)
         ' .xml is added only when the name has no extension; an existing extension is kept.
         If Path.GetExtension(lFullFileName) = String.Empty Then lFullFileName = Path.ChangeExtension(lFullFileName, ".xml")
-        lDataTable = iTable.ToDataSet.Tables.Item(0)
+        lDataTable = iTable.ToDataSet.Tables.Item(0).Copy()
         ' Clearing the namespace and renaming the table lets TableFromXML find it by
         ' iAbapStructureName.
         lDataTable.Namespace = String.Empty
@@ -563,87 +570,90 @@ Public Class BExTableServices
         If Not File.Exists(lFullFileName) Then lFullFileName = Path.ChangeExtension(lFullFileName, ".txt")
         If Not File.Exists(lFullFileName) Then Exit Sub
         Dim objReader As StreamReader = File.OpenText(lFullFileName)
-        Dim lLine As String = objReader.ReadLine 'Header-Line =*-*-*-*=
+        Try
+            Dim lLine As String = objReader.ReadLine 'Header-Line =*-*-*-*=
 
-        ' Die ersten Linen (PATH, TABLENAME, COLUMNS) überlesen
-        Dim lABAPTablename, lPath As String
-        Dim llCharLen, lColumnCount As Integer
-        Dim lTokens() As String
-        Dim lPathLine As String = objReader.ReadLine  'Path-Line
-        Dim lTableNameLine As String = objReader.ReadLine  'Tablename-Line
-        Dim lColumns As String = objReader.ReadLine 'Columns-Line <TAB>_ColumnHeader1<TAB>_ColumnHeader2...
+            ' Die ersten Linen (PATH, TABLENAME, COLUMNS) überlesen
+            Dim lABAPTablename, lPath As String
+            Dim llCharLen, lColumnCount As Integer
+            Dim lTokens() As String
+            Dim lPathLine As String = objReader.ReadLine  'Path-Line
+            Dim lTableNameLine As String = objReader.ReadLine  'Tablename-Line
+            Dim lColumns As String = objReader.ReadLine 'Columns-Line <TAB>_ColumnHeader1<TAB>_ColumnHeader2...
 
-        ' Die Kopfzeilen interpretieren
-        lTokens = lLine.Split(mcSeparator)
-        ' The first line carries marker, path, table name, character length and column count. If
-        ' the marker does not match, the column count stays 0, and every data line yields a row
-        ' with default values.
-        If lTokens(0) = "=*-*-*-*=" Then
-            lPath = lTokens(1)
-            lABAPTablename = lTokens(2)
-            ' Val gives 0 for non-numeric text.
-            llCharLen = Val(lTokens(3))
-            lColumnCount = Val(lTokens(4))
-        End If
-        ctTable.Clear()
+            ' Die Kopfzeilen interpretieren
+            lTokens = lLine.Split(mcSeparator)
+            ' The first line carries marker, path, table name, character length and column count. If
+            ' the marker does not match, the column count stays 0, and every data line yields a row
+            ' with default values.
+            If lTokens(0) = "=*-*-*-*=" Then
+                lPath = lTokens(1)
+                lABAPTablename = lTokens(2)
+                ' Val gives 0 for non-numeric text.
+                llCharLen = Val(lTokens(3))
+                lColumnCount = Val(lTokens(4))
+            End If
+            ctTable.Clear()
 
-        'Zeilen interpretieren
-        Dim X As Object = Activator.CreateInstance(iStructureType)
-        Dim lPropertyInfos() As PropertyInfo = iStructureType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
-        Dim lColumn As String
-        Dim i, k As Integer
-        Dim lColumnIndices() As Integer
-        Dim lPropertyInfo As PropertyInfo
-        Dim lPropertyType As System.Type
-        Dim lString As String
-        ReDim lColumnIndices(lColumnCount)
-        lTokens = lColumns.Split(mcSeparator)
-        For i = 0 To lColumnCount - 1
-            ' lTokens(i) is taken for i up to lColumnCount - 1, so the column line needs at least
-            ' lColumnCount fields.
-            lColumn = lTokens(i) : lColumnIndices(i) = -1
-            For k = 0 To lPropertyInfos.Length - 1
-                If lPropertyInfos(k).Name = lColumn Then
-                    lColumnIndices(i) = k : Exit For
-                End If
-            Next
-        Next
-        lLine = objReader.ReadLine
-        Do While Not lLine Is Nothing
-            X = Activator.CreateInstance(iStructureType)
+            'Zeilen interpretieren
+            Dim X As Object = Activator.CreateInstance(iStructureType)
+            Dim lPropertyInfos() As PropertyInfo = iStructureType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
+            Dim lColumn As String
+            Dim i, k As Integer
+            Dim lColumnIndices() As Integer
+            Dim lPropertyInfo As PropertyInfo
+            Dim lPropertyType As System.Type
+            Dim lString As String
+            ReDim lColumnIndices(lColumnCount)
+            lTokens = lColumns.Split(mcSeparator)
             For i = 0 To lColumnCount - 1
-                lString = TokenGet(lLine)
-                If lColumnIndices(i) >= 0 Then
-                    lPropertyInfo = lPropertyInfos(lColumnIndices(i))
-                    lPropertyType = lPropertyInfo.PropertyType
-                    If lPropertyType Is GetType(String) Then
-                        lPropertyInfo.SetValue(X, lString, Nothing)
-                    ElseIf lPropertyType Is GetType(Integer) Then
-                        ' Integer columns must hold numeric text; CType throws on empty or
-                        ' non-numeric text. Properties of any other type keep their default.
-                        lPropertyInfo.SetValue(X, CType(lString, Integer), Nothing)
-                    Else
-                        If Debugger.IsAttached Then Stop
+                ' lTokens(i) is taken for i up to lColumnCount - 1, so the column line needs at least
+                ' lColumnCount fields.
+                lColumn = lTokens(i) : lColumnIndices(i) = -1
+                For k = 0 To lPropertyInfos.Length - 1
+                    If lPropertyInfos(k).Name = lColumn Then
+                        lColumnIndices(i) = k : Exit For
                     End If
-                End If
+                Next
             Next
-            CType(ctTable, System.Collections.IList).Add(X)
             lLine = objReader.ReadLine
-        Loop
+            Do While Not lLine Is Nothing
+                X = Activator.CreateInstance(iStructureType)
+                For i = 0 To lColumnCount - 1
+                    lString = TokenGet(lLine)
+                    If lColumnIndices(i) >= 0 Then
+                        lPropertyInfo = lPropertyInfos(lColumnIndices(i))
+                        lPropertyType = lPropertyInfo.PropertyType
+                        If lPropertyType Is GetType(String) Then
+                            lPropertyInfo.SetValue(X, lString, Nothing)
+                        ElseIf lPropertyType Is GetType(Integer) Then
+                            ' Integer columns must hold numeric text; CType throws on empty or
+                            ' non-numeric text. Properties of any other type keep their default.
+                            lPropertyInfo.SetValue(X, CType(lString, Integer), Nothing)
+                        Else
+                            If Debugger.IsAttached Then Stop
+                        End If
+                    End If
+                Next
+                CType(ctTable, System.Collections.IList).Add(X)
+                lLine = objReader.ReadLine
+            Loop
 
-        ' A single row whose second property is empty is treated as a blank line, and the table
-        ' ends up empty.
-        If ctTable.Count = 1 Then
-            ' Der Fall einer Leerzeile
-            Dim lContent As String
-            Dim lIsEmptyLine As Boolean = True
-            For Each X In ctTable
-                lContent = lPropertyInfos(1).GetValue(X, Nothing).ToString
-                If lContent <> "" Then lIsEmptyLine = False : Exit For
-            Next
-            If lIsEmptyLine Then ctTable.Clear()
-        End If
-        objReader.Close()
+            ' A single row whose second property is empty is treated as a blank line, and the table
+            ' ends up empty.
+            If ctTable.Count = 1 Then
+                ' Der Fall einer Leerzeile
+                Dim lContent As String
+                Dim lIsEmptyLine As Boolean = True
+                For Each X In ctTable
+                    lContent = lPropertyInfos(1).GetValue(X, Nothing).ToString
+                    If lContent <> "" Then lIsEmptyLine = False : Exit For
+                Next
+                If lIsEmptyLine Then ctTable.Clear()
+            End If
+        Finally
+            objReader.Close()
+        End Try
 
     End Sub
 
