@@ -98,6 +98,10 @@ Public Class CommunicationFactory
                 End If
             Catch ex As System.Exception
                 Trace.WriteLine(ex)
+            Finally
+                If Not lKey Is Nothing Then
+                    lKey.Close()
+                End If
             End Try
             Return pFIPSEnabled
         End Function
@@ -158,10 +162,12 @@ Public Class CommunicationFactory
         ''' </summary>
         Public Shared Sub FIPSCheck(Optional ByVal iMsgText As String = "", Optional ByVal iMsgCaption As String = "Save & Read User Settings", Optional ByVal iMsgNoteNumber As String = "1714573")
             Dim lKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\SAP\BEx")
-            ' Relies on HKCU\Software\SAP\BEx existing; the opened key is used without a
-            ' Nothing check. The cached FIPSEvaluated is the default when the value is
-            ' missing.
-            FIPSEvaluated = CBool(lKey.GetValue("FIPSEvaluated", FIPSEvaluated))
+            ' If HKCU\Software\SAP\BEx does not exist, the cached FIPSEvaluated is kept. It is
+            ' also the default when the value is missing.
+            If Not lKey Is Nothing Then
+                FIPSEvaluated = CBool(lKey.GetValue("FIPSEvaluated", FIPSEvaluated))
+                lKey.Close()
+            End If
             If FIPSEvaluated = False Then
                 Dim lMsgText As String = iMsgText
                 If lMsgText.Trim = "" Then
@@ -195,6 +201,9 @@ Public Class CommunicationFactory
                 If BExUserSettings.CheckFIPSEnabled Then
                     'FIPS is enabled, isolated storage cannot be used for storing user settings
                     'we store them in temp path instead
+                    If Not lKey Is Nothing Then
+                        lKey.Close()
+                    End If
                     BExUserSettings.FIPSCheck()
                     ' CreateDirectory builds the whole BW\COMMON\UserSettings chain.
                     ' File.Create below would fail without it.
@@ -223,6 +232,7 @@ Public Class CommunicationFactory
                     If Not lKey.GetValue("FIPSEvaluated") Is Nothing Then
                         Call BExUserSettings.WriteFIPSEvaluatedInReg(False)
                     End If
+                    lKey.Close()
                 End If
 
                 'Case FIPS is not enabled, keep using isolated storage as default
@@ -254,6 +264,8 @@ Public Class CommunicationFactory
                 Catch ex As System.Exception
                     Trace.WriteLine("BExUserSettings.WriteFIPSEvaluatedInReg: System.Exception" & ex.Message)
                     Exit Sub
+                Finally
+                    lKey.Close()
                 End Try
             End If
         End Sub
@@ -291,6 +303,10 @@ Public Class CommunicationFactory
                 lStream.Close()
             Catch ex As System.Exception
                 Trace.WriteLine("CommunicationFactory.UserSettings.LoadUserSettingsFromTempFile: " & ex.Message)
+            Finally
+                If Not lStream Is Nothing Then
+                    lStream.Close()
+                End If
             End Try
             Return LoadUserSettingsFromTempFile
         End Function
@@ -1740,7 +1756,7 @@ Public Class CommunicationFactory
     ''' message the backend has collected.
     ''' </summary>
     Public Shared Sub HandleSubRc(ByVal iSubrc As Integer, ByVal iMsgTitle As String, ByRef eIsError As Boolean)
-        Dim lText As String
+        Dim lText As String = "RFC call failed! Error code: " & CStr(iSubrc)
         ' The integer is compared with the enum value 20000.
         If iSubrc = CommunicationFactory.CRfcError.RfcErrorCall Then
             MsgBox(lText, MsgBoxStyle.Critical, iMsgTitle)
