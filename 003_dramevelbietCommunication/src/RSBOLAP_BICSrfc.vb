@@ -34,14 +34,14 @@ Friend Class RSBOLAP_BICSrfc
     End Sub
 
     ''' <summary>
-    ''' Three fresh tables are created on every call, whatever the caller passes in, and Nothing is
+    ''' A fresh table is created only for an argument passed as Nothing, and Nothing is
     ''' sent as the fourth proxy argument.
     ''' </summary>
     Public Sub RSBOLAP_BICS_GET_OLAP_STATISTI(ByVal etMessage As BICS_PROV_MESSAGETable, ByVal etDataManager As RSDDSTATDMTable, ByVal etOlap As RSSTA_S_STATOLAPTable) Implements IRSBOLAP_BICS.RSBOLAP_BICS_GET_OLAP_STATISTI
     'This RfcCall is generated from SAP Function module RSBOLAP_BICS_GET_OLAP_STATISTICS
-        etMessage = New BICS_PROV_MESSAGETable
-        etDataManager = New RSDDSTATDMTable
-        etOlap = New RSSTA_S_STATOLAPTable
+        If etMessage Is Nothing Then etMessage = New BICS_PROV_MESSAGETable
+        If etDataManager Is Nothing Then etDataManager = New RSDDSTATDMTable
+        If etOlap Is Nothing Then etOlap = New RSSTA_S_STATOLAPTable
         Try
             ' etDataManager goes before etMessage here, unlike this signature.
             pFUGR.RSBOLAP_BICS_GET_OLAP_STATISTI(etDataManager, etMessage, etOlap, Nothing)
