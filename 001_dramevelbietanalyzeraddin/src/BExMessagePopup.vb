@@ -151,7 +151,7 @@ Friend Class BExMessagePopup
             Dim lMessage As BExMessage = CType(ListView1.SelectedItems(0).Tag, BExMessage)
             Dim lText As String = GetLongText(lMessage)
             If lText <> "" Then
-                System.Diagnostics.Process.Start(BExConnect.Connect.DefaultBrowser, lText)
+                System.Diagnostics.Process.Start(BExConnect.Connect.DefaultBrowser, """" & lText & """")
             Else
                 ShowShortText(lMessage)
             End If
@@ -167,7 +167,7 @@ Friend Class BExMessagePopup
         lSW.Write(lText)
         lSW.Close()
         Dim lBrowser As String = BExConnect.Connect.DefaultBrowser
-        System.Diagnostics.Process.Start(lBrowser, lFileName)
+        System.Diagnostics.Process.Start(lBrowser, """" & lFileName & """")
     End Sub
     Private Function StringToBytes(ByVal iString As String) As Byte()
         Dim i As Integer
