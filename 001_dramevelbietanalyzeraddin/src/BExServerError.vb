@@ -120,7 +120,7 @@ Imports dramevel.bi.et.Communication
         Dim lFile As String = GetLongText(lMessage)
         ' An empty path means there is no long text, so the short text is shown instead.
         If lFile <> "" Then
-            System.Diagnostics.Process.Start(BExConnect.Connect.DefaultBrowser, lFile)
+            System.Diagnostics.Process.Start(BExConnect.Connect.DefaultBrowser, """" & lFile & """")
         Else
             ShowShortText(lMessage)
         End If
@@ -136,7 +136,7 @@ Imports dramevel.bi.et.Communication
         lSW.Write(Web.HttpUtility.HtmlEncode(iMessage.Text))
         lSW.Close()
         lBro = BExConnect.Connect.DefaultBrowser
-        System.Diagnostics.Process.Start(lBro, lFile)
+        System.Diagnostics.Process.Start(lBro, """" & lFile & """")
     End Sub
 
     Private Function StringToBytes(ByVal iString As String) As Byte()
