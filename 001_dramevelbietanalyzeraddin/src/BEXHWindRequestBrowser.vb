@@ -593,7 +593,7 @@ Public Class BEXHWindRequestBrowser
         Finally
             lSwSerString.Close()
         End Try
-        Process.Start("notepad++.exe", lFilePath)
+        Process.Start("notepad++.exe", """" & lFilePath & """")
 
     End Sub
 
