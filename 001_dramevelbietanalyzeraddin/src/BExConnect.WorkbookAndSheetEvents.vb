@@ -479,6 +479,7 @@ Partial Public NotInheritable Class BExConnect
                             MsgBox("BExConnect.SetExcel (StartBExAnalyzerWhenExcelStarts): " & cast.Message)
                         End Try
                     End If 'If Not lWhenExcelStartsIsNotSet
+                    lRegSoft.Close()
                 End If
                 Trace.WriteLine("-----------------------------------------------------------------")
                 Trace.WriteLine("BExAnalyzer Settings:")
