@@ -46,7 +46,7 @@ Partial Public Class BExCustomContextMenuDisplay
             aItem = CType(aRow.Item(cColumnLabel), System.String)
             iParameter.Add("CCONTEXT_MENU_ITEM", iRowCount, aItem)
 
-            aColumn = CType(aRow.Item(cColumnVisibility), System.String)
+            aColumn = Convert.ToString(aRow.Item(cColumnVisibility))
             ' Cells hold the localized display texts. This maps them back to the enum names that
             ' SetProperties compares against. A value matching no case writes no entry for that
             ' index.
@@ -60,7 +60,7 @@ Partial Public Class BExCustomContextMenuDisplay
             aColumn = CType(aRow.Item(cColumnFunction), System.String)
             iParameter.Add("CCONTEXT_MENU_FUNCTION", iRowCount, aColumn)
 
-            aColumn = CType(aRow.Item(cColumnPosition), System.String)
+            aColumn = Convert.ToString(aRow.Item(cColumnPosition))
             Select Case (aColumn)
                 Case BExAddInTexts.Top
                     iParameter.Add("CCONTEXT_MENU_POSITION", iRowCount, BExItemContextMenu.Position.Top.ToString())
