@@ -171,6 +171,10 @@ Partial Public Class BExExcelApplication
                     Style = BExTheme.BExStyle.title
                 Case "SAPBEXresDataEmph"
                     Style = BExTheme.BExStyle.resDataEmph
+                Case "SAPBEXresData"
+                    Style = BExTheme.BExStyle.resData
+                Case "SAPBEXresItem"
+                    Style = BExTheme.BExStyle.SAPBEXresItem
                 Case "SAPBEXundefined"
                     Style = BExTheme.BExStyle.undefined
                 Case "SAPBEXunassignedItem"
