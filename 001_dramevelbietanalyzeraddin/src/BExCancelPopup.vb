@@ -103,11 +103,11 @@ Imports dramevel.bi.et.Communication
 
     Private Sub ShowShortText(ByVal iMessage As dramevel.bi.et.analyzer.api.BExMessage)
         Dim lFileName As String, lSW As System.IO.StreamWriter, lString As String
-        ' The short text is written as-is into an .html file, whose path is passed to the
+        ' The short text is written encoded into an .html file, whose path is passed to the
         ' default browser.
         lFileName = BExConnect.Temp & "\" & "BExError_" & dramevel.bi.et.common.BExGUID.GetGuid25 & ".html"
         lSW = New System.IO.StreamWriter(lFileName)
-        lSW.Write(iMessage.Text)
+        lSW.Write(Web.HttpUtility.HtmlEncode(iMessage.Text))
         lSW.Close()
         lString = BExConnect.Connect.DefaultBrowser
         Call System.Diagnostics.Process.Start(lString, """" & lFileName & """")
