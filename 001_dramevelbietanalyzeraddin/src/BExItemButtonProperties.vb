@@ -553,8 +553,8 @@ Public Class BExItemButtonProperties
     ''' Every path ends by recomputing OK.
     ''' </summary>
     Private Sub tbxCommandRange_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbxCommandRange.TextChanged
-        Dim italicFont As New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Italic)
-        Dim regularFont As New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Regular)
+        Static italicFont As New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Italic)
+        Static regularFont As New Font(New FontFamily("Microsoft Sans Serif"), 8, FontStyle.Regular)
         If tbxCommandRange.Text = "" Then
             tbxCommandRange.Font = regularFont
             ttpBExItemButtonProperties.SetToolTip(tbxCommandRange, tbxCommandRange.Text)
