@@ -235,6 +235,7 @@ Public Class BExUserSettings
         Dim lCommonFile As String
         Dim lRegistry As Microsoft.Win32.RegistryKey = Nothing
         Dim lUserRegestry As Microsoft.Win32.RegistryKey
+        Dim lNewFile As FileStream = Nothing
 
         lTempFile = BExConnect.Temp
         lTempFile = lTempFile & "\BW\Analyzer\UserSettings"
@@ -294,7 +295,7 @@ Public Class BExUserSettings
                 If File.Exists(lCommonFile) Then File.Delete(lCommonFile)
                 ' The existing file is deleted first, so the new one does not carry content
                 ' from the old one.
-                Dim lNewFile As FileStream = File.Create(lCommonFile)
+                lNewFile = File.Create(lCommonFile)
                 lXmlSerializer.Serialize(lNewFile, psUserSettings)
                 lNewFile.Close()
             Else
@@ -332,6 +333,7 @@ Public Class BExUserSettings
 
         Finally
             If Not FileStream Is Nothing Then FileStream.Close()
+            If Not lNewFile Is Nothing Then lNewFile.Close()
             If Not lUserRegestry Is Nothing Then lUserRegestry.Close()
         End Try
 
