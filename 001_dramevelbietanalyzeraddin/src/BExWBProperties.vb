@@ -1525,8 +1525,8 @@ Partial Public Class BExWBProperties
             btnThemeApply.Enabled = False
             btnThemeDelete.Enabled = False
         Else
-            btnThemeApply.Enabled = True
-            btnThemeDelete.Enabled = True
+            btnThemeApply.Enabled = BexThemes.Authorized
+            btnThemeDelete.Enabled = BexThemes.Authorized
         End If
     End Sub
 
