@@ -1742,6 +1742,10 @@ Public Class CommunicationFactory
         Catch ex As Exception
             Trace.WriteLine(ex)
             psNCo3TraceLevel = BExSAPConnection.BExNCo3TraceLevel.NoTrace
+        Finally
+            If Not lIExplorer Is Nothing Then
+                lIExplorer.Close()
+            End If
         End Try
         ' Stored for both outcomes, so a failed read keeps triggering a new attempt.
         psNCo3TraceEvaluated = lRegEvaluated
