@@ -168,7 +168,9 @@ Friend NotInheritable Class BExHWindAttrProperties
     ''' old values.
     ''' </summary>
     Private Sub btnOkay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOkay.Click
-        pDataRow.Item("Presentation") = drdnPresentation.SelectedValue
+        If drdnPresentation.SelectedValue IsNot Nothing Then
+            pDataRow.Item("Presentation") = drdnPresentation.SelectedValue
+        End If
         If (drdnText.Enabled) Then
             pDataRow.Item("TextType") = drdnText.SelectedValue
         End If
