@@ -154,7 +154,7 @@ Partial Public Class BExItemGrid
     ''' <summary>
     ''' enable text wrap for all cells that contain multiple lines
     ''' </summary>
-    Private Sub WrapText()
+    Private Sub WrapText() Handles oBExApplication.WrapText
         Dim oCell As Object = Nothing
         Dim sLastAddress As String = ""
         Dim oRange As Object = Nothing
