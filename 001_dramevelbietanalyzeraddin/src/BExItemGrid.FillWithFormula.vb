@@ -36,8 +36,6 @@ Partial Public Class BExItemGrid
 
         Dim stmp As Double
 
-        Dim nf As NumberFormatInfo = New NumberFormatInfo()
-
         'List of Members for each column
         Dim members As ArrayList = New ArrayList()
 
@@ -104,10 +102,10 @@ Partial Public Class BExItemGrid
                                             & """" & sep & """" & DataProvider.Name & """)", k + 1, m.Position - leftPosition)
                         Else
                             If DataProvider.GetCellDataFromXYPlanning(m.Member, members(k).Member) Then
-                                ' The fresh NumberFormatInfo parses with invariant-style symbols,
-                                ' not the user's culture. A value that fails to parse leaves stmp
+                                ' The value reaches TryParse as text in the user's culture, so it
+                                ' is parsed with it. A value that fails to parse leaves stmp
                                 ' at 0, so the formula writes 0.
-                                Double.TryParse(cellDataValue, NumberStyles.Float, nf, stmp)
+                                Double.TryParse(cellDataValue, NumberStyles.Float, CultureInfo.CurrentCulture, stmp)
 
                                 ' Address(True, False) gives a row-absolute reference such as C$1
                                 ' and Address(False, True) a column-absolute one such as $A2, so
