@@ -396,6 +396,8 @@ Imports dramevel.bi.et.common
 
         lvUpperRow = lvRange.Row
         lvLowerRow = lvUpperRow + lvNumberOfRows - 1
+        If lvLowerRow < lvUpperRow Then : lvLowerRow = lvUpperRow
+        End If
 
         lvRange = BExRange.GetRange(pItem.Application.Workbook.Name, pItem.WorksheetName, lvLeftColumn, lvRightColumn, lvUpperRow, lvLowerRow)
 
