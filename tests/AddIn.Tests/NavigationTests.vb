@@ -255,6 +255,13 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
+    Public Sub KeyFigureResults_CalculatedAsMaximum_ShowTheLargestValue()
+        Open("ZSALES_Q01")
+        Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Calculations", "fill drdnCalculateResults Maximum", "press btnOkay")
+        Assert.Contains("5: Overall Result |  | 4550 | 171", Rows())
+    End Sub
+
+    <Fact>
     Public Sub EnumLists_ShowTheCurrentSetting_OkWithoutAChangeKeepsIt()
         Open("ZSALES_Q01")
         Perform("choose Properties...", "rightclick C2", "fill tabCtrlProperties Calculations", "fill drdnCalculateSingleValues Rank Number", "press btnOkay")

@@ -126,6 +126,7 @@ Public Class PlanningTests
     Public Sub PlanningSequenceButton_FromTheWizard_RunsItsFunctions()
         Dim lButton As String = InsertPlanningButton("fill rbSequence on", "press btnNext", "press btnAssignPlanningSequence", "fill txtTechName ZPS_PLAN",
                                                      "press btnOk", "fill dgrVariables 0 2 50")
+        Assert.Contains("(Button) at E2: Plan revenue", pAt.Perform("print"))
         pAt.Perform("click " & lButton)
         Assert.Equal(10245.0, CDbl(Cell("C22")))
     End Sub

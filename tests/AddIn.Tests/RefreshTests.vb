@@ -144,6 +144,17 @@ Public Class RefreshTests
     End Sub
 
     <Fact>
+    Public Sub WorksheetFunctions_InASecondWorkbook_ReadItsOwnQuery_AndEndThePrecalculation()
+        Using lUser As AtExcel = WithQuery("ZSALES_Q01")
+            lUser.Perform("type H2 =BExGetData(""DP_1"",""P100"")")
+            lUser.OpenQuery("ZSALES_PLAN")
+            lUser.Perform("type H2 =BExGetData(""DP_1"",""DE"",""P100"")", "type H3 =BExGetCellData(""DE"",""REVENUE"",""DP_1"")")
+            Assert.Equal("1100", CStr(lUser.Sheet.Range("H2").Value))
+            Assert.False(BExConnect.IsPrecalculating)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ConvertToFormula_FillsTheGridThroughTheWorksheetFunctions_AlsoAfterAVariableChange()
         Using lUser As AtExcel = WithQuery("ZSALES_Q10")
             Dim lSheet As String = lUser.Print()

@@ -31,13 +31,14 @@ Public Class VbaApiTests
     End Sub
 
     <Fact>
-    Public Sub SAPBEXgetFilterValue_ReadsTheFilterOfTheCell_OutsideAPaneFails()
+    Public Sub SAPBEXgetFilterValue_ReadsTheFilterOfTheCell_OutsideAPaneOrWithoutACellFails()
         Using lUser As AtExcel = WithNavigationPane()
             lUser.Macro(Function() lUser.BEx.SAPBEXsetFilterValue(lUser.Excel.ActiveWorkbook.Name, "DE", "", lUser.Sheet.Range("F1")))
             Dim lValue As String = "", lHierarchyNode As String = "?"
             lUser.Macro(Function() lUser.BEx.SAPBEXgetFilterValue(lUser.Excel.ActiveWorkbook.Name, lValue, lHierarchyNode, lUser.Sheet.Range("F1")))
             Assert.Equal({"Germany", ""}, {lValue, lHierarchyNode})
             Assert.Equal(-1, lUser.Macro(Function() lUser.BEx.SAPBEXgetFilterValue(lUser.Excel.ActiveWorkbook.Name, lValue, lHierarchyNode, lUser.Sheet.Range("B2"))))
+            Assert.Equal(-1, lUser.Macro(Function() lUser.BEx.SAPBEXgetFilterValue(lUser.Excel.ActiveWorkbook.Name, lValue, lHierarchyNode)))
         End Using
     End Sub
 
