@@ -152,19 +152,26 @@ Public Class ToolsTests
     <Fact>
     Public Sub ObjectAndRequestBrowser_InDebugMode_ShowTheDataProvider()
         Dim lObjects, lRequest As String
+        Dim lExcelNodes As Func(Of Integer) = Function() CType(System.Windows.Forms.Application.OpenForms.Cast(Of Form).Last().Controls.Find("ExcelTreeView", True).Single(), TreeView).GetNodeCount(True)
+        Dim lNodes, lNodesAfterRefresh As Integer
         pAt.Dispose()
         AnalyzerKey().SetValue("DEBUG_FEATURE", "X")
         Try
             pAt = New AtExcel() ' the add-in reads DEBUG_FEATURE as it builds its menu
             pAt.Connect()
             pAt.OpenQuery("ZSALES_Q01")
-            lObjects = AtExcel.Perform("menu BEx Analyzer/Tools/BEx Object Browser", "form", "press ExitButton")
+            lObjects = AtExcel.Perform("menu BEx Analyzer/Tools/BEx Object Browser", "form")
+            lNodes = lExcelNodes()
+            AtExcel.Perform("press RefreshButton")
+            lNodesAfterRefresh = lExcelNodes()
+            AtExcel.Perform("press ExitButton")
             lRequest = AtExcel.Perform("menu BEx Analyzer/Tools/BEx Request Browser", "fill tableComboBox DIM", "form")
         Finally
             AnalyzerKey().DeleteValue("DEBUG_FEATURE")
         End Try
         Assert.Contains("ActiveDataProvider", lObjects)
         Assert.Contains("'dramevel.bi.et.analyzer.api.BExDataProvider'", lObjects)
+        Assert.Equal(lNodes, lNodesAfterRefresh)
         Assert.Contains("queryTextBox 'ZSALES_Q01 [ZSALES]'", lRequest)
         Dim lGrid As DataGridView = CType(System.Windows.Forms.Application.OpenForms.Cast(Of Form).Last().Controls.Find("dataGridView", True).Single(), DataGridView)
         Dim lInfoObjects As String = String.Join(",", lGrid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))))
