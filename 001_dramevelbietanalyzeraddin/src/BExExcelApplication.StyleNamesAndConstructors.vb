@@ -171,9 +171,14 @@ Partial Public Class BExExcelApplication
                     Style = BExTheme.BExStyle.title
                 Case "SAPBEXresDataEmph"
                     Style = BExTheme.BExStyle.resDataEmph
+                Case "SAPBEXresData"
+                    Style = BExTheme.BExStyle.resData
+                Case "SAPBEXresItem"
+                    Style = BExTheme.BExStyle.SAPBEXresItem
                 Case "SAPBEXundefined"
                     Style = BExTheme.BExStyle.undefined
-                ' The unassignedItem name has no entry here, so it ends up in Case Else.
+                Case "SAPBEXunassignedItem"
+                    Style = BExTheme.BExStyle.unassignedItem
                 Case Else
             End Select
 
