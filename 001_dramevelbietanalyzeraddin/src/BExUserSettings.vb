@@ -99,8 +99,10 @@ Public Class BExUserSettings
             ElseIf Communication.CommunicationFactory.BExUserSettings.CheckFIPSEnabled Then
                 Dim lUserRegistry As RegistryKey
                 lUserRegistry = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\SAP\BEx")
-                Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegistry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
-                lUserRegistry.Close()
+                If Not lUserRegistry Is Nothing Then
+                    Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegistry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
+                    lUserRegistry.Close()
+                End If
                 If Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = False Then
                     Communication.CommunicationFactory.BExUserSettings.FIPSCheck("", "Save & Read User Settings", "1714573")
                 End If
@@ -282,7 +284,7 @@ Public Class BExUserSettings
             End If
 
             If Communication.CommunicationFactory.BExUserSettings.CheckFIPSEnabled Then
-                Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegestry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
+                If Not lUserRegestry Is Nothing Then Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = CBool(lUserRegestry.GetValue("FIPSEvaluated", Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated))
                 If Communication.CommunicationFactory.BExUserSettings.FIPSEvaluated = False Then
                     Communication.CommunicationFactory.BExUserSettings.FIPSCheck("", "Save & Read User Settings", "1714573")
                 End If
