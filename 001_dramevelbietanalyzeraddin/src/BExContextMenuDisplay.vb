@@ -77,7 +77,9 @@ Public Class BExContextMenuDisplay
             lRow(cColumnText) = BExItemContextMenu.Text(lMenuEntry)
             ' Kept as an Integer so GetProperties can cast it back to BExEntries.
             lRow(cColumnEntry) = CInt(lMenuEntry)
-            lRow(cColumnVisibility) = pItem.Item(lMenuEntry)
+            ' The visibility is stored as the drop-down's text, which GetProperties maps back.
+            lRow(cColumnVisibility) = If(pItem.Item(lMenuEntry) = BExItemContextMenu.BExVisibility.Never, BExAddInTexts.Never, BExAddInTexts.Always)
+            pData.Rows.Add(lRow)
         Next lMenuEntry
 
         Dim lText As New DataGridTextBoxColumn
