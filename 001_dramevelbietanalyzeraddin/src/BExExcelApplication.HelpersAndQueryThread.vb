@@ -291,14 +291,13 @@ Partial Public Class BExExcelApplication
                 lApp = BExExcelApplication.OpenWorkbook(lDefaultWorkbook, "", True, lWorkbookName, False)
 
 
-                lApp.pDefaultWorkbook = True
-
-
                 ' A failed open ends the procedure without an error.
                 If lApp Is Nothing Then
                     Trace.WriteLine("BExExcelApplication.OpenQueryThreaded: Application is nothing though it should not!")
+                    BExConnect.ExcelApplication.ScreenUpdating = lOrigScreenUpdating
                     Return
                 End If
+                lApp.pDefaultWorkbook = True
                 lApp.pLoadedFromServer = False
                 lApp.Properties.WorkbookId = ""
 

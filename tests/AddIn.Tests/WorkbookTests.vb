@@ -263,7 +263,7 @@ Public Class WorkbookTests
     End Sub
 
     <Fact>
-    Public Sub DefaultWorkbook_TheCurrentOne_OpensTheNextQuery_TheAddInsAgainAfterUseStandard()
+    Public Sub DefaultWorkbook_TheCurrentOne_OpensTheNextQuery_TheAddInsAgainAfterUseStandard_AMissingOneOpensNone()
         OpenQuery("ZSALES_Q01")
         Dim lId As String = SaveAs()
         Perform("type J1 template", "menu BEx Analyzer/Save Workbook", "menu BEx Analyzer/Global Settings", "fill tabCtrlGlobalSettings Default Workbook",
@@ -276,6 +276,11 @@ Public Class WorkbookTests
         Dim lSheet As String = OpenQuery("ZSALES_Q01")
         Assert.Contains(cOverallResult, lSheet)
         Assert.DoesNotContain("template", lSheet)
+        dramevel.bi.et.Communication.CommunicationFactory.SAPConnection.DefaultWorkbook = "GONE"
+        pAt.OpenQuery("ZSALES_Q02")
+        Assert.Contains("Cannot find default workbook", Perform("form"))
+        Assert.DoesNotContain("waits", Perform("press OK"))
+        Assert.True(pAt.Excel.ScreenUpdating)
     End Sub
 
 End Class
