@@ -158,15 +158,15 @@ Partial Public Class BExExcelApplication
 
     'Check if plan data exists on workbooklevel and on dataprovider level, return result in message area
     Public Shared Function PlanValuesExist(ByVal ctMSG As BExMessages) As Boolean
-        ' Stops at the first workbook with buffered data or a pending change. Error 018 is added
-        ' only when the result is True.
+        ' Stops at the first workbook with buffered data or a pending change in any of its data
+        ' providers; only that workbook gets warning 017. Error 018 is added only when the result
+        ' is True.
         Dim lWB As BExExcelApplication
         Dim lprovider As BExDataProvider
         Dim lResult As Boolean = False 'initial no data found
 
         'search for changed lines
         For Each lWB In psDic.Values
-            ctMSG.AddNetMessage(BExAddInTexts.TheWorkbookContainsUnsavedPlanValues(lWB.Description), BExMessage.MessageType.eWarning, "", "017", "RSR_EXCEL_RUNTIME_DE", False, lWB.Description, "", "", "")
             If lWB.BufferContainsData Then
                 lResult = True
             End If
@@ -175,10 +175,13 @@ Partial Public Class BExExcelApplication
                     If Not lprovider.ChangeLog Is Nothing Then
                         If lprovider.ChangeLog.PendingChange Then lResult = True
                     End If
-                    Exit For
+                    If lResult Then Exit For
                 Next
             End If
-            If lResult Then Exit For
+            If lResult Then
+                ctMSG.AddNetMessage(BExAddInTexts.TheWorkbookContainsUnsavedPlanValues(lWB.Description), BExMessage.MessageType.eWarning, "", "017", "RSR_EXCEL_RUNTIME_DE", False, lWB.Description, "", "", "")
+                Exit For
+            End If
         Next
 
         If lResult Then

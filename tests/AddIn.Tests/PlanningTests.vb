@@ -110,6 +110,10 @@ Public Class PlanningTests
         Assert.Equal("ZSALES_PLAN.xlsm", pAt.Excel.ActiveWorkbook.Name)
         Assert.Equal(5000.0, CDbl(Cell("C2")))
         Assert.Contains("Start of Query Designer Not Possible", pAt.Perform("menu BEx Analyzer/Tools/Create New Query...", "form"))
+        pAt.Perform("press OK", "choose Save Values", "rightclick C2", "select H30", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate",
+                    "press btnAssignQuery", "fill txtTechName ZSALES_PLAN", "press btnOk", "press btnOkay", "fill drdnDataProviderName DP_2", "press btnOkay",
+                    "button BEx Design Toolbox Exit Design Mode", "type J31 300")
+        Assert.Contains("Start of Query Designer Not Possible", pAt.Perform("menu BEx Analyzer/Tools/Create New Query...", "form"))
         pAt.Perform("press OK")
     End Sub
 
