@@ -178,6 +178,7 @@ Partial Public Class BExItemGrid
                     End If
                 Case "T"
                     If Not _FacS.LOW Is String.Empty Then
+                        _reverse = False
                         If _FacS.LOW.Contains("-") Then
                             _reverse = True
                         End If
@@ -193,6 +194,7 @@ Partial Public Class BExItemGrid
                         End If
                     End If
                     If Not _FacS.HIGH Is String.Empty Then
+                        _reverse = False
                         If _FacS.HIGH.Contains("-") Then
                             _reverse = True
                         End If

@@ -73,7 +73,7 @@ Partial Class BExPlanningStatusCommand
     '
     'btnF4Status
     '
-    Me.btnF4Status.Enabled = False
+    Me.btnF4Status.Enabled = True
     Me.btnF4Status.FlatStyle = System.Windows.Forms.FlatStyle.Popup
     Me.btnF4Status.Image = CType(resources.GetObject("btnF4Status.Image"), System.Drawing.Image)
     Me.btnF4Status.Location = New System.Drawing.Point(312, 176)
