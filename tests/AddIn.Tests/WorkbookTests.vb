@@ -276,11 +276,16 @@ Public Class WorkbookTests
         Dim lSheet As String = OpenQuery("ZSALES_Q01")
         Assert.Contains(cOverallResult, lSheet)
         Assert.DoesNotContain("template", lSheet)
-        dramevel.bi.et.Communication.CommunicationFactory.SAPConnection.DefaultWorkbook = "GONE"
-        pAt.OpenQuery("ZSALES_Q02")
-        Assert.Contains("Cannot find default workbook", Perform("form"))
-        Assert.DoesNotContain("waits", Perform("press OK"))
-        Assert.True(pAt.Excel.ScreenUpdating)
+        Dim lConnection = dramevel.bi.et.Communication.CommunicationFactory.SAPConnection
+        lConnection.DefaultWorkbook = "GONE"
+        Try
+            pAt.OpenQuery("ZSALES_Q02")
+            Assert.Contains("Cannot find default workbook", Perform("form"))
+            Assert.DoesNotContain("waits", Perform("press OK"))
+            Assert.True(pAt.Excel.ScreenUpdating)
+        Finally
+            lConnection.DefaultWorkbook = ""
+        End Try
     End Sub
 
 End Class
