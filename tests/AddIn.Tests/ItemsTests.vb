@@ -31,7 +31,7 @@ Public Class ItemsTests
     ''' </summary>
     Private Shared Function Insert(ByVal iQuery As String, ByVal iItem As String, ParamArray iSettings() As String) As String
         AtExcel.Perform("select B2", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
-                        "fill txtTechName " & iQuery, "press btnOk", "press btnOkay", "press btnOkay")
+                        "fill txtTechName " & iQuery, "press btnOk", "press btnOkay", "fill drdnDataProviderName DP_1", "press btnOkay")
         AtExcel.Perform({"select H2", "button BEx Design Toolbox Insert " & iItem, "fill drdnDataProviderName DP_1"}.Concat(iSettings).Concat({"press OK"}).ToArray)
         Return AtExcel.Perform("button BEx Design Toolbox Exit Design Mode", "print")
     End Function

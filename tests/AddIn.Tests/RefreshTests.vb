@@ -67,7 +67,7 @@ Public Class RefreshTests
         Dim lUser As AtExcel = WithQuery("ZSALES_Q10", "ANA_ENHANCE_REFRESH_MENU", "ANA_SINGLEDPREFR")
         Dim lFile As String = IO.Path.Combine(lUser.Store, "two.xlsm")
         AtExcel.Perform("select F1", "button BEx Design Toolbox Insert Analysis Grid", "press btnDataProviderCreate", "press btnAssignQuery",
-                        "fill txtTechName ZSALES_Q01", "press btnOk", "press btnOkay", "press btnOkay", "button BEx Design Toolbox Workbook Settings",
+                        "fill txtTechName ZSALES_Q01", "press btnOk", "press btnOkay", "fill drdnDataProviderName DP_2", "press btnOkay", "button BEx Design Toolbox Workbook Settings",
                         "fill cbxSupportSingleDPRefresh on", "press btnOk", "button BEx Design Toolbox Exit Design Mode", "save " & lFile, "close", "open " & lFile)
         Return lUser
     End Function
