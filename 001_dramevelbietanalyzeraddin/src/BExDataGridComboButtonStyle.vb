@@ -441,18 +441,10 @@ Friend NotInheritable Class BExDataGridComboButtonStyle
             For Each iVar As BExDeSer_VariableDefinition In mVarContainer.VariableContainer.Definitions
                 ' Acts on values that have been retrieved and deserialized
                 'add in combo
-                Dim lFound As Boolean = False
-                For Each lRow As DataRow In CType(Me.pCombo.DataSource, DataTable).Rows
-                    ' A variable already in the list is skipped, and the next one is
-                    ' checked.
-                    If CType(lRow("Name"), String) = iVar.VNAM Then
-                        lFound = True
-                        Exit For
-                    End If
-                Next
+                ' A variable already in the list is skipped, and the next one is checked.
                 ' The array fills the columns in table order, which assumes Name and Text are
                 ' the first two columns.
-                If Not lFound Then
+                If Not ContainsName(CType(Me.pCombo.DataSource, DataTable), iVar.VNAM) Then
                     CType(Me.pCombo.DataSource, DataTable).Rows.Add(New Object() {iVar.VNAM, iVar.VNAM})
                 End If
 
