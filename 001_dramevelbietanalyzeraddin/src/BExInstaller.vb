@@ -221,6 +221,7 @@ Imports System.Reflection
             0S)
             Trace.WriteLine("Registration of BExADDIN did not succeed.")
             Trace.WriteLine("Exception:" + ex.Message + vbCr + ex.StackTrace)
+            Throw New InstallException("Registration of com components did not succeed", ex)
         End Try
 
 
