@@ -51,6 +51,8 @@ Partial Public Class BExCWFormCommandWizard
             Dim aMetaItem As BExCWMetaItem = CType(Me.lsvListView.SelectedItems.Item(0).Tag, BExCWMetaItem)
             Me.lblHelpPanel.Text = aMetaItem.HelpText
             Me.btnNext.Enabled = True
+        Else
+            Me.btnNext.Enabled = False
         End If
     End Sub
     Private Sub tbcParameters_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbcParameters.SelectedIndexChanged
