@@ -70,7 +70,7 @@ Public Class BExContextMenuDisplay
         pData.Columns.Add(cColumnVisibility)
         ' Rows stay fixed to the item's possible entries: none can be deleted or added.
         pData.DefaultView.AllowDelete = False
-        pData.DefaultView.AllowEdit = False
+        pData.DefaultView.AllowEdit = True
         pData.DefaultView.AllowNew = False
         For Each lMenuEntry As BExItemContextMenu.BExEntries In pItem.PossibleContextMenuEntries
             Dim lRow As DataRow = pData.NewRow
