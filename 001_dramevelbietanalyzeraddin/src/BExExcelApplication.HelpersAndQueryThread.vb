@@ -122,13 +122,13 @@ Partial Public Class BExExcelApplication
     Private Shared Function GetExcelBorderWeight(ByVal iBorderWeight As BExCommon.BExSemanticStyle.BExBorderWeight) As Integer
         Select Case iBorderWeight
             Case BExCommon.BExSemanticStyle.BExBorderWeight.borderMedium
-                Return 2
+                Return -4138
 
             Case BExCommon.BExSemanticStyle.BExBorderWeight.borderThin
-                Return 4
+                Return 2
 
             Case BExCommon.BExSemanticStyle.BExBorderWeight.borderThick
-                Return -4138
+                Return 4
 
             Case BExCommon.BExSemanticStyle.BExBorderWeight.borderHairline
                 Return 1
