@@ -351,6 +351,8 @@ Partial Public Class BExItemGrid
             lRange.ClearContents()
             lRange.ClearFormats()
         Catch ex As System.Runtime.InteropServices.COMException
+            ExcelApplication.Screenupdating = screenupdating
+            Application.Protect(True, True)
             Return
         End Try
         If DataProvider.Request.Properties.SuppressRepeatedKeyValues Then
